@@ -1,0 +1,22 @@
+<System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)>
+<System.Runtime.InteropServices.ComVisible(False)>
+Friend NotInheritable Class TraceLogger
+	Implements Logger
+
+#Region "Methods"
+
+	''' <summary>
+	''' The message is formatted with args first, then wrapped in a fixed template. A placeholder
+	''' with no matching arg throws FormatException out of the logger.
+	''' </summary>
+	Public Sub LogInformation(ByVal format As String, ByVal ParamArray args As Object()) Implements Logger.LogInformation
+		Trace.WriteLine(String.Format(StringTable.GetString(-1795892519), String.Format(format, args)))
+	End Sub
+
+	Public Sub LogWarning(ByVal format As String, ByVal ParamArray args As Object()) Implements Logger.LogWarning
+		Trace.WriteLine(String.Format(StringTable.GetString(-1795892504), String.Format(format, args)))
+	End Sub
+
+#End Region
+
+End Class

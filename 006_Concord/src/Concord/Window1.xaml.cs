@@ -1,0 +1,861 @@
+namespace Concord
+{
+  using System;
+  using System.Data;
+  using System.Windows;
+  using System.Windows.Media;
+  using System.Diagnostics;
+  using System.Windows.Input;
+  using System.Windows.Controls;
+  using System.Windows.Documents;
+  using System.Windows.Markup;
+  using System.Collections;
+  using FolderBrowserDialog = System.Windows.Forms.FolderBrowserDialog;
+
+  public sealed partial class Window1 : Window, IComponentConnector, IStyleConnector
+  {
+    /// <summary>
+    /// Returns the search form to its first-step state: navigation buttons, inputs, option radios
+    /// and both expanders. Focus goes to the name filter last, so it lands on a control that has
+    /// just been re-enabled.
+    /// </summary>
+    private void ResetInputState()
+    {
+      PreviousButton.Visibility = Visibility.Collapsed;
+      ScanPauseButton.Visibility = Visibility.Collapsed;
+      NextButton.Visibility = Visibility.Visible;
+      CancelButton.Visibility = Visibility.Visible;
+      CancelButton.IsEnabled = true;
+      ErrorText.Text = StringTable.Get(1410804583);
+      // The error text is reset but only hidden, not collapsed, so the layout keeps its space.
+      ErrorText.Visibility = Visibility.Hidden;
+      NameFilterBox.IsEnabled = true;
+      LocationCombo.IsEnabled = true;
+      LocationCombo.SelectedIndex = 0;
+      SettingsTextBoxTwo.Text = StringTable.Get(1410806462);
+      SettingsBrowseButton.IsEnabled = true;
+      SettingsLabelThree.Content = string.Empty;
+      ExpanderLabelOne.Content = string.Empty;
+      ExpanderLabelTwo.Content = string.Empty;
+      NameFilterBox.Text = string.Empty;
+      ScanLabelOne.Visibility = Visibility.Visible;
+      ScanLabelOne.Content = StringTable.Get(1410806619);
+      DetailLabelOne.Visibility = Visibility.Collapsed;
+      DetailLabelTwo.Visibility = Visibility.Collapsed;
+      // Clearing ItemsSource drops the previous results before the list is shown again.
+      ScanResultsList.ItemsSource = (IEnumerable)null;
+      BottomBorder.Visibility = Visibility.Visible;
+      ScanResultsList.Visibility = Visibility.Visible;
+      OptionRadioOne.IsChecked = new bool?(false);
+      OptionRadioTwo.IsChecked = new bool?(false);
+      OptionRadioThree.IsChecked = new bool?(false);
+      OptionRadioSix.IsChecked = new bool?(false);
+      OptionRadioFour.IsChecked = new bool?(false);
+      OptionRadioFive.IsChecked = new bool?(false);
+      OptionRadioNine.IsChecked = new bool?(false);
+      OptionRadioSeven.IsChecked = new bool?(false);
+      OptionRadioEight.IsChecked = new bool?(false);
+      OptionRadioTwelve.IsChecked = new bool?(false);
+      OptionRadioTen.IsChecked = new bool?(false);
+      OptionRadioEleven.IsChecked = new bool?(false);
+      OptionRadioFifteen.IsChecked = new bool?(false);
+      OptionRadioThirteen.IsChecked = new bool?(false);
+      OptionRadioFourteen.IsChecked = new bool?(false);
+      OptionRadioSixteen.IsChecked = new bool?(false);
+      OptionRadioSeventeen.IsChecked = new bool?(false);
+      OptionRadioEighteen.IsChecked = new bool?(false);
+      // Of the two expander radios, the first is the one left checked after a reset.
+      ExpanderRadioOne.IsChecked = new bool?(true);
+      ExpanderRadioTwo.IsChecked = new bool?(false);
+      ExpanderTextBoxOne.Text = string.Empty;
+      ExpanderTextBoxTwo.Text = string.Empty;
+      ExpanderTextBoxThree.Text = string.Empty;
+      ExpanderButtonTwo.IsEnabled = false;
+      ExpanderButtonTwo.Foreground = (System.Windows.Media.Brush) Brushes.Gray;
+      // Both expander text boxes lose any invalid marking, since their text was just emptied.
+      this.MarkValid((Control) ExpanderTextBoxTwo);
+      this.MarkValid((Control) ExpanderTextBoxThree);
+      ExpanderLabelThree.Foreground = (System.Windows.Media.Brush) Brushes.Black;
+      ExpanderLabelThree.Content = (object) StringTable.Get(1410806075);
+      ExpanderTextOne.FontWeight = FontWeights.Normal;
+      ExpanderTextTwo.FontWeight = FontWeights.Normal;
+      ExpanderTextOne.Text = StringTable.Get(1410806642);
+      ExpanderTextTwo.Text = StringTable.Get(1410806551);
+      NameFilterBox.Focus();
+    }
+
+    /// <summary>
+    /// Handles a click on a saved entry: raises its stored counter by one, saves the table to XML,
+    /// opens the file, then reruns the search under the entry's search term. A click that hits no
+    /// row does nothing.
+    /// </summary>
+    private void OpenSelectedItem(
+      object sender,
+      MouseButtonEventArgs e)
+    {
+      System.Windows.Controls.ListBox listBox = (System.Windows.Controls.ListBox) sender;
+      object dataItem = HitTestListItem(listBox, e.GetPosition((IInputElement) listBox));
+      string searchedTerm = string.Empty;
+      int num;
+      if (dataItem != null)
+      {
+        searchedTerm = (dataItem as DataRowView).Row[StringTable.Get(1410803942)].ToString();
+        string str2 = (dataItem as DataRowView).Row[StringTable.Get(1410805203)].ToString();
+        // The current counter is looked up by the unmodified name, before that name is rewritten
+        // for the filter below.
+        num = DataTableHelpers.GetIdByName(str2, ImportTable);
+        // The name is rewritten with one table string before it goes into the Select filter, and
+        // rewritten back before launch. The filter and the launched path each get their own form
+        // of the name.
+        if (str2.Contains(StringTable.Get(1410805605)))
+          str2 = str2.Replace(StringTable.Get(1410805605), StringTable.Get(1410807553));
+        // Only the first matching row is updated. The rest of this code assumes one row per name.
+        DataRow[] dataRowArray = ImportTable.Select(StringTable.Get(1410807608) + str2 + StringTable.Get(1410805605));
+        // The stored value is the looked-up number plus one; for example, 3 becomes 4.
+        dataRowArray[0][StringTable.Get(1410805538)] = (object) (num + 1);
+        // AcceptChanges runs before WriteXml, so the file holds the current values with no pending
+        // row states.
+        ImportTable.AcceptChanges();
+        ImportTable.WriteXml(StringTable.Get(1410805153));
+        // Directory and file name are taken from the rewritten form, so the directory needs its
+        // own reverse rewrite below.
+        string FilePath = FileHelpers.GetDirectory(str2);
+        string FileName = FileHelpers.GetFileName(str2);
+        if (str2.Contains(StringTable.Get(1410807553)))
+          str2 = str2.Replace(StringTable.Get(1410807553), StringTable.Get(1410805605));
+        if (FilePath.Contains(StringTable.Get(1410807553)))
+          FilePath = FilePath.Replace(StringTable.Get(1410807553), StringTable.Get(1410805605));
+        this.LaunchProcess(FilePath, str2, FileName);
+        // The search is rerun so the list shows the updated counter.
+        this.RunSearch(searchedTerm);
+      }
+    }
+
+    /// <summary>
+    /// UseShellExecute lets the shell open the file through its associated program, with the file's
+    /// folder as working directory. Any start failure is caught and shown as a path status popup
+    /// instead of reaching the caller.
+    /// </summary>
+    private void LaunchProcess(string FilePath, string CompleteFilePath, string FileName)
+    {
+      Process app = new Process();
+      app.StartInfo.FileName = CompleteFilePath;
+      app.StartInfo.WorkingDirectory = FilePath;
+      app.StartInfo.UseShellExecute = true;
+      try
+      {
+        app.Start();
+      }
+      catch (Exception)
+      {
+        this.ShowPathStatus(FilePath, FileName);
+      }
+    }
+
+    /// <summary>
+    /// Fills the details popup for a file that could not be opened, then dims the window behind it.
+    /// The body text depends on whether the folder still exists.
+    /// </summary>
+    private void ShowPathStatus(string FilePath, string FileName)
+    {
+      // Text is emptied first because Inlines are appended below, and earlier runs would otherwise
+      // stay.
+      DetailsTitleText.Text = string.Empty;
+      DetailsBodyText.Text = string.Empty;
+      DetailsLabel.Visibility = Visibility.Collapsed;
+      DetailsCloseButton.Visibility = Visibility.Collapsed;
+      DetailsTitleText.Inlines.Add((Inline) new Run(StringTable.Get(1410806577)));
+      DetailsTitleText.Inlines.Add((Inline) new Bold((Inline) new Run(FileName)));
+      // When the folder is missing, the close label and button stay collapsed and no directory is
+      // stored.
+      if (!System.IO.Directory.Exists(FilePath))
+      {
+        DetailsBodyText.TextWrapping = TextWrapping.Wrap;
+        DetailsBodyText.Text = StringTable.Get(1410806746) + FilePath + StringTable.Get(1410806727);
+      }
+      else
+      {
+        DetailsLabel.Visibility = Visibility.Visible;
+        DetailsCloseButton.Visibility = Visibility.Visible;
+        DetailsBodyText.TextWrapping = TextWrapping.Wrap;
+        DetailsBodyText.Text = StringTable.Get(1410806746) + FilePath + StringTable.Get(1410806767);
+        // The directory is kept in session state only when it exists.
+        SessionState.StoreDirectory(FilePath);
+      }
+      ToolTipPopup.IsOpen = true;
+      DimmerBorder.Opacity = 0.5;
+    }
+
+    /// <summary>
+    /// The window stays dimmed while the folder dialog is open. OK and Cancel restore full opacity;
+    /// any other dialog result leaves it dimmed.
+    /// </summary>
+    private void BrowseFolder(object sender, RoutedEventArgs e)
+    {
+      DimmerBorder.Opacity = 0.5;
+      FolderBrowserDialog folderDialog = new FolderBrowserDialog();
+      System.Windows.Forms.DialogResult result = folderDialog.ShowDialog();
+      if (result == System.Windows.Forms.DialogResult.OK)
+      {
+        // The error text line is reused to show the chosen path in black, and Next becomes usable.
+        ErrorText.Foreground = (System.Windows.Media.Brush) Brushes.Black;
+        ErrorText.Text = folderDialog.SelectedPath;
+        NextButton.IsEnabled = true;
+        NextButton.Foreground = (System.Windows.Media.Brush) Brushes.Black;
+        DimmerBorder.Opacity = 1.0;
+      }
+      if (result == System.Windows.Forms.DialogResult.Cancel)
+        DimmerBorder.Opacity = 1.0;
+      // The line is shown whatever the dialog returned, so after Cancel it shows whatever text it
+      // held before.
+      ErrorText.Visibility = Visibility.Visible;
+    }
+
+    /// <summary>
+    /// Full reset: input state, icons and buttons disabled or hidden, the three named tabs greyed,
+    /// and the options scrolled back to the top.
+    /// </summary>
+    private void ResetView(object sender, RoutedEventArgs e)
+    {
+      ResetInputState();
+      IconImageOne.IsEnabled = false;
+      IconImageTwo.IsEnabled = false;
+      IconImageThree.IsEnabled = false;
+      IconImageFour.IsEnabled = false;
+      IconImageFive.IsEnabled = false;
+      IconImageSix.IsEnabled = false;
+      EighthButtonOne.Visibility = Visibility.Hidden;
+      EighthButtonTwo.Visibility = Visibility.Hidden;
+      DisableTabs();
+      SecondTabBorder.Visibility = Visibility.Hidden;
+      ExpanderScrollViewer.ScrollToTop();
+      ExpanderBorderOne.Visibility = Visibility.Visible;
+      ExpanderTextOne.Foreground = (System.Windows.Media.Brush) Brushes.Black;
+      ExpanderTextOne.Text = StringTable.Get(1410806642);
+    }
+
+    /// <summary>
+    /// Enables the three tabs matched by name and turns their text black. The counter follows the
+    /// foreach position so Items[num] is the same tab as tabItem. Both this and DisableTabs finish
+    /// by selecting the tab at index 1.
+    /// </summary>
+    private void EnableTabs()
+    {
+      int num = 0;
+      foreach (TabItem tabItem in (IEnumerable) MainTabControl.Items)
+      {
+        if (tabItem.Name == StringTable.Get(1410806198) || tabItem.Name == StringTable.Get(1410808899) || tabItem.Name == StringTable.Get(1410808951))
+        {
+          ((TabItem) MainTabControl.Items[num]).IsEnabled = true;
+          ((TabItem) MainTabControl.Items[num]).Foreground = (System.Windows.Media.Brush) Brushes.Black;
+        }
+        ++num;
+      }
+      MainTabControl.SelectedIndex = 1;
+    }
+
+    /// <summary>
+    /// Mirror of EnableTabs: the same three tabs are disabled and greyed.
+    /// </summary>
+    private void DisableTabs()
+    {
+      int num = 0;
+      foreach (TabItem tabItem in (IEnumerable) MainTabControl.Items)
+      {
+        if (tabItem.Name == StringTable.Get(1410806198) || tabItem.Name == StringTable.Get(1410808899) || tabItem.Name == StringTable.Get(1410808951))
+        {
+          ((TabItem) MainTabControl.Items[num]).IsEnabled = false;
+          ((TabItem) MainTabControl.Items[num]).Foreground = (System.Windows.Media.Brush) Brushes.Gray;
+        }
+        ++num;
+      }
+      MainTabControl.SelectedIndex = 1;
+    }
+
+    /// <summary>
+    /// Shows the chosen radio's caption in bold as the expander header, then collapses the expander
+    /// and scrolls so the next section is in view.
+    /// </summary>
+    private void OnOptionSelected(object sender, RoutedEventArgs e)
+    {
+      string content = ((System.Windows.Controls.RadioButton) sender).Content.ToString();
+      ExpanderTextOne.Foreground = (System.Windows.Media.Brush) Brushes.Black;
+      ExpanderTextOne.Text = content;
+      ExpanderTextOne.FontWeight = FontWeights.Bold;
+      ExpanderOne.IsExpanded = false;
+      ExpanderScrollViewer.ScrollToBottom();
+    }
+
+    private void ShowDefaultHint(object sender, RoutedEventArgs e)
+    {
+      ExpanderTextTwo.Text = StringTable.Get(1410803859);
+      ExpanderTextTwo.FontWeight = FontWeights.Bold;
+      ExpanderTwo.IsExpanded = false;
+    }
+
+    private void ShowAlternateHint(object sender, RoutedEventArgs e)
+    {
+      ExpanderTextTwo.Text = StringTable.Get(1410808933);
+      ExpanderTextTwo.FontWeight = FontWeights.Bold;
+      ExpanderTwo.IsExpanded = false;
+    }
+
+    /// <summary>
+    /// Renames the selected entry. New names longer than 25 characters are not saved, and the OK
+    /// button is only hidden. A name of exactly 25 characters is accepted.
+    /// </summary>
+    private void SaveEdit(object sender, RoutedEventArgs e)
+    {
+      string selectedId = SessionState.GetSelectedId();
+      string newName = RenameNewNameTextBox.Text;
+      string oldName = RenameOldNameTextBox.Text;
+      string searchTerm = SessionState.GetSearchTerm();
+      if (RenameNewNameTextBox.Text.Length <= 25)
+      {
+        RenameOkButton.Visibility = Visibility.Collapsed;
+        RenameLabel.Visibility = Visibility.Visible;
+        DataRow[] dataRowArray = ImportTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
+        // The new name and the old-name field are both written into the row before it is saved.
+        dataRowArray[0][StringTable.Get(1410803909)] = (object) newName;
+        dataRowArray[0][StringTable.Get(1410805184)] = (object) oldName;
+        ImportTable.AcceptChanges();
+        ImportTable.WriteXml(StringTable.Get(1410805153));
+        RenameOkButton.Foreground = (System.Windows.Media.Brush) Brushes.Gray;
+        // The search is rerun with the term stored in session, so the list shows the new name.
+        RunSearch(searchTerm);
+        return;
+      }
+      RenameOkButton.Visibility = Visibility.Hidden;
+    }
+
+    /// <summary>
+    /// The three drop handlers are identical except for which tab button supplies the target. Each
+    /// moves the selected entry under that target, stores the target both as text and as converted
+    /// binary, and sets one column to 0.
+    /// </summary>
+    private void AddItemOnDrop(object sender, DragEventArgs e)
+    {
+      string selectedId = SessionState.GetSelectedId();
+      string selectedName = SessionState.GetSelectedName();
+      // Drop targets are hidden before the table is changed, so they are gone even if the update
+      // below throws.
+      HideDropTargets();
+      string SeletedSite = MainTabButtonOne.Content.ToString();
+      string binaryContent = ConfigHost.StringToBinary(SeletedSite);
+      DataRow[] dataRowArray = ImportTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
+      dataRowArray[0][StringTable.Get(1410803909)] = (object) selectedName;
+      dataRowArray[0][StringTable.Get(1410803958)] = (object) binaryContent;
+      dataRowArray[0][StringTable.Get(1410803942)] = (object) SeletedSite;
+      dataRowArray[0][StringTable.Get(1410803859)] = (object) 0;
+      ImportTable.AcceptChanges();
+      ImportTable.WriteXml(StringTable.Get(1410805153));
+      // Category colours are reset first, then the target group is coloured and searched.
+      ResetCategoryColors();
+      SetGroupBackgrounds(SeletedSite);
+      RunSearch(SeletedSite);
+    }
+
+    private void AddSecondItemOnDrop(object sender, DragEventArgs e)
+    {
+      string selectedId = SessionState.GetSelectedId();
+      string selectedName = SessionState.GetSelectedName();
+      HideDropTargets();
+      string SeletedSite = MainTabButtonTwo.Content.ToString();
+      string binaryContent = ConfigHost.StringToBinary(SeletedSite);
+      DataRow[] dataRowArray = ImportTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
+      dataRowArray[0][StringTable.Get(1410803909)] = (object) selectedName;
+      dataRowArray[0][StringTable.Get(1410803958)] = (object) binaryContent;
+      dataRowArray[0][StringTable.Get(1410803942)] = (object) SeletedSite;
+      dataRowArray[0][StringTable.Get(1410803859)] = (object) 0;
+      ImportTable.AcceptChanges();
+      ImportTable.WriteXml(StringTable.Get(1410805153));
+      ResetCategoryColors();
+      SetGroupBackgrounds(SeletedSite);
+      RunSearch(SeletedSite);
+    }
+
+    private void AddThirdItemOnDrop(object sender, DragEventArgs e)
+    {
+      string selectedId = SessionState.GetSelectedId();
+      string selectedName = SessionState.GetSelectedName();
+      HideDropTargets();
+      string SeletedSite = MainTabButtonThree.Content.ToString();
+      string binaryContent = ConfigHost.StringToBinary(SeletedSite);
+      DataRow[] dataRowArray = ImportTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
+      dataRowArray[0][StringTable.Get(1410803909)] = (object) selectedName;
+      dataRowArray[0][StringTable.Get(1410803958)] = (object) binaryContent;
+      dataRowArray[0][StringTable.Get(1410803942)] = (object) SeletedSite;
+      dataRowArray[0][StringTable.Get(1410803859)] = (object) 0;
+      ImportTable.AcceptChanges();
+      ImportTable.WriteXml(StringTable.Get(1410805153));
+      ResetCategoryColors();
+      SetGroupBackgrounds(SeletedSite);
+      RunSearch(SeletedSite);
+    }
+
+    private void HideDropTargets()
+    {
+      ActionPanelOne.Visibility = Visibility.Hidden;
+      ActionPanelTwo.Visibility = Visibility.Hidden;
+      ActionPanelThree.Visibility = Visibility.Hidden;
+      ActionPanelFour.Visibility = Visibility.Hidden;
+      ActionPanelFive.Visibility = Visibility.Hidden;
+      ActionPanelSix.Visibility = Visibility.Hidden;
+      ActionButtonOne.Visibility = Visibility.Hidden;
+      ActionButtonTwo.Visibility = Visibility.Hidden;
+      ActionButtonThree.Visibility = Visibility.Hidden;
+      ActionButtonSix.Visibility = Visibility.Hidden;
+      ActionButtonFour.Visibility = Visibility.Hidden;
+      ActionButtonFive.Visibility = Visibility.Hidden;
+      ActionButtonNine.Visibility = Visibility.Hidden;
+      ActionButtonSeven.Visibility = Visibility.Hidden;
+      ActionButtonEight.Visibility = Visibility.Hidden;
+      ActionButtonTwelve.Visibility = Visibility.Hidden;
+      ActionButtonTen.Visibility = Visibility.Hidden;
+      ActionButtonEleven.Visibility = Visibility.Hidden;
+      ActionButtonFifteen.Visibility = Visibility.Hidden;
+      ActionButtonThirteen.Visibility = Visibility.Hidden;
+      ActionButtonFourteen.Visibility = Visibility.Hidden;
+      ActionButtonSixteen.Visibility = Visibility.Hidden;
+      ActionButtonSeventeen.Visibility = Visibility.Hidden;
+      ActionButtonEighteen.Visibility = Visibility.Hidden;
+    }
+
+    private void OnDeleteClicked(object sender, RoutedEventArgs e)
+    {
+      DeleteSelectedRow2();
+    }
+
+    /// <summary>
+    /// Deletes the session's selected entry by matching its rewritten id against the name column.
+    /// The first matching row is used.
+    /// </summary>
+    private void DeleteSelectedRow2()
+    {
+      string SearchID = SessionState.GetSelectedId();
+      if (SearchID.Contains(StringTable.Get(1410807553)))
+        SearchID = SearchID.Replace(StringTable.Get(1410807553), StringTable.Get(1410805605));
+      string searchTerm = SessionState.GetSearchTerm();
+      int index = 0;
+      for (int row = 0; row < ImportTable.Rows.Count; ++row)
+      {
+        if (ImportTable.Rows[row][StringTable.Get(1410805203)].ToString() == SearchID)
+        {
+          index = row;
+          break;
+        }
+      }
+      // Delete followed by AcceptChanges removes the row outright before the table is written to
+      // XML.
+      ImportTable.Rows[index].Delete();
+      ImportTable.AcceptChanges();
+      ImportTable.WriteXml(StringTable.Get(1410805153));
+      RenameNewNameTextBox.Text = string.Empty;
+      DeletePopup.IsOpen = false;
+      IconImageOne.IsEnabled = true;
+      IconImageTwo.IsEnabled = true;
+      IconImageThree.IsEnabled = true;
+      IconImageFour.IsEnabled = true;
+      IconImageFive.IsEnabled = true;
+      IconImageSix.IsEnabled = true;
+      EighthButtonOne.Visibility = Visibility.Visible;
+      EighthButtonTwo.Visibility = Visibility.Visible;
+      DimmerBorder.Opacity = 1.0;
+      // Undoes the disabled, hidden and faded state set up by HandleDropWithConfirm while the
+      // confirm popup was open.
+      FadeIn();
+      RunSearch(searchTerm);
+      ApplyFilter(searchTerm);
+      ResetCategoryColors();
+      SetGroupBackgrounds(searchTerm);
+    }
+
+    /// <summary>
+    /// When the confirm checkbox is checked, the delete popup opens and the window is disabled and
+    /// dimmed. Otherwise the entry is deleted at once.
+    /// </summary>
+    private void HandleDropWithConfirm(object sender, DragEventArgs e)
+    {
+      string selectedName = SessionState.GetSelectedName();
+      // Emptied before the bold name is appended, so names from earlier drops do not pile up.
+      DeleteMessageText.Text = string.Empty;
+      DeleteMessageText.TextWrapping = TextWrapping.NoWrap;
+      DeleteMessageText.Inlines.Add((Inline) new Bold((Inline) new Run(selectedName)));
+      bool? isChecked = FourthTabCheckBoxFour.IsChecked;
+      if (isChecked.GetValueOrDefault() && isChecked.HasValue)
+      {
+        DeletePopup.IsOpen = true;
+        IconImageOne.IsEnabled = false;
+        IconImageTwo.IsEnabled = false;
+        IconImageThree.IsEnabled = false;
+        IconImageFour.IsEnabled = false;
+        IconImageFive.IsEnabled = false;
+        IconImageSix.IsEnabled = false;
+        EighthButtonOne.Visibility = Visibility.Hidden;
+        EighthButtonTwo.Visibility = Visibility.Hidden;
+        FadeOut();
+        DimmerBorder.Opacity = 0.5;
+        return;
+      }
+      DeleteSelectedRow2();
+    }
+
+    private void FocusInput(object sender, MouseEventArgs e) => NameFilterBox.Focus();
+
+    private void OnSearchTextChanged(object sender, TextChangedEventArgs e)
+    {
+      FilterState.SetFilterText(SearchBox.Text);
+      ApplyFilter(SessionState.GetSearchTerm());
+    }
+
+    private void ShowHelp(object sender, RoutedEventArgs e)
+    {
+      Help help = new Help();
+      help.Owner = (Window) this;
+      help.Height = 350.0;
+      help.Width = 350.0;
+      help.ShowInTaskbar = false;
+      help.WindowStartupLocation = WindowStartupLocation.CenterOwner;
+      help.Show();
+    }
+
+    /// <summary>
+    /// Reruns the search for the clicked result. With either advanced mode on, the term comes from
+    /// column 5, otherwise from column 2. With several items selected, the last one read wins. A
+    /// failed read leaves the previous value, and the value starts out empty.
+    /// </summary>
+    private void OnListSelectionChanged(object sender, MouseButtonEventArgs e)
+    {
+      string theSearchString = string.Empty;
+      System.Windows.Controls.ListBox listBox = (System.Windows.Controls.ListBox) sender;
+      HitTestListItemAlt(listBox, e.GetPosition((IInputElement) listBox));
+      foreach (DataRowView selectedItem in ScanResultsList.SelectedItems)
+      {
+        if (SessionState.DecideOnAdvMain() || SessionState.DecideOnAdvSub())
+        {
+          try
+          {
+            theSearchString = selectedItem[5].ToString();
+            continue;
+          }
+          catch (Exception)
+          {
+            continue;
+          }
+        }
+        else
+        {
+          try
+          {
+            theSearchString = selectedItem[2].ToString();
+          }
+          catch (Exception)
+          {
+          }
+        }
+      }
+      this.ShowResultsMode();
+      this.HideDropTargets();
+      this.RunSearch(theSearchString);
+      this.ApplyFilter(theSearchString);
+      this.ShowCategoryFor(theSearchString);
+    }
+
+    /// <summary>
+    /// Saves the options tab into the options row and shows the summary popup. Each checked box or
+    /// radio is stored as 0 and an unchecked one as 1.
+    /// </summary>
+    private void SaveOptionsAndReport(object sender, RoutedEventArgs e)
+    {
+      string rowId = string.Empty;
+      string searchLocation = string.Empty;
+      int num1 = 0;
+      int num2 = 0;
+      int num3 = 0;
+      int num4 = 0;
+      int num5 = 0;
+      int num6 = 0;
+      int num7 = 0;
+      int num8 = 0;
+      int num9 = 0;
+      int num10 = 0;
+      int num11 = 0;
+      rowId = StringTable.Get(1410805572);
+      // Assumes the selected sort item holds a StackPanel whose second child is the TextBlock with
+      // the location text.
+      System.Windows.Controls.ComboBoxItem selectedItem = SortComboBox.SelectedItem as System.Windows.Controls.ComboBoxItem;
+      StackPanel itemPanel = selectedItem.Content as StackPanel;
+      TextBlock itemText = (object) itemPanel.Children[1] as TextBlock;
+      searchLocation = itemText.Text;
+      string text = FilterComboBox.Text;
+      bool? isChecked1 = FourthTabCheckBoxOne.IsChecked;
+      if (!isChecked1.GetValueOrDefault() ? false : isChecked1.HasValue)
+        num1 = 0;
+      else
+        num1 = 1;
+      bool? isChecked2 = FourthTabCheckBoxTwo.IsChecked;
+      if (!isChecked2.GetValueOrDefault() ? false : isChecked2.HasValue)
+        num2 = 0;
+      else
+        num2 = 1;
+      bool? isChecked3 = CompactViewRadio.IsChecked;
+      if (!isChecked3.GetValueOrDefault() ? false : isChecked3.HasValue)
+        num3 = 0;
+      else
+        num3 = 1;
+      bool? isChecked4 = FourthTabRadioTwo.IsChecked;
+      if (!isChecked4.GetValueOrDefault() ? false : isChecked4.HasValue)
+        num4 = 0;
+      else
+        num4 = 1;
+      bool? isChecked5 = FourthTabRadioThree.IsChecked;
+      if (!isChecked5.GetValueOrDefault() ? false : isChecked5.HasValue)
+        num5 = 0;
+      else
+        num5 = 1;
+      bool? isChecked6 = FourthTabCheckBoxThree.IsChecked;
+      if (!isChecked6.GetValueOrDefault() ? false : isChecked6.HasValue)
+        num6 = 0;
+      else
+        num6 = 1;
+      bool? isChecked7 = FourthTabCheckBoxFour.IsChecked;
+      if (!isChecked7.GetValueOrDefault() ? false : isChecked7.HasValue)
+        num7 = 0;
+      else
+        num7 = 1;
+      bool? isChecked8 = RecurseCheckBox.IsChecked;
+      if (!isChecked8.GetValueOrDefault() ? false : isChecked8.HasValue)
+        num8 = 0;
+      else
+        num8 = 1;
+      // Of the last three radios, the checked one sets its own value to 0 and the other two to 1.
+      // For example, radio five gives 1, 0, 1. If none is checked, all three stay 0.
+      bool? isChecked9 = FourthTabRadioFour.IsChecked;
+      if (!isChecked9.GetValueOrDefault() ? false : isChecked9.HasValue)
+      {
+        num9 = 0;
+        num10 = 1;
+        num11 = 1;
+      }
+      bool? isChecked10 = FourthTabRadioFive.IsChecked;
+      if (!isChecked10.GetValueOrDefault() ? false : isChecked10.HasValue)
+      {
+        num9 = 1;
+        num10 = 0;
+        num11 = 1;
+      }
+      bool? isChecked11 = FourthTabRadioSix.IsChecked;
+      if (!isChecked11.GetValueOrDefault() ? false : isChecked11.HasValue)
+      {
+        num9 = 1;
+        num11 = 0;
+        num10 = 1;
+      }
+      // Only the first row matching the fixed row id is written.
+      DataRow[] dataRowArray = FileTable.Select(StringTable.Get(1410805622) + rowId + StringTable.Get(1410805605));
+      dataRowArray[0][StringTable.Get(1410805533)] = (object) rowId;
+      dataRowArray[0][StringTable.Get(1410805520)] = (object) searchLocation;
+      dataRowArray[0][StringTable.Get(1410805504)] = (object) text;
+      dataRowArray[0][StringTable.Get(1410805553)] = (object) num1;
+      dataRowArray[0][StringTable.Get(1410805538)] = (object) num2;
+      dataRowArray[0][StringTable.Get(1410808856)] = (object) num3;
+      dataRowArray[0][StringTable.Get(1410808840)] = (object) num4;
+      dataRowArray[0][StringTable.Get(1410808884)] = (object) num5;
+      dataRowArray[0][StringTable.Get(1410805662)] = (object) num8;
+      dataRowArray[0][StringTable.Get(1410803845)] = (object) num9;
+      dataRowArray[0][StringTable.Get(1410805695)] = (object) num10;
+      dataRowArray[0][StringTable.Get(1410803895)] = (object) num11;
+      dataRowArray[0][StringTable.Get(1410803807)] = (object) num6;
+      dataRowArray[0][StringTable.Get(1410803793)] = (object) num7;
+      FileTable.AcceptChanges();
+      FileTable.WriteXml(StringTable.Get(1410805464));
+      // The arguments are positional: num6 and num7 go to toFolder and checkExe, so changing their
+      // order changes which popup line shows which option.
+      this.ShowOptionsReport(searchLocation, FilterComboBox.Text, num1, num2, num3, num4, num5, num6, num7, num8, num9, num10, num11);
+      FadeStoryboard.Begin((FrameworkElement) this);
+    }
+
+    /// <summary>
+    /// Builds the options summary from the values just saved. Each value goes through
+    /// GetStatusText. A line is green and bold when its text equals one particular status string,
+    /// and red otherwise.
+    /// </summary>
+    private void ShowOptionsReport(
+      string DirPath,
+      string FileNameText,
+      int nameSubText,
+      int rdBtn_searchDataFileSize,
+      int checkFileCreationDate,
+      int checkFileModifiedDate,
+      int checkMultiple,
+      int toFolder,
+      int checkExe,
+      int checkDoc,
+      int checkPDFToDoc,
+      int checkPDF,
+      int toHTMPath)
+    {
+      string currentOpt1 = this.GetStatusText(nameSubText);
+      string currentOpt2 = this.GetStatusText(rdBtn_searchDataFileSize);
+      string currentOpt3 = this.GetStatusText(checkFileCreationDate);
+      string currentOpt4 = this.GetStatusText(checkFileModifiedDate);
+      string currentOpt5 = this.GetStatusText(checkMultiple);
+      string currentOpt6 = this.GetStatusText(toFolder);
+      string currentOpt7 = this.GetStatusText(checkExe);
+      string currentOpt8 = this.GetStatusText(checkDoc);
+      string currentOpt9 = this.GetStatusText(checkPDFToDoc);
+      string currentOpt10 = this.GetStatusText(checkPDF);
+      string currentOpt11 = this.GetStatusText(toHTMPath);
+      // All fourteen lines are emptied first because Inlines are appended, and reopening the popup
+      // would otherwise repeat lines.
+      FourthTabPopupTextOne.Text = string.Empty;
+      FourthTabPopupTextTwo.Text = string.Empty;
+      FourthTabPopupTextThree.Text = string.Empty;
+      FourthTabPopupTextFour.Text = string.Empty;
+      FourthTabPopupTextFive.Text = string.Empty;
+      FourthTabPopupTextSix.Text = string.Empty;
+      FourthTabPopupTextSeven.Text = string.Empty;
+      FourthTabPopupTextEight.Text = string.Empty;
+      FourthTabPopupTextNine.Text = string.Empty;
+      FourthTabPopupTextTen.Text = string.Empty;
+      FourthTabPopupTextEleven.Text = string.Empty;
+      FourthTabPopupTextTwelve.Text = string.Empty;
+      FourthTabPopupTextThirteen.Text = string.Empty;
+      FourthTabPopupTextFourteen.Text = string.Empty;
+      FourthTabPopupTextOne.TextWrapping = TextWrapping.NoWrap;
+      FourthTabPopupTextOne.Inlines.Add((Inline) new Bold((Inline) new Run(StringTable.Get(1410803879))));
+      FourthTabPopupTextTwo.Inlines.Add((Inline) new Run(StringTable.Get(1410807806)));
+      FourthTabPopupTextTwo.Inlines.Add((Inline) new Bold((Inline) new Run(DirPath)));
+      FourthTabPopupTextThree.Inlines.Add((Inline) new Run(StringTable.Get(1410807787)));
+      FourthTabPopupTextThree.Inlines.Add((Inline) new Bold((Inline) new Run(FileNameText)));
+      Run run1 = new Run(StringTable.Get(1410808866));
+      Run run2 = new Run(currentOpt1);
+      if (currentOpt1 == StringTable.Get(1410809027))
+      {
+        run2.Foreground = (System.Windows.Media.Brush) Brushes.Green;
+        run2.FontWeight = FontWeights.Bold;
+      }
+      else
+        run2.Foreground = (System.Windows.Media.Brush) Brushes.Red;
+      FourthTabPopupTextFour.Inlines.Add((Inline) run1);
+      FourthTabPopupTextFour.Inlines.Add((Inline) run2);
+      Run run3 = new Run(StringTable.Get(1410809082));
+      Run run4 = new Run(currentOpt2);
+      if (currentOpt2 == StringTable.Get(1410809027))
+      {
+        run4.Foreground = (System.Windows.Media.Brush) Brushes.Green;
+        run4.FontWeight = FontWeights.Bold;
+      }
+      else
+        run4.Foreground = (System.Windows.Media.Brush) Brushes.Red;
+      FourthTabPopupTextFive.Inlines.Add((Inline) run3);
+      FourthTabPopupTextFive.Inlines.Add((Inline) run4);
+      Run run5 = new Run(StringTable.Get(1410808983));
+      Run run6 = new Run(currentOpt3);
+      if (currentOpt3 == StringTable.Get(1410809027))
+      {
+        run6.Foreground = (System.Windows.Media.Brush) Brushes.Green;
+        run6.FontWeight = FontWeights.Bold;
+      }
+      else
+        run6.Foreground = (System.Windows.Media.Brush) Brushes.Red;
+      FourthTabPopupTextSix.Inlines.Add((Inline) run5);
+      FourthTabPopupTextSix.Inlines.Add((Inline) run6);
+      Run run7 = new Run(StringTable.Get(1410809016));
+      Run run8 = new Run(currentOpt4);
+      if (currentOpt4 == StringTable.Get(1410809027))
+      {
+        run8.Foreground = (System.Windows.Media.Brush) Brushes.Green;
+        run8.FontWeight = FontWeights.Bold;
+      }
+      else
+        run8.Foreground = (System.Windows.Media.Brush) Brushes.Red;
+      FourthTabPopupTextSeven.Inlines.Add((Inline) run7);
+      FourthTabPopupTextSeven.Inlines.Add((Inline) run8);
+      Run run9 = new Run(StringTable.Get(1410809179));
+      Run run10 = new Run(currentOpt5);
+      if (currentOpt5 == StringTable.Get(1410809027))
+      {
+        run10.Foreground = (System.Windows.Media.Brush) Brushes.Green;
+        run10.FontWeight = FontWeights.Bold;
+      }
+      else
+        run10.Foreground = (System.Windows.Media.Brush) Brushes.Red;
+      FourthTabPopupTextEight.Inlines.Add((Inline) run9);
+      FourthTabPopupTextEight.Inlines.Add((Inline) run10);
+      Run run11 = new Run(StringTable.Get(1410809213));
+      // This line shows the eighth value, and lines ten and eleven show the sixth and seventh, so
+      // the popup order differs from the parameter order.
+      Run run12 = new Run(currentOpt8);
+      if (currentOpt8 == StringTable.Get(1410809027))
+      {
+        run12.Foreground = (System.Windows.Media.Brush) Brushes.Green;
+        run12.FontWeight = FontWeights.Bold;
+      }
+      else
+        run12.Foreground = (System.Windows.Media.Brush) Brushes.Red;
+      FourthTabPopupTextNine.Inlines.Add((Inline) run11);
+      FourthTabPopupTextNine.Inlines.Add((Inline) run12);
+      Run run13 = new Run(StringTable.Get(1410809119));
+      Run run14 = new Run(currentOpt6);
+      if (currentOpt6 == StringTable.Get(1410809027))
+      {
+        run14.Foreground = (System.Windows.Media.Brush) Brushes.Green;
+        run14.FontWeight = FontWeights.Bold;
+      }
+      else
+        run14.Foreground = (System.Windows.Media.Brush) Brushes.Red;
+      FourthTabPopupTextTen.Inlines.Add((Inline) run13);
+      FourthTabPopupTextTen.Inlines.Add((Inline) run14);
+      Run run15 = new Run(StringTable.Get(1410809097));
+      Run run16 = new Run(currentOpt7);
+      if (currentOpt7 == StringTable.Get(1410809027))
+      {
+        run16.Foreground = (System.Windows.Media.Brush) Brushes.Green;
+        run16.FontWeight = FontWeights.Bold;
+      }
+      else
+        run16.Foreground = (System.Windows.Media.Brush) Brushes.Red;
+      FourthTabPopupTextEleven.Inlines.Add((Inline) run15);
+      FourthTabPopupTextEleven.Inlines.Add((Inline) run16);
+      Run run17 = new Run(StringTable.Get(1410809138));
+      Run run18 = new Run(currentOpt9);
+      if (currentOpt9 == StringTable.Get(1410809027))
+      {
+        run18.Foreground = (System.Windows.Media.Brush) Brushes.Green;
+        run18.FontWeight = FontWeights.Bold;
+      }
+      else
+        run18.Foreground = (System.Windows.Media.Brush) Brushes.Red;
+      FourthTabPopupTextTwelve.Inlines.Add((Inline) run17);
+      FourthTabPopupTextTwelve.Inlines.Add((Inline) run18);
+      Run run19 = new Run(StringTable.Get(1410809311));
+      Run run20 = new Run(currentOpt10);
+      if (currentOpt10 == StringTable.Get(1410809027))
+      {
+        run20.Foreground = (System.Windows.Media.Brush) Brushes.Green;
+        run20.FontWeight = FontWeights.Bold;
+      }
+      else
+        run20.Foreground = (System.Windows.Media.Brush) Brushes.Red;
+      FourthTabPopupTextThirteen.Inlines.Add((Inline) run19);
+      FourthTabPopupTextThirteen.Inlines.Add((Inline) run20);
+      Run run21 = new Run(StringTable.Get(1410809290));
+      Run run22 = new Run(currentOpt11);
+      if (currentOpt11 == StringTable.Get(1410809027))
+      {
+        run22.Foreground = (System.Windows.Media.Brush) Brushes.Green;
+        run22.FontWeight = FontWeights.Bold;
+      }
+      else
+        run22.Foreground = (System.Windows.Media.Brush) Brushes.Red;
+      FourthTabPopupTextFourteen.Inlines.Add((Inline) run21);
+      FourthTabPopupTextFourteen.Inlines.Add((Inline) run22);
+      // The popup opens with the window faded and the two bottom buttons hidden.
+      FourthTabPopup.IsOpen = true;
+      this.FadeOut();
+      EighthButtonOne.Visibility = Visibility.Hidden;
+      EighthButtonTwo.Visibility = Visibility.Hidden;
+    }
+  }
+}

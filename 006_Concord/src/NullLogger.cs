@@ -1,0 +1,30 @@
+using System.ComponentModel;
+using System.Runtime.InteropServices;
+
+/// <summary>
+/// Logger that drops every message, for callers that need an ILogWriter but no output.
+/// </summary>
+[ComVisible(false)]
+[EditorBrowsable(EditorBrowsableState.Never)]
+internal sealed class NullLogger : ILogWriter
+{
+	public NullLogger()
+	{
+	}
+
+	public void Write(string message)
+	{
+	}
+
+	public void Write(string format, params object[] args)
+	{
+	}
+
+	public void WriteError(string format, params object[] args)
+	{
+	}
+
+	public void WriteTrace(string format, params object[] args)
+	{
+	}
+}
