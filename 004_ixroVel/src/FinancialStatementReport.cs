@@ -112,7 +112,7 @@ namespace ixroVel
 			string strData, int periodNumber, ref IFinancialStatementReportRow finsrrPriorAdded)
 		{
 			IFinancialStatementReportRow finrow = null;
-			if (accRow != AccountType.NotSet) // Get data from priorly added account row as group or summary row is to have same AccountType.
+			if (accRow != AccountType.NoneOrOther) // Get data from priorly added account row as group or summary row is to have same AccountType.
 			{
 				#region Find: bail out if not first row or matches found by account type, and else, check if can populated row is found before or after accountRow type, else add to end of report / document
 				IFinancialStatementReportRow finrowTemp = null;
@@ -254,7 +254,7 @@ namespace ixroVel
 				// With no prior row, a grouped row goes ahead of the first row, but only when that
 				// row has a known type.
 				IFinancialStatementReportRow finrowFirstIfNotBlank = Rows[0];
-				if (finrowFirstIfNotBlank != null && finrowFirstIfNotBlank.AccountType != AccountType.NotSet)
+				if (finrowFirstIfNotBlank != null && finrowFirstIfNotBlank.AccountType != AccountType.NoneOrOther)
 				{
 					finrow = this.AddRow(strAccountId, strTitleOrHeading, this.Term, fRowIsGroupedAccountsRow, finrowFirstIfNotBlank, null);
 					accRow = finrowFirstIfNotBlank.AccountType; // Set
@@ -316,10 +316,10 @@ namespace ixroVel
 				IFinancialStatementReportRow finrowPrior = null;
 				foreach (IFinancialStatementReportRow finrow in Rows)
 				{
-					if (finrow.IsGroupedAccountsRow && finrow.AccountType == AccountType.NotSet)
+					if (finrow.IsGroupedAccountsRow && finrow.AccountType == AccountType.NoneOrOther)
 					{
 						bool fFoundAndSetGroupedRowProps = false;
-						if (finrowPrior != null && finrowPrior.AccountType != AccountType.NotSet)
+						if (finrowPrior != null && finrowPrior.AccountType != AccountType.NoneOrOther)
 						{
 							AccountType accType = finrowPrior.AccountType;
 							int iIndexOfFinrow = Rows.IndexOf(finrow);
@@ -368,7 +368,7 @@ namespace ixroVel
 									{
 										if (!finrowMatch.IsGroupedAccountsRow)
 										{
-											if (finrowMatch.AccountType != AccountType.NotSet)
+											if (finrowMatch.AccountType != AccountType.NoneOrOther)
 											{
 												finrow.AccountType = finrowMatch.AccountType;
 												finrow.AccountClassType = finrowMatch.AccountClassType;
@@ -421,7 +421,7 @@ namespace ixroVel
 			return sdolResult;
 		}
 
-		private readonly FinancialStatement _finstatement = FinancialStatement.NotSet;
+		private readonly FinancialStatement _finstatement = FinancialStatement.NoneOrOther;
 		private readonly Periodicity _per;
 		private readonly DateTime _dtStart = DateTime.MinValue;
 		private readonly DateTime _dtEnd = DateTime.MinValue;
@@ -491,8 +491,8 @@ namespace ixroVel
 		private readonly string _strHeading = string.Empty;
 		private readonly Double[] _rgsdData;
 		private readonly bool _fIsGroupedAccountsRow;
-		private AccountType _acc = AccountType.NotSet;
-		private AccountClass _accountcl = AccountClass.NotSet;
-		private AccountSubClass _accountsubcl = AccountSubClass.NotSet;
+		private AccountType _acc = AccountType.NoneOrOther;
+		private AccountClass _accountcl = AccountClass.NoneOrOther;
+		private AccountSubClass _accountsubcl = AccountSubClass.NoneOrOther;
 	}
 }

@@ -137,7 +137,7 @@ namespace ixroVel
                                                     pelreFen.AccountType accountTypeFromXeroAccount = _AccountTypeBsFromXeroAccount(xaccFromId);
                                                     // A _NotApplicable result leaves the row's type as
                                                     // AddRow set it.
-                                                    if (accountTypeFromXeroAccount != pelreFen.AccountType._NotApplicable)
+                                                    if (accountTypeFromXeroAccount != pelreFen.AccountType.NoneOrOther)
                                                         finstatementrowAdded.AccountType = accountTypeFromXeroAccount;
 
                                                     // set the class type, and sub class too if class is known
@@ -166,7 +166,7 @@ namespace ixroVel
                                                                                 {
                                                                                     finstatementrowAdded.AccountClassType = pelreFen.AccountClass.Asset;
                                                                                     finstatementrowAdded.AccountSubClassType = pelreFen.AccountSubClass.CurrentAsset;
-                                                                                    finstatementrowAdded.AccountType = pelreFen.AccountType.CurrentAsset;
+                                                                                    finstatementrowAdded.AccountType = pelreFen.AccountType.BalanceSheetOtherCurrentAssets;
                                                                                 }
                                                                                 break;
 
@@ -174,7 +174,7 @@ namespace ixroVel
                                                                                 {
                                                                                     finstatementrowAdded.AccountClassType = pelreFen.AccountClass.Asset;
                                                                                     finstatementrowAdded.AccountSubClassType = pelreFen.AccountSubClass.NonCurrentAsset;
-                                                                                    finstatementrowAdded.AccountType = pelreFen.AccountType.FixedAsset;
+                                                                                    finstatementrowAdded.AccountType = pelreFen.AccountType.BalanceSheetBookAssets;
                                                                                 }
                                                                                 break;
 
@@ -182,7 +182,7 @@ namespace ixroVel
                                                                                 {
                                                                                     finstatementrowAdded.AccountClassType = pelreFen.AccountClass.Asset;
                                                                                     finstatementrowAdded.AccountSubClassType = pelreFen.AccountSubClass.CurrentAsset;
-                                                                                    finstatementrowAdded.AccountType = pelreFen.AccountType.CurrentAsset;
+                                                                                    finstatementrowAdded.AccountType = pelreFen.AccountType.BalanceSheetOtherCurrentAssets;
                                                                                 }
                                                                                 break;
                                                                         }
@@ -192,7 +192,7 @@ namespace ixroVel
                                                                         // ... dump the account type in favor of the "well known class" if not...
                                                                         finstatementrowAdded.AccountClassType = pelreFen.AccountClass.Asset;
                                                                         finstatementrowAdded.AccountSubClassType = pelreFen.AccountSubClass.CurrentAsset;
-                                                                        finstatementrowAdded.AccountType = pelreFen.AccountType.CurrentAsset;
+                                                                        finstatementrowAdded.AccountType = pelreFen.AccountType.BalanceSheetOtherCurrentAssets;
                                                                     }
                                                                 }
                                                                 break;
@@ -208,7 +208,7 @@ namespace ixroVel
                                                                                 {
                                                                                     finstatementrowAdded.AccountClassType = pelreFen.AccountClass.Liability;
                                                                                     finstatementrowAdded.AccountSubClassType = pelreFen.AccountSubClass.CurrentLiability;
-                                                                                    finstatementrowAdded.AccountType = pelreFen.AccountType.CurrentLiability;
+                                                                                    finstatementrowAdded.AccountType = pelreFen.AccountType.BalanceSheetOtherCurrentLiabilities;
                                                                                 }
                                                                                 break;
 
@@ -216,7 +216,7 @@ namespace ixroVel
                                                                                 {
                                                                                     finstatementrowAdded.AccountClassType = pelreFen.AccountClass.Liability;
                                                                                     finstatementrowAdded.AccountSubClassType = pelreFen.AccountSubClass.NonCurrentLiability;
-                                                                                    finstatementrowAdded.AccountType = pelreFen.AccountType.NonCurrentLiability;
+                                                                                    finstatementrowAdded.AccountType = pelreFen.AccountType.BalanceSheetOtherNonCurrentLiabilities;
                                                                                 }
                                                                                 break;
 
@@ -224,7 +224,7 @@ namespace ixroVel
                                                                                 {
                                                                                     finstatementrowAdded.AccountClassType = pelreFen.AccountClass.Liability;
                                                                                     finstatementrowAdded.AccountSubClassType = pelreFen.AccountSubClass.CurrentLiability;
-                                                                                    finstatementrowAdded.AccountType = pelreFen.AccountType.CurrentLiability;
+                                                                                    finstatementrowAdded.AccountType = pelreFen.AccountType.BalanceSheetOtherCurrentLiabilities;
                                                                                 }
                                                                                 break;
                                                                         }
@@ -234,7 +234,7 @@ namespace ixroVel
                                                                         // ... dump the account type in favor of the "well known class" if not...
                                                                         finstatementrowAdded.AccountClassType = pelreFen.AccountClass.Liability;
                                                                         finstatementrowAdded.AccountSubClassType = pelreFen.AccountSubClass.CurrentLiability;
-                                                                        finstatementrowAdded.AccountType = pelreFen.AccountType.CurrentLiability;
+                                                                        finstatementrowAdded.AccountType = pelreFen.AccountType.BalanceSheetOtherCurrentLiabilities;
                                                                     }
                                                                 }
                                                                 break;
@@ -243,7 +243,7 @@ namespace ixroVel
                                                                 {
                                                                     finstatementrowAdded.AccountClassType = pelreFen.AccountClass.Equity;
                                                                     finstatementrowAdded.AccountSubClassType = pelreFen.AccountSubClass.Equity;
-                                                                    finstatementrowAdded.AccountType = pelreFen.AccountType.EquityAccount;
+                                                                    finstatementrowAdded.AccountType = pelreFen.AccountType.BalanceSheetOtherEquity;
                                                                 }
                                                                 break;
 
@@ -255,7 +255,7 @@ namespace ixroVel
                                             }
                                             // for a non-account equity row, if the name contains "Total Equity", save it as a subtotal
                                             else if ((accountclKnown == pelreFen.AccountClass.Equity) && (strRowTitle.ToUpper().Contains("Total Equity".ToUpper())))
-                                                finstatementrowAdded.AccountType = pelreFen.AccountType.Subtotal;
+                                                finstatementrowAdded.AccountType = pelreFen.AccountType.BalanceSheetTotalEquity;
                                         }
                                     }
                                 }
@@ -381,7 +381,7 @@ namespace ixroVel
                                     else
                                     {
                                         // setup a row since it doesn't exist yet, and set the row properties...
-                                        pelreFen.AccountType accountTypeFromXeroAccount = pelreFen.AccountType._NotApplicable;
+                                        pelreFen.AccountType accountTypeFromXeroAccount = pelreFen.AccountType.NoneOrOther;
                                         pelreFen.AccountClass accountClassFromXeroAccount = (pelreFen.AccountClass)(-1);
                                         XeroApi.Model.Account xaccFromId = currentPlugin.GetAccountFromAccountId(strAccountId, strRowTitle);
                                         if (xaccFromId != null)
@@ -408,21 +408,21 @@ namespace ixroVel
                                                                     case pelreFen.AccountSubClass.CurrentAsset:
                                                                         {
                                                                             accountClassFromXeroAccount = pelreFen.AccountClass.Asset;
-                                                                            accountTypeFromXeroAccount = pelreFen.AccountType.CurrentAsset;
+                                                                            accountTypeFromXeroAccount = pelreFen.AccountType.BalanceSheetOtherCurrentAssets;
                                                                         }
                                                                         break;
 
                                                                     case pelreFen.AccountSubClass.NonCurrentAsset:
                                                                         {
                                                                             accountClassFromXeroAccount = pelreFen.AccountClass.Asset;
-                                                                            accountTypeFromXeroAccount = pelreFen.AccountType.FixedAsset;
+                                                                            accountTypeFromXeroAccount = pelreFen.AccountType.BalanceSheetBookAssets;
                                                                         }
                                                                         break;
 
                                                                     default:
                                                                         {
                                                                             accountClassFromXeroAccount = pelreFen.AccountClass.Asset;
-                                                                            accountTypeFromXeroAccount = pelreFen.AccountType.CurrentAsset;
+                                                                            accountTypeFromXeroAccount = pelreFen.AccountType.BalanceSheetOtherCurrentAssets;
                                                                         }
                                                                         break;
                                                                 }
@@ -431,7 +431,7 @@ namespace ixroVel
                                                             {
                                                                 // ... dump the account type in favor of the "well known class" if not...
                                                                 accountClassFromXeroAccount = pelreFen.AccountClass.Asset;
-                                                                accountTypeFromXeroAccount = pelreFen.AccountType.CurrentAsset;
+                                                                accountTypeFromXeroAccount = pelreFen.AccountType.BalanceSheetOtherCurrentAssets;
                                                             }
                                                         }
                                                         break;
@@ -446,21 +446,21 @@ namespace ixroVel
                                                                     case pelreFen.AccountSubClass.CurrentLiability:
                                                                         {
                                                                             accountClassFromXeroAccount = pelreFen.AccountClass.Liability;
-                                                                            accountTypeFromXeroAccount = pelreFen.AccountType.CurrentLiability;
+                                                                            accountTypeFromXeroAccount = pelreFen.AccountType.BalanceSheetOtherCurrentLiabilities;
                                                                         }
                                                                         break;
 
                                                                     case pelreFen.AccountSubClass.NonCurrentLiability:
                                                                         {
                                                                             accountClassFromXeroAccount = pelreFen.AccountClass.Liability;
-                                                                            accountTypeFromXeroAccount = pelreFen.AccountType.NonCurrentLiability;
+                                                                            accountTypeFromXeroAccount = pelreFen.AccountType.BalanceSheetOtherNonCurrentLiabilities;
                                                                         }
                                                                         break;
 
                                                                     default:
                                                                         {
                                                                             accountClassFromXeroAccount = pelreFen.AccountClass.Liability;
-                                                                            accountTypeFromXeroAccount = pelreFen.AccountType.CurrentLiability;
+                                                                            accountTypeFromXeroAccount = pelreFen.AccountType.BalanceSheetOtherCurrentLiabilities;
                                                                         }
                                                                         break;
                                                                 }
@@ -469,7 +469,7 @@ namespace ixroVel
                                                             {
                                                                 // ... dump the account type in favor of the "well known class" if not...
                                                                 accountClassFromXeroAccount = pelreFen.AccountClass.Liability;
-                                                                accountTypeFromXeroAccount = pelreFen.AccountType.CurrentLiability;
+                                                                accountTypeFromXeroAccount = pelreFen.AccountType.BalanceSheetOtherCurrentLiabilities;
                                                             }
                                                         }
                                                         break;
@@ -477,7 +477,7 @@ namespace ixroVel
                                                     case pelreFen.AccountClass.Equity:
                                                         {
                                                             accountClassFromXeroAccount = pelreFen.AccountClass.Equity;
-                                                            accountTypeFromXeroAccount = pelreFen.AccountType.EquityAccount;
+                                                            accountTypeFromXeroAccount = pelreFen.AccountType.BalanceSheetOtherEquity;
                                                         }
                                                         break;
 
@@ -633,7 +633,7 @@ namespace ixroVel
         /// </summary>
         static pelreFen.AccountType _AccountTypeBsFromXeroAccount(XeroApi.Model.Account xaccSource)
         {
-            pelreFen.AccountType accountTypeRes = pelreFen.AccountType._NotApplicable;
+            pelreFen.AccountType accountTypeRes = pelreFen.AccountType.NoneOrOther;
 
             // first, get the account class...
             pelreFen.AccountClass accountClassActual = XeroReport.AccountClassFromXeroClass(xaccSource.Class);
@@ -648,91 +648,91 @@ namespace ixroVel
                     case "BANKCURRENCYGAIN":        // Gain/Loss on Foreign Currency (REVENUE)
                         {
                             if (accountClassActual == pelreFen.AccountClass.Equity)
-                                accountTypeRes = pelreFen.AccountType.EquityAccount;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetOtherEquity;
                         }
                         break;
 
                     case "CREDITORS":               // Accounts Payable (CURRLIAB)
                         {
                             if (accountClassActual == pelreFen.AccountClass.Liability)
-                                accountTypeRes = pelreFen.AccountType.Accounts_Payable;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetTradeCreditors;
                         }
                         break;
 
                     case "DEBTORS":                 // Accounts Receivable (CURRENT)
                         {
                             if (accountClassActual == pelreFen.AccountClass.Asset)
-                                accountTypeRes = pelreFen.AccountType.Accounts_Receivable;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetTradeDebtors;
                         }
                         break;
 
                     case "GST":                     // Tracks GST Collected OR Paid depending on GST Settings (CURRLIAB)
                         {
                             if (accountClassActual == pelreFen.AccountClass.Liability)
-                                accountTypeRes = pelreFen.AccountType.Sales_Tax;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetGSTPayable;
                         }
                         break;
 
                     case "GSTONIMPORTS":            // Tracks GST Charged On Imports (CURRLIAB)
                         {
                             if (accountClassActual == pelreFen.AccountClass.Liability)
-                                accountTypeRes = pelreFen.AccountType.Sales_Tax;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetGSTPayable;
                         }
                         break;
 
                     case "HISTORICAL":              // Historical Adjustment (REVENUE)
                         {
                             if (accountClassActual == pelreFen.AccountClass.Equity)
-                                accountTypeRes = pelreFen.AccountType.EquityAccount;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetOtherEquity;
                         }
                         break;
 
                     case "REALISEDCURRENCYGAIN":    // Realised Currency Gains (REVENUE)
                         {
                             if (accountClassActual == pelreFen.AccountClass.Equity)
-                                accountTypeRes = pelreFen.AccountType.EquityAccount;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetOtherEquity;
                         }
                         break;
 
                     case "RETAINEDEARNINGS":         // Retained Earnings (EQUITY)
                         {
                             if (accountClassActual == pelreFen.AccountClass.Equity)
-                                accountTypeRes = pelreFen.AccountType.Retained_Earnings;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetRetainedProfitsOpeningBalance;
                         }
                         break;
 
                     case "ROUNDING":                 // Rounding (REVENUE)
                         {
                             if (accountClassActual == pelreFen.AccountClass.Equity)
-                                accountTypeRes = pelreFen.AccountType.EquityAccount;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetOtherEquity;
                         }
                         break;
 
                     case "TRACKINGTRANSFERS":        // Used as part of a Tracking Transfer (REVENUE)
                         {
                             if (accountClassActual == pelreFen.AccountClass.Equity)
-                                accountTypeRes = pelreFen.AccountType.EquityAccount;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetOtherEquity;
                         }
                         break;
 
                     case "UNPAIDEXPCLM":             // Unpaid Expense Claims (CURRLIAB)
                         {
                             if (accountClassActual == pelreFen.AccountClass.Liability)
-                                accountTypeRes = pelreFen.AccountType.CurrentLiability;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetOtherCurrentLiabilities;
                         }
                         break;
 
                     case "UNREALISEDCURRENCYGAIN":   // Unrealised Currency Gains (REVENUE)
                         {
                             if (accountClassActual == pelreFen.AccountClass.Equity)
-                                accountTypeRes = pelreFen.AccountType.EquityAccount;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetOtherEquity;
                         }
                         break;
 
                     case "WAGEPAYABLES":             // Tracks the total of the pay run (CURRLIAB)
                         {
                             if (accountClassActual == pelreFen.AccountClass.Liability)
-                                accountTypeRes = pelreFen.AccountType.Wages_Payable;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetEmploymentPayables;
                         }
                         break;
 
@@ -743,7 +743,7 @@ namespace ixroVel
 
             // if that didn't work (it fallsthrough how we'd expect), try to map the account
             // based on its types...
-            if (accountTypeRes == pelreFen.AccountType._NotApplicable && !string.IsNullOrEmpty(xaccSource.Type))
+            if (accountTypeRes == pelreFen.AccountType.NoneOrOther && !string.IsNullOrEmpty(xaccSource.Type))
             {
                 // Profit-and-loss types are accepted here only when the account's class is a
                 // balance sheet class, mapping them to generic current asset or liability types.
@@ -752,147 +752,147 @@ namespace ixroVel
                     case "BANK":                    // BANK - BALANCESHEET
                         {
                             if (accountClassActual == pelreFen.AccountClass.Asset)
-                                accountTypeRes = pelreFen.AccountType.Bank;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetCashClosingBalance;
                         }
                         break;
 
                     case "CURRENT":                 // CURRENT - BALANCESHEET
                         {
                             if (accountClassActual == pelreFen.AccountClass.Asset)
-                                accountTypeRes = pelreFen.AccountType.CurrentAsset;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetOtherCurrentAssets;
                         }
                         break;
 
                     case "CURRLIAB":                // CURRLIAB - BALANCESHEET
                         {
                             if (accountClassActual == pelreFen.AccountClass.Liability)
-                                accountTypeRes = pelreFen.AccountType.CurrentLiability;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetOtherCurrentLiabilities;
                         }
                         break;
 
                     case "DEPRECIATN":              // DEPRECIATN - BALANCESHEET
                         {
                             if (accountClassActual == pelreFen.AccountClass.Asset)
-                                accountTypeRes = pelreFen.AccountType.Fixed_Asset;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetBookAssets;
                         }
                         break;
 
                     case "DIRECTCOSTS":             // DIRECTCOSTS - PROFITANDLOSS
                         {
                             if (accountClassActual == pelreFen.AccountClass.Liability)
-                                accountTypeRes = pelreFen.AccountType.CurrentLiability;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetOtherCurrentLiabilities;
                         }
                         break;
 
                     case "EQUITY":                  // EQUITY - BALANCESHEET
                         {
                             if (accountClassActual == pelreFen.AccountClass.Equity)
-                                accountTypeRes = pelreFen.AccountType.Equity;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetOrdinaryEquity;
                         }
                         break;
 
                     case "EXPENSE":                 // EXPENSE - PROFITANDLOSS
                         {
                             if (accountClassActual == pelreFen.AccountClass.Liability)
-                                accountTypeRes = pelreFen.AccountType.CurrentLiability;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetOtherCurrentLiabilities;
                         }
                         break;
 
                     case "FIXED":                   // FIXED - BALANCESHEET
                         {
                             if (accountClassActual == pelreFen.AccountClass.Asset)
-                                accountTypeRes = pelreFen.AccountType.Fixed_Asset;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetBookAssets;
                         }
                         break;
 
                     case "LIABILITY":               // LIABILITY - BALANCESHEET
                         {
                             if (accountClassActual == pelreFen.AccountClass.Liability)
-                                accountTypeRes = pelreFen.AccountType.CurrentLiability;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetOtherCurrentLiabilities;
                         }
                         break;
 
                     case "NONCURRENT":              // NONCURRENT - BALANCESHEET
                         {
                             if (accountClassActual == pelreFen.AccountClass.Asset)
-                                accountTypeRes = pelreFen.AccountType.FixedAsset;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetBookAssets;
                         }
                         break;
 
                     case "OTHERINCOME":             // OTHERINCOME - PROFITANDLOSS
                         {
                             if (accountClassActual == pelreFen.AccountClass.Asset)
-                                accountTypeRes = pelreFen.AccountType.CurrentAsset;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetOtherCurrentAssets;
                         }
                         break;
 
                     case "OVERHEADS":               // OVERHEADS - PROFITANDLOSS
                         {
                             if (accountClassActual == pelreFen.AccountClass.Liability)
-                                accountTypeRes = pelreFen.AccountType.CurrentLiability;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetOtherCurrentLiabilities;
                         }
                         break;
 
                     case "PREPAYMENT":              // PREPAYMENT - BALANCESHEET
                         {
                             if (accountClassActual == pelreFen.AccountClass.Asset)
-                                accountTypeRes = pelreFen.AccountType.CurrentAsset;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetOtherCurrentAssets;
                         }
                         break;
 
                     case "REVENUE":                 // REVENUE - PROFITANDLOSS
                         {
                             if (accountClassActual == pelreFen.AccountClass.Asset)
-                                accountTypeRes = pelreFen.AccountType.CurrentAsset;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetOtherCurrentAssets;
                         }
                         break;
 
                     case "SALES":                   // SALES - PROFITANDLOSS
                         {
                             if (accountClassActual == pelreFen.AccountClass.Asset)
-                                accountTypeRes = pelreFen.AccountType.CurrentAsset;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetOtherCurrentAssets;
                         }
                         break;
 
                     case "TERMLIAB":                // TERMLIAB - BALANCESHEET
                         {
                             if (accountClassActual == pelreFen.AccountClass.Liability)
-                                accountTypeRes = pelreFen.AccountType.NonCurrentLiability;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetOtherNonCurrentLiabilities;
                         }
                         break;
 
                     case "PAYGLIABILITY":           // PAYGLIABILITY - BALANCESHEET
                         {
                             if (accountClassActual == pelreFen.AccountClass.Liability)
-                                accountTypeRes = pelreFen.AccountType.Payroll_Tax;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetSalariesAndWagesTaxesWithheld;
                         }
                         break;
 
                     case "SUPERANNUATIONEXPENSE":    // SUPERANNUATIONEXPENSE - PROFITANDLOSS
                         {
                             if (accountClassActual == pelreFen.AccountClass.Liability)
-                                accountTypeRes = pelreFen.AccountType.Wages_Expense;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetRetirementContributionsWithheld;
                         }
                         break;
 
                     case "SUPERANNUATIONLIABILITY":  // SUPERANNUATIONLIABILITY - BALANCESHEET
                         {
                             if (accountClassActual == pelreFen.AccountClass.Liability)
-                                accountTypeRes = pelreFen.AccountType.Wages_Expense;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetRetirementContributionsWithheld;
                         }
                         break;
 
                     case "WAGESEXPENSE":             // WAGESEXPENSE - PROFITANDLOSS
                         {
                             if (accountClassActual == pelreFen.AccountClass.Liability)
-                                accountTypeRes = pelreFen.AccountType.Wages_Payable;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetEmploymentPayables;
                         }
                         break;
 
                     case "CURRENTYEAREARNINGS":       // CURRENTYEAREARNINGS - BALANCESHEET
                         {
                             if (accountClassActual == pelreFen.AccountClass.Equity)
-                                accountTypeRes = pelreFen.AccountType.Current_Year_Earnings;
+                                accountTypeRes = pelreFen.AccountType.BalanceSheetCurrentYearEarnings;
                         }
                         break;
 
@@ -902,20 +902,20 @@ namespace ixroVel
             }
 
             // if both systemAccount and AccountType attributes didn't help set anything, set only the class... 
-            if (accountTypeRes == pelreFen.AccountType._NotApplicable)
+            if (accountTypeRes == pelreFen.AccountType.NoneOrOther)
             {
                 switch (accountClassActual)
                 {
                     case pelreFen.AccountClass.Asset:
-                        accountTypeRes = pelreFen.AccountType.CurrentAsset;
+                        accountTypeRes = pelreFen.AccountType.BalanceSheetOtherCurrentAssets;
                         break;
 
                     case pelreFen.AccountClass.Equity:
-                        accountTypeRes = pelreFen.AccountType.EquityAccount;
+                        accountTypeRes = pelreFen.AccountType.BalanceSheetOtherEquity;
                         break;
 
                     case pelreFen.AccountClass.Liability:
-                        accountTypeRes = pelreFen.AccountType.CurrentLiability;
+                        accountTypeRes = pelreFen.AccountType.BalanceSheetOtherCurrentLiabilities;
                         break;
 
                     default:

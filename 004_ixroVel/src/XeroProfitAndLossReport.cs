@@ -29,7 +29,7 @@ namespace ixroVel
 
 				if ( null != reportPnl )
 				{
-					finstatementreportPnl = new FinancialStatementReport( FinancialStatement.kProfitAndLoss,
+					finstatementreportPnl = new FinancialStatementReport( FinancialStatement.Income,
 																		  per,
 																		  startDate,
 																		  endDate,
@@ -139,7 +139,7 @@ namespace ixroVel
 													// The AccountType is set only when the mapping
 													// produced one. Otherwise the row keeps whatever
 													// AccountType AddRow assigned.
-													if ( acctypePnl != AccountType.kNone )
+													if ( acctypePnl != AccountType.NoneOrOther )
 													{
 														finsrrAdded.AccountType = acctypePnl;
 													}
@@ -150,7 +150,7 @@ namespace ixroVel
 											else if ( strName.ToUpper().Contains( "Net Profit".ToUpper() ) )
 											{
 												//	for xero, no AccountType value is specified for profit row from profit/loss report
-												finsrrAdded.AccountType = AccountType.kProfit;
+												finsrrAdded.AccountType = AccountType.IncomeStatementNetProfitAfterTax;
 											}
 										}
 									}
@@ -279,8 +279,8 @@ namespace ixroVel
 									}
 									else
 									{
-										acctypePnl = AccountType.kNone;
-										accclass = AccountClass.kNone;
+										acctypePnl = AccountType.NoneOrOther;
+										accclass = AccountClass.NoneOrOther;
 									}
 
 									finstatementreportPnl.AddRowByAccountType(	acctypePnl,
@@ -373,7 +373,7 @@ namespace ixroVel
 
 		private static AccountType _AccountTypePnlFromXeroAccount( XeroApi.Model.Account xaccSource )
 		{
-			AccountType acctypeRet = AccountType.kNone;
+			AccountType acctypeRet = AccountType.NoneOrOther;
 
 			// The class is computed once and used to choose the expense branch in every mapping
 			// below.
@@ -386,114 +386,114 @@ namespace ixroVel
 				switch ( xaccSource.SystemAccount.ToUpper() )
 				{
 					case "BANKCURRENCYGAIN":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kGeneralIncome;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementOtherRevenue;
 						break;
 					case "CREDITORS":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kGeneralIncome;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementOtherRevenue;
 						break;
 					case "DEBTORS":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kGeneralIncome;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementOtherRevenue;
 						break;
 					case "GST":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kGeneralIncome;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementOtherRevenue;
 						break;
 					case "GSTONIMPORTS":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kGeneralIncome;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementOtherRevenue;
 						break;
 					case "HISTORICAL":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kGeneralIncome;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementOtherRevenue;
 						break;
 					case "REALISEDCURRENCYGAIN":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kGeneralIncome;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementOtherRevenue;
 						break;
 					case "RETAINEDEARNINGS":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kGeneralIncome;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementOtherRevenue;
 						break;
 					case "ROUNDING":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kGeneralIncome;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementOtherRevenue;
 						break;
 					case "TRACKINGTRANSFERS":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kGeneralIncome;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementOtherRevenue;
 						break;
 					case "UNPAIDEXPCLM":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kGeneralIncome;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementOtherRevenue;
 						break;
 					case "UNREALISEDCURRENCYGAIN":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kGeneralIncome;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementOtherRevenue;
 						break;
 					case "WAGEPAYABLES":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kPayroll;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementSalariesAndWages;
 						break;
 					default:
 						break;
 				}
 			}
 
-			if ( ( AccountType.kNone == acctypeRet ) && ( false == string.IsNullOrEmpty( xaccSource.Type ) ) )
+			if ( ( AccountType.NoneOrOther == acctypeRet ) && ( false == string.IsNullOrEmpty( xaccSource.Type ) ) )
 			{
 				switch ( xaccSource.Type.ToUpper() )
 				{
 					case "BANK":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kGeneralIncome;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementOtherRevenue;
 						break;
 					case "CURRENT":
-						acctypeRet = ( AccountClass.kExpense == accclass ) ? AccountType.kGeneralExpense : AccountType.kGeneralIncome;
+						acctypeRet = ( AccountClass.Expense == accclass ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementOtherRevenue;
 						break;
 					case "CURRLIAB":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kGeneralIncome;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementOtherRevenue;
 						break;
 					case "DEPRECIATN":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kDepreciation;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementBookAssetsDepreciation;
 						break;
 					case "DIRECTCOSTS":
-						acctypeRet = ( AccountClass.kExpense == accclass ) ? AccountType.kGeneralExpense : AccountType.kCostsOfGoodsSold;
+						acctypeRet = ( AccountClass.Expense == accclass ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementCostOfGoodsSold;
 						break;
 					case "EQUITY":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kGeneralIncome;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementOtherRevenue;
 						break;
 					case "EXPENSE":
-						acctypeRet = ( AccountClass.kExpense == accclass ) ? AccountType.kGeneralExpense : AccountType.kGeneralRevenue;
+						acctypeRet = ( AccountClass.Expense == accclass ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementRevenue;
 						break;
 					case "FIXED":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kDepreciation;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementBookAssetsDepreciation;
 						break;
 					case "LIABILITY":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kGeneralIncome;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementOtherRevenue;
 						break;
 					case "NONCURRENT":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kGeneralIncome;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementOtherRevenue;
 						break;
 					case "OTHERINCOME":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kGeneralIncome;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementOtherRevenue;
 						break;
 					case "OVERHEADS":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kGeneralRevenue;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementRevenue;
 						break;
 					case "PREPAYMENT":
-						acctypeRet = ( AccountClass.kExpense == accclass ) ? AccountType.kGeneralExpense : AccountType.kGeneralRevenue;
+						acctypeRet = ( AccountClass.Expense == accclass ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementRevenue;
 						break;
 					case "REVENUE":
 						// For revenue and sales types the expense class maps to kSales, not
 						// kGeneralExpense, which is unlike every other case.
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kSales : AccountType.kGeneralRevenue;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementRevenue : AccountType.IncomeStatementRevenue;
 						break;
 					case "SALES":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kSales : AccountType.kGeneralRevenue;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementRevenue : AccountType.IncomeStatementRevenue;
 						break;
 					case "TERMLIAB":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kGeneralIncome;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementOtherRevenue;
 						break;
 					case "PAYGLIABILITY":
-						acctypeRet = ( AccountClass.kExpense == accclass ) ? AccountType.kGeneralExpense : AccountType.kPayroll;
+						acctypeRet = ( AccountClass.Expense == accclass ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementSalariesAndWages;
 						break;
 					case "SUPERANNUATIONEXPENSE":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kGeneralRevenue;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementRevenue;
 						break;
 					case "SUPERANNUATIONLIABILITY":
-						acctypeRet = ( accclass == AccountClass.kExpense ) ? AccountType.kGeneralExpense : AccountType.kGeneralIncome;
+						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementOtherRevenue;
 						break;
 					case "WAGESEXPENSE":
-						acctypeRet = ( AccountClass.kExpense == accclass ) ? AccountType.kGeneralExpense : AccountType.kPayroll;
+						acctypeRet = ( AccountClass.Expense == accclass ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementSalariesAndWages;
 						break;
 					default:
 						break;
@@ -502,9 +502,9 @@ namespace ixroVel
 
 			// The fallback guarantees a non-kNone result. Unknown or empty Type and SystemAccount
 			// values map by class alone.
-			if ( AccountType.kNone == acctypeRet )
+			if ( AccountType.NoneOrOther == acctypeRet )
 			{
-				acctypeRet = ( AccountClass.kExpense == accclass ) ? AccountType.kGeneralExpense : AccountType.kGeneralIncome;
+				acctypeRet = ( AccountClass.Expense == accclass ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementOtherRevenue;
 			}
 
 			return acctypeRet;
