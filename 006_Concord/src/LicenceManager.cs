@@ -90,7 +90,7 @@ public sealed class LicenceManager : ILicenceService
 
             // Registered means a token exists and its Rank is zero, the value the switches treat
             // as LrsOkay.
-            return token != null && token.Rank == 0;
+            return token != null && token.Rank() == 0;
         }
     }
 
@@ -116,7 +116,7 @@ public sealed class LicenceManager : ILicenceService
                 // The stored licence data is deserialised on every read; null is returned when
                 // none is stored.
                 var deserialised = (PackageRecord)RecordBase.Deserialize(this.settings.LicenceData, this.logger, typeof(PackageRecord));
-                result = deserialised.Publisher;
+                result = deserialised.Publisher();
             }
 
             return result;
@@ -132,7 +132,7 @@ public sealed class LicenceManager : ILicenceService
             if (this.settings.LicenceData != null)
             {
                 var deserialised = (PackageRecord)RecordBase.Deserialize(this.settings.LicenceData, this.logger, typeof(PackageRecord));
-                result = deserialised.Author;
+                result = deserialised.Author();
             }
 
             return result;
@@ -146,7 +146,7 @@ public sealed class LicenceManager : ILicenceService
         if (this.settings.LicenceData != null)
         {
             var deserialised = (PackageRecord)RecordBase.Deserialize(this.settings.LicenceData, this.logger, typeof(PackageRecord));
-            result = deserialised.Name;
+            result = deserialised.Name();
         }
 
         return result;
@@ -161,7 +161,7 @@ public sealed class LicenceManager : ILicenceService
             if (this.settings.LicenceData != null)
             {
                 var deserialised = (PackageRecord)RecordBase.Deserialize(this.settings.LicenceData, this.logger, typeof(PackageRecord));
-                result = deserialised.AppVersion;
+                result = deserialised.AppVersion();
             }
 
             return result;
@@ -188,7 +188,7 @@ public sealed class LicenceManager : ILicenceService
             {
                 result = ServiceResult.ErrorNotYetRegistered;
             }
-            else if (this.settings.Token.IsLocked && !this.settings.Count.HasValue)
+            else if (this.settings.Token.IsLocked() && !this.settings.Count.HasValue)
             {
                 result = ServiceResult.ErrorTampered;
             }
@@ -199,20 +199,20 @@ public sealed class LicenceManager : ILicenceService
                 // Whole days between the token's release date and the stored current time; for
                 // example, ten and a half days elapsed gives 10, and this is compared against the
                 // token's Quantity.
-                var now = (this.settings.CurrentTime - this.settings.Token.ReleaseDate).Days;
+                var now = (this.settings.CurrentTime - this.settings.Token.ReleaseDate()).Days;
                 // True only when the token is enabled and at least Quantity whole days have
                 // passed; with Quantity 30 this becomes true on day 30.
-                var beyondGracePeriod = this.settings.Token.IsEnabled && (now >= this.settings.Token.Quantity);
+                var beyondGracePeriod = this.settings.Token.IsEnabled() && (now >= this.settings.Token.Quantity());
                 // Compares the usage count with the token's Level; when Count is null the lifted
                 // comparison is false, so no refresh is forced on that basis.
-                var temporaryNearingExpiry = this.settings.Token.IsLocked && (this.settings.Count >= this.settings.Token.Level);
+                var temporaryNearingExpiry = this.settings.Token.IsLocked() && (this.settings.Count >= this.settings.Token.Level());
 
                 try
                 {
                     // The server is contacted only for a licence that is not active, and only when
                     // forced, past the grace period, or at the usage limit; otherwise the stored
                     // token is evaluated unchanged.
-                    if (!deserialised.IsActive)
+                    if (!deserialised.IsActive())
                     {
                         if (force || beyondGracePeriod || temporaryNearingExpiry)
                         {
@@ -263,12 +263,12 @@ public sealed class LicenceManager : ILicenceService
                 // result takes precedence because each case below only replaces ErrorUnspecified.
                 if (this.settings.Token.VerifySignature())
                 {
-                    switch ((LicenceServiceStatus)this.settings.Token.Rank)
+                    switch ((LicenceServiceStatus)this.settings.Token.Rank())
                     {
                         case LicenceServiceStatus.LrsOkay:
                             // For a licence that is not active, a token issued for different
                             // hardware yields an empty date list and ErrorMachineChanged.
-                            if (!deserialised.IsActive && this.settings.Token.Description != this.settings.HardwareId)
+                            if (!deserialised.IsActive() && this.settings.Token.Description() != this.settings.HardwareId)
                             {
                                 this.registrationDates = new LicenseList(new List<IIdentifierProvider>());
                                 result = (result == ServiceResult.ErrorUnspecified) ? (ServiceResult.ErrorMachineChanged) : (result);
@@ -277,7 +277,7 @@ public sealed class LicenceManager : ILicenceService
 
                             var registrationDates = new List<IIdentifierProvider>();
 
-                            foreach (ItemRecord inf in this.settings.Token.Items)
+                            foreach (ItemRecord inf in this.settings.Token.Items())
                             {
                                 int numberOfDays;
 
@@ -285,11 +285,11 @@ public sealed class LicenceManager : ILicenceService
                                 // this instance; otherwise they are counted from the item
                                 // timestamp in UTC plus one, so an expiry 2.5 days ahead gives 3.
                                 if (this.remainingDaysFromServer)
-                                    numberOfDays = inf.Width;
+                                    numberOfDays = inf.Width();
                                 else
-                                    numberOfDays = (inf.Timestamp - this.settings.CurrentTime.ToUniversalTime()).Days + 1;
+                                    numberOfDays = (inf.Timestamp() - this.settings.CurrentTime.ToUniversalTime()).Days + 1;
 
-                                registrationDates.Add(new LicenseRecord(inf.Caption, numberOfDays, (LicenceType)inf.Height, inf.Timestamp, inf.Code, inf.IsVisible));
+                                registrationDates.Add(new LicenseRecord(inf.Caption(), numberOfDays, (LicenceType)inf.Height(), inf.Timestamp(), inf.Code(), inf.IsVisible()));
                             }
 
                             this.registrationDates = new LicenseList(registrationDates);
@@ -381,7 +381,7 @@ public sealed class LicenceManager : ILicenceService
                     this.InitialiseLicenceChecker(System.IO.File.ReadAllText(path), this.callingAssemblyVersion);
                     if (this.settings.Token.VerifySignature())
                     {
-                        var exitValue = (LicenceServiceStatus)this.settings.Token.Rank;
+                        var exitValue = (LicenceServiceStatus)this.settings.Token.Rank();
                         switch (exitValue)
                         {
                             case LicenceServiceStatus.LrsOkay:
@@ -391,11 +391,11 @@ public sealed class LicenceManager : ILicenceService
                                     // The version and product checks apply only to an active
                                     // licence; a licence checked through the server relies on the
                                     // status the server returned.
-                                    if (validationInformation.IsActive && this.callingAssemblyVersion > validationInformation.AppVersion)
+                                    if (validationInformation.IsActive() && this.callingAssemblyVersion > validationInformation.AppVersion())
                                     {
                                         result = LicenceResult.ErrorWrongVersion;
                                     }
-                                    else if (validationInformation.IsActive && ProductId != validationInformation.Priority)
+                                    else if (validationInformation.IsActive() && ProductId != validationInformation.Priority())
                                     {
                                         result = LicenceResult.ErrorWrongProduct;
                                     }
@@ -432,7 +432,7 @@ public sealed class LicenceManager : ILicenceService
                                 break;
 
                             default:
-                                this.logger.WriteTrace(StringTable.Get(1410793803), (LicenceServiceStatus)this.settings.Token.Rank);
+                                this.logger.WriteTrace(StringTable.Get(1410793803), (LicenceServiceStatus)this.settings.Token.Rank());
                                 result = LicenceResult.ErrorUnspecified;
                                 break;
                         }
@@ -523,7 +523,7 @@ public sealed class LicenceManager : ILicenceService
                 // and Okay is reported.
                 deserialised = (PackageRecord)RecordBase.Deserialize(this.settings.LicenceData, this.logger, typeof(PackageRecord));
 
-                if (!deserialised.IsActive)
+                if (!deserialised.IsActive())
                 {
                     unregistrationResult = this.server.Unregister(this.settings.Token);
                     this.serverContacted = true;

@@ -74,7 +74,7 @@ internal sealed class LicenceServerClient : ILicenceServer
 			string.Format(
 				StringTable.Get(1410796218),
 				this.url,
-				Uri.EscapeDataString(staticInformation.Title));
+				Uri.EscapeDataString(staticInformation.Title()));
 		string responseMsg = null;
 
 		parameters.Add(StringTable.Get(1410796377), staticInformation.Serialize());

@@ -210,6 +210,15 @@ internal sealed class LicenceStorage : ILicenceSettings
 		}
 	}
 
+	// ILicenceSettings under the names LicenceManager reads.
+	ProductRecord ILicenceSettings.Token => this.StaticInformation;
+	string ILicenceSettings.LicenceData => this.UserPreferencesRaw;
+	int? ILicenceSettings.Count => this.TrialCount;
+	string ILicenceSettings.HardwareId => this.Identifier;
+	string ILicenceSettings.MachineName => Environment.MachineName;
+	bool ILicenceSettings.IsTerminalServer => this.IsInRemoteSession;
+	string ILicenceSettings.LicenceId() => this.StaticInformation?.Title();
+
 	/// <summary>
 	/// Returns null when the file is missing, unreadable or fails to deserialize; the failure is
 	/// only logged.

@@ -4,9 +4,7 @@ using System.Runtime.InteropServices;
 /// <summary>
 /// Logger that drops every message, for callers that need an ILogWriter but no output.
 /// </summary>
-[ComVisible(false)]
-[EditorBrowsable(EditorBrowsableState.Never)]
-internal sealed class NullLogger : ILogWriter
+internal sealed partial class NullLogger : ILogWriter
 {
 	public NullLogger()
 	{
@@ -21,10 +19,6 @@ internal sealed class NullLogger : ILogWriter
 	}
 
 	public void WriteError(string format, params object[] args)
-	{
-	}
-
-	public void WriteTrace(string format, params object[] args)
 	{
 	}
 }

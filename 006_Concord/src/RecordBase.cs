@@ -128,41 +128,41 @@ internal abstract class RecordBase
 
             if (oPropertyValue != null)
             {
-                if (propInfo.ValueType().BaseType == typeof(System.Array))
+                if (propInfo.ValueType.BaseType == typeof(System.Array))
                 {
                     //This is an array
-                    sEncodedValue += EncodeArray((object[])oPropertyValue, propInfo.Key());
+                    sEncodedValue += EncodeArray((object[])oPropertyValue, propInfo.Key);
                 }
                 else
                 {
                     //This is a single value
-                    string sAttributeName = propInfo.Key();
+                    string sAttributeName = propInfo.Key;
                     string sPrimitiveType = null;
                     string sStringValue = null;
 
-                    if (propInfo.ValueType() == typeof(DateTime))
+                    if (propInfo.ValueType == typeof(DateTime))
                     {
                         sPrimitiveType = "datetime";
                         DateTime dtValue = (DateTime)oPropertyValue;
                         sStringValue = dtValue.ToString(StringTable.mn(1410794383), CultureInfo.InvariantCulture);
                     }
-                    else if (propInfo.ValueType() == typeof(int))
+                    else if (propInfo.ValueType == typeof(int))
                     {
                         sPrimitiveType = "integer";
                         int iValue = (int)oPropertyValue;
                         sStringValue = iValue.ToString();
                     }
-                    else if (propInfo.ValueType() == typeof(string))
+                    else if (propInfo.ValueType == typeof(string))
                     {
                         sPrimitiveType = "string";
                         sStringValue = ((string)oPropertyValue).ToString();
                     }
-                    else if (propInfo.ValueType() == typeof(Version))
+                    else if (propInfo.ValueType == typeof(Version))
                     {
                         sPrimitiveType = "string";
                         sStringValue = ((Version)oPropertyValue).ToString();
                     }
-                    else if (propInfo.ValueType() == typeof(bool))
+                    else if (propInfo.ValueType == typeof(bool))
                     {
                         if ((bool)oPropertyValue)
                         {
@@ -177,7 +177,7 @@ internal abstract class RecordBase
                     }
                     else
                     {
-                        string sMsg = "Unknown primitive type, Class \"" + propInfo.ValueType().Name + "\" cannot be serialized to XML";
+                        string sMsg = "Unknown primitive type, Class \"" + propInfo.ValueType.Name + "\" cannot be serialized to XML";
 
                         throw new InvalidOperationException(sMsg);
                     }
@@ -360,7 +360,7 @@ internal abstract class RecordBase
 
         foreach (MemberBinding propInfo in MemberBinding.GetBindings(oValue.GetType()))
         {
-            mapAttributesToProperties.Add(propInfo.Order(), propInfo.Key());
+            mapAttributesToProperties.Add(propInfo.Order, propInfo.Key);
         }
 
         return mapAttributesToProperties;
@@ -378,9 +378,9 @@ internal abstract class RecordBase
 
         foreach (MemberBinding propInfo in MemberBinding.GetBindings(type))
         {
-            if (propInfo.Order() == id)
+            if (propInfo.Order == id)
             {
-                sAttributeName = propInfo.MethodName();
+                sAttributeName = propInfo.MethodName;
                 break;
             }
         }
@@ -427,7 +427,7 @@ internal abstract class RecordBase
 
                 if (sPrimitiveType == "string")
                 {
-                    if (propInfo.ValueType() == typeof(System.Version))
+                    if (propInfo.ValueType == typeof(System.Version))
                     {
                         propInfo.Set(objDataType, new Version(myXmlNode.InnerText));
                     }
@@ -451,8 +451,8 @@ internal abstract class RecordBase
                     object[] arrObjects;
                     Array arrTypedObjects;
 
-                    arrObjects = DeserializeArray(myXmlNode.OuterXml, propInfo.ValueType().GetElementType(), app);
-                    arrTypedObjects = Array.CreateInstance(propInfo.ValueType().GetElementType(), arrObjects.Length);
+                    arrObjects = DeserializeArray(myXmlNode.OuterXml, propInfo.ValueType.GetElementType(), app);
+                    arrTypedObjects = Array.CreateInstance(propInfo.ValueType.GetElementType(), arrObjects.Length);
 
                     for (int i = 0; i < arrObjects.Length; i++)
                     {

@@ -8,6 +8,650 @@ namespace Concord {
     /// </summary>
     public sealed partial class Window1 : System.Windows.Window, System.Windows.Markup.IComponentConnector, System.Windows.Markup.IStyleConnector {
         
+        internal System.Windows.Controls.Border DimmerBorder;
+        
+        internal System.Windows.Controls.Canvas RootCanvas;
+        
+        internal System.Windows.Controls.StackPanel HeaderPanel;
+        
+        internal System.Windows.Controls.ListBox ResultsList;
+        
+        internal System.Windows.Controls.StackPanel FooterPanel;
+        
+        internal System.Windows.Controls.Border StatusBorder;
+        
+        internal System.Windows.Controls.TextBox SearchBox;
+        
+        internal System.Windows.Controls.Label StatusLabel;
+        
+        internal System.Windows.Controls.CheckBox PinCheckBox;
+        
+        internal System.Windows.Controls.Primitives.Popup ToolTipPopup;
+        
+        internal System.Windows.Controls.Border DetailsBorder;
+        
+        internal System.Windows.Controls.StackPanel DetailsPanel;
+        
+        internal System.Windows.Controls.TextBlock DetailsTitleText;
+        
+        internal System.Windows.Controls.TextBlock DetailsBodyText;
+        
+        internal System.Windows.Controls.Label DetailsLabel;
+        
+        internal System.Windows.Controls.Button DetailsCloseButton;
+        
+        internal System.Windows.Controls.Button DetailsOpenButton;
+        
+        internal System.Windows.Controls.Primitives.Popup ContextPopup;
+        
+        internal System.Windows.Controls.Border ContextBorder;
+        
+        internal System.Windows.Controls.StackPanel ContextPanel;
+        
+        internal System.Windows.Controls.TextBlock ContextTitleText;
+        
+        internal System.Windows.Controls.TextBlock ContextSubtitleText;
+        
+        internal System.Windows.Controls.TextBlock ContextInfoText;
+        
+        internal System.Windows.Controls.Button ContextButton;
+        
+        internal System.Windows.Controls.Border ImageBorderLeft;
+        
+        internal System.Windows.Controls.Border ImageBorderRight;
+        
+        internal System.Windows.Controls.TextBlock ImageCaptionText;
+        
+        internal System.Windows.Controls.Border HeaderBorder;
+        
+        internal System.Windows.Controls.Border FooterBorder;
+        
+        internal System.Windows.Controls.Image IconImageOne;
+        
+        internal System.Windows.Controls.Image IconImageTwo;
+        
+        internal System.Windows.Controls.Image IconImageThree;
+        
+        internal System.Windows.Controls.Image IconImageFour;
+        
+        internal System.Windows.Controls.Image IconImageFive;
+        
+        internal System.Windows.Controls.Image IconImageSix;
+        
+        internal System.Windows.Controls.Image IconImageSeven;
+        
+        internal System.Windows.Controls.Image IconImageEight;
+        
+        internal System.Windows.Controls.Image IconImageNine;
+        
+        internal System.Windows.Controls.Image IconImageTen;
+        
+        internal System.Windows.Controls.Image IconImageEleven;
+        
+        internal System.Windows.Controls.Image IconImageTwelve;
+        
+        internal System.Windows.Controls.StackPanel ActionPanelOne;
+        
+        internal System.Windows.Controls.Button ActionButtonOne;
+        
+        internal System.Windows.Controls.Button ActionButtonTwo;
+        
+        internal System.Windows.Controls.Button ActionButtonThree;
+        
+        internal System.Windows.Controls.StackPanel ActionPanelTwo;
+        
+        internal System.Windows.Controls.Button ActionButtonFour;
+        
+        internal System.Windows.Controls.Button ActionButtonFive;
+        
+        internal System.Windows.Controls.Button ActionButtonSix;
+        
+        internal System.Windows.Controls.StackPanel ActionPanelThree;
+        
+        internal System.Windows.Controls.Button ActionButtonSeven;
+        
+        internal System.Windows.Controls.Button ActionButtonEight;
+        
+        internal System.Windows.Controls.Button ActionButtonNine;
+        
+        internal System.Windows.Controls.StackPanel ActionPanelFour;
+        
+        internal System.Windows.Controls.Button ActionButtonTen;
+        
+        internal System.Windows.Controls.Button ActionButtonEleven;
+        
+        internal System.Windows.Controls.Button ActionButtonTwelve;
+        
+        internal System.Windows.Controls.StackPanel ActionPanelFive;
+        
+        internal System.Windows.Controls.Button ActionButtonThirteen;
+        
+        internal System.Windows.Controls.Button ActionButtonFourteen;
+        
+        internal System.Windows.Controls.Button ActionButtonFifteen;
+        
+        internal System.Windows.Controls.StackPanel ActionPanelSix;
+        
+        internal System.Windows.Controls.Button ActionButtonSixteen;
+        
+        internal System.Windows.Controls.Button ActionButtonSeventeen;
+        
+        internal System.Windows.Controls.Button ActionButtonEighteen;
+        
+        internal System.Windows.Controls.TabControl MainTabControl;
+        
+        internal System.Windows.Controls.TabItem MainTabItem;
+        
+        internal System.Windows.Controls.Border MainTabBorder;
+        
+        internal System.Windows.Controls.Button MainTabButtonOne;
+        
+        internal System.Windows.Controls.Button MainTabButtonTwo;
+        
+        internal System.Windows.Controls.Button MainTabButtonThree;
+        
+        internal System.Windows.Controls.RadioButton SortByNameRadio;
+        
+        internal System.Windows.Controls.RadioButton SortByDateRadio;
+        
+        internal System.Windows.Controls.RadioButton SortBySizeRadio;
+        
+        internal System.Windows.Controls.Image PreviewImage;
+        
+        internal System.Windows.Controls.Primitives.Popup PreviewPopup;
+        
+        internal System.Windows.Controls.Border PreviewBorder;
+        
+        internal System.Windows.Controls.TextBlock PreviewTitleText;
+        
+        internal System.Windows.Controls.TextBlock PreviewPathText;
+        
+        internal System.Windows.Controls.TextBlock PreviewSizeText;
+        
+        internal System.Windows.Controls.TextBlock PreviewDateText;
+        
+        internal System.Windows.Controls.TextBlock PreviewTypeText;
+        
+        internal System.Windows.Controls.TextBox PreviewNotesTextBox;
+        
+        internal System.Windows.Controls.TextBlock PreviewCountText;
+        
+        internal System.Windows.Controls.Button PreviewButton;
+        
+        internal System.Windows.Controls.Primitives.Popup RenamePopup;
+        
+        internal System.Windows.Controls.Border RenameBorder;
+        
+        internal System.Windows.Controls.TextBox RenameNewNameTextBox;
+        
+        internal System.Windows.Controls.TextBox RenameOldNameTextBox;
+        
+        internal System.Windows.Controls.Label RenameLabel;
+        
+        internal System.Windows.Controls.Button RenameOkButton;
+        
+        internal System.Windows.Controls.Button RenameCancelButton;
+        
+        internal System.Windows.Controls.Primitives.Popup DeletePopup;
+        
+        internal System.Windows.Controls.Border DeleteBorder;
+        
+        internal System.Windows.Controls.StackPanel DeletePanel;
+        
+        internal System.Windows.Controls.TextBlock DeleteMessageText;
+        
+        internal System.Windows.Controls.Button DeleteConfirmButton;
+        
+        internal System.Windows.Controls.Button DeleteCancelButton;
+        
+        internal System.Windows.Controls.ListBox DriveList;
+        
+        internal System.Windows.Controls.ListBox FileListTwo;
+        
+        internal System.Windows.Controls.TabItem SecondTabItem;
+        
+        internal System.Windows.Controls.Border SecondTabBorder;
+        
+        internal System.Windows.Controls.Grid SettingsGrid;
+        
+        internal System.Windows.Controls.Label SettingsLabelOne;
+        
+        internal System.Windows.Controls.Label SettingsLabelTwo;
+        
+        internal System.Windows.Controls.TextBox NameFilterBox;
+        
+        internal System.Windows.Controls.Label SettingsLabelThree;
+        
+        internal System.Windows.Controls.Label SettingsLabelFour;
+        
+        internal System.Windows.Controls.ComboBox LocationCombo;
+        
+        internal System.Windows.Controls.TextBox SettingsTextBoxTwo;
+        
+        internal System.Windows.Controls.Label SettingsLabelFive;
+        
+        internal System.Windows.Controls.Button SettingsBrowseButton;
+        
+        internal System.Windows.Controls.TextBox ErrorText;
+        
+        internal System.Windows.Controls.Label SettingsLabelSix;
+        
+        internal System.Windows.Controls.CheckBox IncludeSubfoldersCheck;
+        
+        internal System.Windows.Controls.ProgressBar ScanProgressBar;
+        
+        internal System.Windows.Controls.Label ScanLabelOne;
+        
+        internal System.Windows.Controls.Label DetailLabelOne;
+        
+        internal System.Windows.Controls.Label DetailLabelTwo;
+        
+        internal System.Windows.Controls.Border BottomBorder;
+        
+        internal System.Windows.Controls.ListBox ScanResultsList;
+        
+        internal System.Windows.Controls.Primitives.Popup ScanPopup;
+        
+        internal System.Windows.Controls.Border ScanPopupBorder;
+        
+        internal System.Windows.Controls.Label ScanPopupLabelOne;
+        
+        internal System.Windows.Controls.Label ScanPopupLabelTwo;
+        
+        internal System.Windows.Controls.Label ScanPopupLabelThree;
+        
+        internal System.Windows.Controls.Label ScanPopupLabelFour;
+        
+        internal System.Windows.Controls.TextBox ScanPopupTextBox;
+        
+        internal System.Windows.Controls.Label ScanPopupLabelFive;
+        
+        internal System.Windows.Controls.Button ScanStartButton;
+        
+        internal System.Windows.Controls.Button ScanStopButton;
+        
+        internal System.Windows.Controls.Button ScanPauseButton;
+        
+        internal System.Windows.Controls.Button CancelButton;
+        
+        internal System.Windows.Controls.Button NextButton;
+        
+        internal System.Windows.Controls.Button PreviousButton;
+        
+        internal System.Windows.Controls.Border ExpanderBorderOne;
+        
+        internal System.Windows.Controls.ScrollViewer ExpanderScrollViewer;
+        
+        internal System.Windows.Controls.ListBox ExpanderListOne;
+        
+        internal System.Windows.Controls.CheckBox IncludeSubfoldersCheckBox;
+        
+        internal System.Windows.Controls.TextBox ExpanderTextBoxOne;
+        
+        internal System.Windows.Controls.TextBox ExpanderTextBoxTwo;
+        
+        internal System.Windows.Controls.Label ExpanderLabelOne;
+        
+        internal System.Windows.Controls.TextBox ExpanderTextBoxThree;
+        
+        internal System.Windows.Controls.Label ExpanderLabelTwo;
+        
+        internal System.Windows.Controls.Label ExpanderLabelThree;
+        
+        internal System.Windows.Controls.Expander ExpanderOne;
+        
+        internal System.Windows.Controls.TextBlock ExpanderTextOne;
+        
+        internal System.Windows.Controls.Border OptionBorderOne;
+        
+        internal System.Windows.Controls.StackPanel OptionPanelOne;
+        
+        internal System.Windows.Controls.RadioButton OptionRadioOne;
+        
+        internal System.Windows.Controls.RadioButton OptionRadioTwo;
+        
+        internal System.Windows.Controls.RadioButton OptionRadioThree;
+        
+        internal System.Windows.Controls.Border OptionBorderTwo;
+        
+        internal System.Windows.Controls.StackPanel OptionPanelTwo;
+        
+        internal System.Windows.Controls.RadioButton OptionRadioFour;
+        
+        internal System.Windows.Controls.RadioButton OptionRadioFive;
+        
+        internal System.Windows.Controls.RadioButton OptionRadioSix;
+        
+        internal System.Windows.Controls.Border OptionBorderThree;
+        
+        internal System.Windows.Controls.StackPanel OptionPanelThree;
+        
+        internal System.Windows.Controls.RadioButton OptionRadioSeven;
+        
+        internal System.Windows.Controls.RadioButton OptionRadioEight;
+        
+        internal System.Windows.Controls.RadioButton OptionRadioNine;
+        
+        internal System.Windows.Controls.Border OptionBorderFour;
+        
+        internal System.Windows.Controls.StackPanel OptionPanelFour;
+        
+        internal System.Windows.Controls.RadioButton OptionRadioTen;
+        
+        internal System.Windows.Controls.RadioButton OptionRadioEleven;
+        
+        internal System.Windows.Controls.RadioButton OptionRadioTwelve;
+        
+        internal System.Windows.Controls.Border OptionBorderFive;
+        
+        internal System.Windows.Controls.StackPanel OptionPanelFive;
+        
+        internal System.Windows.Controls.RadioButton OptionRadioThirteen;
+        
+        internal System.Windows.Controls.RadioButton OptionRadioFourteen;
+        
+        internal System.Windows.Controls.RadioButton OptionRadioFifteen;
+        
+        internal System.Windows.Controls.Border OptionBorderSix;
+        
+        internal System.Windows.Controls.StackPanel OptionPanelSix;
+        
+        internal System.Windows.Controls.RadioButton OptionRadioSixteen;
+        
+        internal System.Windows.Controls.RadioButton OptionRadioSeventeen;
+        
+        internal System.Windows.Controls.RadioButton OptionRadioEighteen;
+        
+        internal System.Windows.Controls.Expander ExpanderTwo;
+        
+        internal System.Windows.Controls.TextBlock ExpanderTextTwo;
+        
+        internal System.Windows.Controls.RadioButton ExpanderRadioOne;
+        
+        internal System.Windows.Controls.RadioButton ExpanderRadioTwo;
+        
+        internal System.Windows.Controls.Expander ExpanderThree;
+        
+        internal System.Windows.Controls.TextBlock ExpanderTextThree;
+        
+        internal System.Windows.Controls.TextBox ExpanderTextBoxFour;
+        
+        internal System.Windows.Controls.Button ExpanderButtonOne;
+        
+        internal System.Windows.Controls.Button ExpanderButtonTwo;
+        
+        internal System.Windows.Controls.Primitives.Popup ExpanderPopup;
+        
+        internal System.Windows.Controls.Border ExpanderPopupBorder;
+        
+        internal System.Windows.Controls.StackPanel ExpanderPopupPanel;
+        
+        internal System.Windows.Controls.TextBlock ExpanderPopupTextOne;
+        
+        internal System.Windows.Controls.TextBlock ExpanderPopupTextTwo;
+        
+        internal System.Windows.Controls.TextBlock ExpanderPopupTextThree;
+        
+        internal System.Windows.Controls.TextBlock ExpanderPopupTextFour;
+        
+        internal System.Windows.Controls.Button ExpanderPopupButton;
+        
+        internal System.Windows.Controls.TabItem ThirdTabItem;
+        
+        internal System.Windows.Controls.Border ThirdTabBorder;
+        
+        internal System.Windows.Controls.ScrollViewer ThirdTabScrollViewer;
+        
+        internal System.Windows.Controls.Expander ThirdTabExpanderOne;
+        
+        internal System.Windows.Controls.Border ThirdTabBorderOne;
+        
+        internal System.Windows.Controls.ListBox ThirdTabListOne;
+        
+        internal System.Windows.Controls.Button ThirdTabButtonOne;
+        
+        internal System.Windows.Controls.Expander ThirdTabExpanderTwo;
+        
+        internal System.Windows.Controls.Border ThirdTabBorderTwo;
+        
+        internal System.Windows.Controls.ListBox ThirdTabListTwo;
+        
+        internal System.Windows.Controls.Button ThirdTabButtonTwo;
+        
+        internal System.Windows.Controls.Expander ThirdTabExpanderThree;
+        
+        internal System.Windows.Controls.Border ThirdTabBorderThree;
+        
+        internal System.Windows.Controls.ListBox ThirdTabListThree;
+        
+        internal System.Windows.Controls.Button ThirdTabButtonThree;
+        
+        internal System.Windows.Controls.Expander ThirdTabExpanderFour;
+        
+        internal System.Windows.Controls.Border ThirdTabBorderFour;
+        
+        internal System.Windows.Controls.ListBox ThirdTabListFour;
+        
+        internal System.Windows.Controls.Button ThirdTabButtonFour;
+        
+        internal System.Windows.Controls.Expander ThirdTabExpanderFive;
+        
+        internal System.Windows.Controls.Border ThirdTabBorderFive;
+        
+        internal System.Windows.Controls.ListBox ThirdTabListFive;
+        
+        internal System.Windows.Controls.Button ThirdTabButtonFive;
+        
+        internal System.Windows.Controls.Expander ThirdTabExpanderSix;
+        
+        internal System.Windows.Controls.Border ThirdTabBorderSix;
+        
+        internal System.Windows.Controls.ListBox ThirdTabListSix;
+        
+        internal System.Windows.Controls.Button ThirdTabButtonSix;
+        
+        internal System.Windows.Controls.Expander ThirdTabExpanderSeven;
+        
+        internal System.Windows.Controls.Border ThirdTabBorderSeven;
+        
+        internal System.Windows.Controls.ListBox ThirdTabListSeven;
+        
+        internal System.Windows.Controls.Button ThirdTabButtonSeven;
+        
+        internal System.Windows.Controls.Expander ThirdTabExpanderEight;
+        
+        internal System.Windows.Controls.Border ThirdTabBorderEight;
+        
+        internal System.Windows.Controls.ListBox ThirdTabListEight;
+        
+        internal System.Windows.Controls.Button ThirdTabButtonEight;
+        
+        internal System.Windows.Controls.Expander ThirdTabExpanderNine;
+        
+        internal System.Windows.Controls.Border ThirdTabBorderNine;
+        
+        internal System.Windows.Controls.ListBox ThirdTabListNine;
+        
+        internal System.Windows.Controls.Button ThirdTabButtonNine;
+        
+        internal System.Windows.Controls.Expander ThirdTabExpanderTen;
+        
+        internal System.Windows.Controls.Border ThirdTabBorderTen;
+        
+        internal System.Windows.Controls.ListBox ThirdTabListTen;
+        
+        internal System.Windows.Controls.Button ThirdTabButtonTen;
+        
+        internal System.Windows.Controls.Expander ThirdTabExpanderEleven;
+        
+        internal System.Windows.Controls.Border ThirdTabBorderEleven;
+        
+        internal System.Windows.Controls.ListBox ThirdTabListEleven;
+        
+        internal System.Windows.Controls.Button ThirdTabButtonEleven;
+        
+        internal System.Windows.Controls.Expander ThirdTabExpanderTwelve;
+        
+        internal System.Windows.Controls.Border ThirdTabBorderTwelve;
+        
+        internal System.Windows.Controls.ListBox ThirdTabListTwelve;
+        
+        internal System.Windows.Controls.Button ThirdTabButtonTwelve;
+        
+        internal System.Windows.Controls.TabItem FourthTabItem;
+        
+        internal System.Windows.Controls.Border FourthTabBorder;
+        
+        internal System.Windows.Controls.ScrollViewer FourthTabScrollViewer;
+        
+        internal System.Windows.Controls.Expander FourthTabExpander;
+        
+        internal System.Windows.Controls.Button FourthTabButton;
+        
+        internal System.Windows.Controls.CheckBox FourthTabCheckBoxOne;
+        
+        internal System.Windows.Controls.CheckBox FourthTabCheckBoxTwo;
+        
+        internal System.Windows.Controls.RadioButton CompactViewRadio;
+        
+        internal System.Windows.Controls.RadioButton FourthTabRadioTwo;
+        
+        internal System.Windows.Controls.RadioButton FourthTabRadioThree;
+        
+        internal System.Windows.Controls.CheckBox FourthTabCheckBoxThree;
+        
+        internal System.Windows.Controls.CheckBox FourthTabCheckBoxFour;
+        
+        internal System.Windows.Controls.RadioButton FourthTabRadioFour;
+        
+        internal System.Windows.Controls.RadioButton FourthTabRadioFive;
+        
+        internal System.Windows.Controls.RadioButton FourthTabRadioSix;
+        
+        internal System.Windows.Controls.Slider FirstSlider;
+        
+        internal System.Windows.Controls.Label FirstSliderLabel;
+        
+        internal System.Windows.Controls.Slider SecondSlider;
+        
+        internal System.Windows.Controls.Label SecondSliderLabel;
+        
+        internal System.Windows.Controls.Slider ThirdSlider;
+        
+        internal System.Windows.Controls.Label ThirdSliderLabel;
+        
+        internal System.Windows.Controls.CheckBox RecurseCheckBox;
+        
+        internal System.Windows.Controls.ComboBox SortComboBox;
+        
+        internal System.Windows.Controls.ComboBox FilterComboBox;
+        
+        internal System.Windows.Controls.Button FourthTabButtonTwo;
+        
+        internal System.Windows.Controls.Primitives.Popup FourthTabPopup;
+        
+        internal System.Windows.Controls.Border FourthTabPopupBorder;
+        
+        internal System.Windows.Controls.StackPanel FourthTabPopupPanel;
+        
+        internal System.Windows.Controls.TextBlock FourthTabPopupTextOne;
+        
+        internal System.Windows.Controls.TextBlock FourthTabPopupTextTwo;
+        
+        internal System.Windows.Controls.TextBlock FourthTabPopupTextThree;
+        
+        internal System.Windows.Controls.TextBlock FourthTabPopupTextFour;
+        
+        internal System.Windows.Controls.TextBlock FourthTabPopupTextFive;
+        
+        internal System.Windows.Controls.TextBlock FourthTabPopupTextSix;
+        
+        internal System.Windows.Controls.TextBlock FourthTabPopupTextSeven;
+        
+        internal System.Windows.Controls.TextBlock FourthTabPopupTextEight;
+        
+        internal System.Windows.Controls.TextBlock FourthTabPopupTextNine;
+        
+        internal System.Windows.Controls.TextBlock FourthTabPopupTextTen;
+        
+        internal System.Windows.Controls.TextBlock FourthTabPopupTextEleven;
+        
+        internal System.Windows.Controls.TextBlock FourthTabPopupTextTwelve;
+        
+        internal System.Windows.Controls.TextBlock FourthTabPopupTextThirteen;
+        
+        internal System.Windows.Controls.TextBlock FourthTabPopupTextFourteen;
+        
+        internal System.Windows.Controls.Button FourthTabButtonThree;
+        
+        internal System.Windows.Controls.Expander FourthTabExpanderTwo;
+        
+        internal System.Windows.Controls.ComboBox FourthTabComboBox;
+        
+        internal System.Windows.Controls.Button FourthTabButtonFour;
+        
+        internal System.Windows.Controls.Button FourthTabButtonFive;
+        
+        internal System.Windows.Controls.Primitives.Popup FifthPopup;
+        
+        internal System.Windows.Controls.Border FifthPopupBorder;
+        
+        internal System.Windows.Controls.StackPanel FifthPopupPanel;
+        
+        internal System.Windows.Controls.TextBlock FifthPopupTextOne;
+        
+        internal System.Windows.Controls.TextBlock FifthPopupTextTwo;
+        
+        internal System.Windows.Controls.TextBlock FifthPopupTextThree;
+        
+        internal System.Windows.Controls.Button FifthPopupButton;
+        
+        internal System.Windows.Controls.Primitives.Popup SixthPopup;
+        
+        internal System.Windows.Controls.Border SixthPopupBorder;
+        
+        internal System.Windows.Controls.StackPanel SixthPopupPanel;
+        
+        internal System.Windows.Controls.TextBlock SixthPopupTextOne;
+        
+        internal System.Windows.Controls.TextBlock SixthPopupTextTwo;
+        
+        internal System.Windows.Controls.ListBox SixthPopupList;
+        
+        internal System.Windows.Controls.Button SixthPopupButton;
+        
+        internal System.Windows.Controls.Expander SixthPopupExpander;
+        
+        internal System.Windows.Controls.Expander SeventhExpander;
+        
+        internal System.Windows.Controls.TextBlock SeventhText;
+        
+        internal System.Windows.Controls.Label SeventhLabelOne;
+        
+        internal System.Windows.Controls.Label SeventhLabelTwo;
+        
+        internal System.Windows.Controls.Button SeventhButton;
+        
+        internal System.Windows.Controls.Primitives.Popup SeventhPopup;
+        
+        internal System.Windows.Controls.Border SeventhPopupBorder;
+        
+        internal System.Windows.Controls.StackPanel SeventhPopupPanel;
+        
+        internal System.Windows.Controls.TextBlock SeventhPopupText;
+        
+        internal System.Windows.Controls.Button SeventhPopupButton;
+        
+        internal System.Windows.Controls.Expander EighthExpander;
+        
+        internal System.Windows.Controls.TextBlock WindowTitleText;
+        
+        internal System.Windows.Controls.Button EighthButtonOne;
+        
+        internal System.Windows.Controls.Button EighthButtonTwo;
+        
+        private bool IsClosing;
+        
         [System.Diagnostics.DebuggerNonUserCodeAttribute()]
         [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Never)]
         void System.Windows.Markup.IComponentConnector.Connect(int connectionId, object target) {
