@@ -66,11 +66,11 @@ Friend Class Folders
                             _vstrInstallDir = CStr(Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\Wow6432Node\SYRINOR", "InstallDir", Nothing))
                     End Select
                     ' A candidate path is accepted only if the add-in file exists in it. If no
-                    ' key passes, the value read from the last key stays, even when the file
-                    ' is absent there.
+                    ' key passes, the result is empty, and GetInstallDirectory throws.
                     If (Not String.IsNullOrEmpty(_vstrInstallDir) AndAlso System.IO.File.Exists(IO.Path.Combine(_vstrInstallDir, SharedConstant.syrinorBestPracticeModellingXLAShortFileNameStr))) Then
                         Exit For
                     End If
+                    _vstrInstallDir = String.Empty
                 Next
 
             Catch ex_Reg As Exception
