@@ -17,7 +17,7 @@ namespace ixroVel
                 // Accounts are loaded before any rows are added, so the rows can be matched
                 // against the full account list.
                 currentPlugin.LoadAllAccounts();
-                finstatementreport = new ixroVel.FinancialStatementReport(pelreFen.FinancialStatement.IncomeStatement,
+                finstatementreport = new ixroVel.FinancialStatementReport(pelreFen.FinancialStatement.Income,
                     per, dtStart, dtEnd, term);
                 // Returns false when the period number is not positive or the service returns no
                 // report, which turns into the exception below.

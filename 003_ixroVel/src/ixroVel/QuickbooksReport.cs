@@ -112,15 +112,14 @@ namespace ixroVel
                                             // For a heading-derived identifier there is no account
                                             // lookup, so class and type come only from AddRow and
                                             // the text tests below.
-                                            finsrTarget1 = finstatementreportTarget.AddRow(strRowIdentifier, strTitleOrHeading, finstatementreportTarget.Term);
+                                            finsrTarget1 = finstatementreportTarget.AddRow(strRowIdentifier, strTitleOrHeading, finstatementreportTarget.Term, false, null, null);
                                             if (finsrTarget1 != null)
                                             {
-                                                if (finsrTarget1.Data.Length > 0)
+                                                if (finsrTarget1.Data.Length > 0 && periodNumber <= finsrTarget1.Data.Length)
                                                 {
-                                                    // A newly added row gets the value in its lowest
-                                                    // slot, whatever periodNumber is. Only a row that
-                                                    // already exists is written at periodNumber - 1.
-                                                    finsrTarget1.Data[finsrTarget1.Data.GetLowerBound(0)] = FinancialStatementReport.DoubleFromString(strData);
+                                                    // A newly added row gets the value in its
+                                                    // period's slot, as a row that already exists does.
+                                                    finsrTarget1.Data[periodNumber - 1] = FinancialStatementReport.DoubleFromString(strData);
                                                 }
                                                 if (fBalanceSheet)
                                                 {
@@ -131,7 +130,7 @@ namespace ixroVel
                                                     if (strTitleOrHeading.Contains("Total Equity") ||
                                                         strTitleOrHeading.Contains("Total shareholders' equity"))
                                                     {
-                                                        finsrTarget1.AccountType = AccountType.ABSCLASSREPORT_CONTROL;
+                                                        finsrTarget1.AccountType = AccountType.BalanceSheetTotalEquity;
                                                     }
                                                 }
                                                 else
@@ -143,7 +142,7 @@ namespace ixroVel
                                                     if (strTitleOrHeading.Contains("Net Income") ||
                                                         strTitleOrHeading.Contains("Net Earnings"))
                                                     {
-                                                        finsrTarget1.AccountType = AccountType.INCOMESTATEMENTREPORT_NET_INCOME;
+                                                        finsrTarget1.AccountType = AccountType.IncomeStatementNetProfitAfterTax;
                                                     }
                                                 }
                                             }
@@ -413,167 +412,167 @@ namespace ixroVel
         /// <summary>
         /// Maps an account subtype name to the host subclass and type. Keys use the default
         /// ordinal, case-sensitive comparer, so a subtype spelled with different case falls back to
-        /// the AccountType switch. Income and expense entries use ACCSUBCLASS_NONE because the host
+        /// the AccountType switch. Income and expense entries use NoneOrOther because the host
         /// subclasses here cover only balance sheet groups. Adding a duplicate key would throw when
         /// the type initialises and make the whole class unusable.
         /// </summary>
         private static readonly Dictionary<string, AccInfo> _vmapQbSubTypeToAccInfo =
             new Dictionary<string, AccInfo>
             {
-                { "CashOnHand", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_ASSET, AccountType.ABSCLASSREPORT_BANK) },
-                { "Checking", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_ASSET, AccountType.ABSCLASSREPORT_BANK) },
-                { "MoneyMarket", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_ASSET, AccountType.ABSCLASSREPORT_BANK) },
-                { "RentsHeldInTrust", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_ASSET, AccountType.ABSCLASSREPORT_BANK) },
-                { "Savings", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_ASSET, AccountType.ABSCLASSREPORT_BANK) },
-                { "TrustAccounts", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_ASSET, AccountType.ABSCLASSREPORT_BANK) },
+                { "CashOnHand", new AccInfo(AccountSubClass.CurrentAsset, AccountType.BalanceSheetCashClosingBalance) },
+                { "Checking", new AccInfo(AccountSubClass.CurrentAsset, AccountType.BalanceSheetCashClosingBalance) },
+                { "MoneyMarket", new AccInfo(AccountSubClass.CurrentAsset, AccountType.BalanceSheetCashClosingBalance) },
+                { "RentsHeldInTrust", new AccInfo(AccountSubClass.CurrentAsset, AccountType.BalanceSheetCashClosingBalance) },
+                { "Savings", new AccInfo(AccountSubClass.CurrentAsset, AccountType.BalanceSheetCashClosingBalance) },
+                { "TrustAccounts", new AccInfo(AccountSubClass.CurrentAsset, AccountType.BalanceSheetCashClosingBalance) },
 
-                { "AllowanceForBadDebts", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_ASSET, AccountType.ABSCLASSREPORT_OCASSET) },
-                { "DevelopmentCosts", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_ASSET, AccountType.ABSCLASSREPORT_OCASSET) },
-                { "EmployeeCashAdvances", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_ASSET, AccountType.ABSCLASSREPORT_OCASSET) },
-                { "OtherCurrentAssets", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_ASSET, AccountType.ABSCLASSREPORT_OCASSET) },
+                { "AllowanceForBadDebts", new AccInfo(AccountSubClass.CurrentAsset, AccountType.BalanceSheetOtherCurrentAssets) },
+                { "DevelopmentCosts", new AccInfo(AccountSubClass.CurrentAsset, AccountType.BalanceSheetOtherCurrentAssets) },
+                { "EmployeeCashAdvances", new AccInfo(AccountSubClass.CurrentAsset, AccountType.BalanceSheetOtherCurrentAssets) },
+                { "OtherCurrentAssets", new AccInfo(AccountSubClass.CurrentAsset, AccountType.BalanceSheetOtherCurrentAssets) },
 
-                { "Inventory", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_ASSET, AccountType.ABSCLASSREPORT_ACCOUNTINGRULESPROVIDER_OR_INVENTORYASSET) },
+                { "Inventory", new AccInfo(AccountSubClass.CurrentAsset, AccountType.BalanceSheetInventory) },
 
-                { "Investment_MortgageRealEstateLoans", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_ASSET, AccountType.ABSCLASSREPORT_OCASSET) },
-                { "Investment_Other", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_ASSET, AccountType.ABSCLASSREPORT_OCASSET) },
-                { "Investment_TaxExemptSecurities", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_ASSET, AccountType.ABSCLASSREPORT_OCASSET) },
-                { "Investment_USGovernmentObligations", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_ASSET, AccountType.ABSCLASSREPORT_OCASSET) },
+                { "Investment_MortgageRealEstateLoans", new AccInfo(AccountSubClass.CurrentAsset, AccountType.BalanceSheetOtherCurrentAssets) },
+                { "Investment_Other", new AccInfo(AccountSubClass.CurrentAsset, AccountType.BalanceSheetOtherCurrentAssets) },
+                { "Investment_TaxExemptSecurities", new AccInfo(AccountSubClass.CurrentAsset, AccountType.BalanceSheetOtherCurrentAssets) },
+                { "Investment_USGovernmentObligations", new AccInfo(AccountSubClass.CurrentAsset, AccountType.BalanceSheetOtherCurrentAssets) },
 
-                { "LoansToOfficers", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_ASSET, AccountType.ABSCLASSREPORT_OCASSET) },
-                { "LoansToOthers", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_ASSET, AccountType.ABSCLASSREPORT_OCASSET) },
-                { "LoansToStockholders", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_ASSET, AccountType.ABSCLASSREPORT_OCASSET) },
+                { "LoansToOfficers", new AccInfo(AccountSubClass.CurrentAsset, AccountType.BalanceSheetOtherCurrentAssets) },
+                { "LoansToOthers", new AccInfo(AccountSubClass.CurrentAsset, AccountType.BalanceSheetOtherCurrentAssets) },
+                { "LoansToStockholders", new AccInfo(AccountSubClass.CurrentAsset, AccountType.BalanceSheetOtherCurrentAssets) },
                 
-                { "PrepaidExpenses", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_ASSET, AccountType.ABSCLASSREPORT_OCASSET) },
-                { "Retainage", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_ASSET, AccountType.ABSCLASSREPORT_OCASSET) },
-                { "UndepositedFunds", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_ASSET, AccountType.ABSCLASSREPORT_OCASSET) },
+                { "PrepaidExpenses", new AccInfo(AccountSubClass.CurrentAsset, AccountType.BalanceSheetOtherCurrentAssets) },
+                { "Retainage", new AccInfo(AccountSubClass.CurrentAsset, AccountType.BalanceSheetOtherCurrentAssets) },
+                { "UndepositedFunds", new AccInfo(AccountSubClass.CurrentAsset, AccountType.BalanceSheetOtherCurrentAssets) },
 
-                { "AccumulatedDepletion", new AccInfo(AccountSubClass.ACCSUBCLASS_FIXED_ASSET, AccountType.ABSCLASSREPORT_FIXASSET) },
-                { "AccumulatedDepreciation", new AccInfo(AccountSubClass.ACCSUBCLASS_FIXED_ASSET, AccountType.ABSCLASSREPORT_FIXASSET) },
-                { "DepletableAssets", new AccInfo(AccountSubClass.ACCSUBCLASS_FIXED_ASSET, AccountType.ABSCLASSREPORT_FIXASSET) },
+                { "AccumulatedDepletion", new AccInfo(AccountSubClass.NonCurrentAsset, AccountType.BalanceSheetBookAssets) },
+                { "AccumulatedDepreciation", new AccInfo(AccountSubClass.NonCurrentAsset, AccountType.BalanceSheetBookAssets) },
+                { "DepletableAssets", new AccInfo(AccountSubClass.NonCurrentAsset, AccountType.BalanceSheetBookAssets) },
 
-                { "FurnitureAndFixtures", new AccInfo(AccountSubClass.ACCSUBCLASS_FIXED_ASSET, AccountType.ABSCLASSREPORT_FIXASSET) },
-                { "Land", new AccInfo(AccountSubClass.ACCSUBCLASS_FIXED_ASSET, AccountType.ABSCLASSREPORT_FIXASSET) },
-                { "LeaseholdImprovements", new AccInfo(AccountSubClass.ACCSUBCLASS_FIXED_ASSET, AccountType.ABSCLASSREPORT_FIXASSET) },
-                { "OtherFixedAssets", new AccInfo(AccountSubClass.ACCSUBCLASS_FIXED_ASSET, AccountType.ABSCLASSREPORT_FIXASSET) },
+                { "FurnitureAndFixtures", new AccInfo(AccountSubClass.NonCurrentAsset, AccountType.BalanceSheetBookAssets) },
+                { "Land", new AccInfo(AccountSubClass.NonCurrentAsset, AccountType.BalanceSheetBookAssets) },
+                { "LeaseholdImprovements", new AccInfo(AccountSubClass.NonCurrentAsset, AccountType.BalanceSheetBookAssets) },
+                { "OtherFixedAssets", new AccInfo(AccountSubClass.NonCurrentAsset, AccountType.BalanceSheetBookAssets) },
 
-                { "AccumulatedAmortization", new AccInfo(AccountSubClass.ACCSUBCLASS_FIXED_ASSET, AccountType.ABSCLASSREPORT_AST) },
-                { "Buildings", new AccInfo(AccountSubClass.ACCSUBCLASS_FIXED_ASSET, AccountType.ABSCLASSREPORT_FIXASSET) },
-                { "IntangibleAssets", new AccInfo(AccountSubClass.ACCSUBCLASS_FIXED_ASSET, AccountType.ABSCLASSREPORT_AST) },
+                { "AccumulatedAmortization", new AccInfo(AccountSubClass.NonCurrentAsset, AccountType.BalanceSheetBookIntangibles) },
+                { "Buildings", new AccInfo(AccountSubClass.NonCurrentAsset, AccountType.BalanceSheetBookAssets) },
+                { "IntangibleAssets", new AccInfo(AccountSubClass.NonCurrentAsset, AccountType.BalanceSheetBookIntangibles) },
 
-                { "MachineryAndEquipment", new AccInfo(AccountSubClass.ACCSUBCLASS_FIXED_ASSET, AccountType.ABSCLASSREPORT_FIXASSET) },
-                { "Vehicles", new AccInfo(AccountSubClass.ACCSUBCLASS_FIXED_ASSET, AccountType.ABSCLASSREPORT_FIXASSET) },
+                { "MachineryAndEquipment", new AccInfo(AccountSubClass.NonCurrentAsset, AccountType.BalanceSheetBookAssets) },
+                { "Vehicles", new AccInfo(AccountSubClass.NonCurrentAsset, AccountType.BalanceSheetBookAssets) },
 
-                { "LeaseBuyout", new AccInfo(AccountSubClass.ACCSUBCLASS_FIXED_ASSET, AccountType.ABSCLASSREPORT_OASSET) },
-                { "OtherLongTermAssets", new AccInfo(AccountSubClass.ACCSUBCLASS_FIXED_ASSET, AccountType.ABSCLASSREPORT_OASSET) },
-                { "SecurityDeposits", new AccInfo(AccountSubClass.ACCSUBCLASS_FIXED_ASSET, AccountType.ABSCLASSREPORT_OASSET) },
+                { "LeaseBuyout", new AccInfo(AccountSubClass.NonCurrentAsset, AccountType.BalanceSheetOtherNonCurrentAssets) },
+                { "OtherLongTermAssets", new AccInfo(AccountSubClass.NonCurrentAsset, AccountType.BalanceSheetOtherNonCurrentAssets) },
+                { "SecurityDeposits", new AccInfo(AccountSubClass.NonCurrentAsset, AccountType.BalanceSheetOtherNonCurrentAssets) },
 
-                { "AccumulatedAmortizationOfOtherAssets", new AccInfo(AccountSubClass.ACCSUBCLASS_FIXED_ASSET, AccountType.ABSCLASSREPORT_AST) },
-                { "Goodwill", new AccInfo(AccountSubClass.ACCSUBCLASS_FIXED_ASSET, AccountType.ABSCLASSREPORT_AST) },
-                { "Licenses", new AccInfo(AccountSubClass.ACCSUBCLASS_FIXED_ASSET, AccountType.ABSCLASSREPORT_AST) },
-                { "OrganizationalCosts", new AccInfo(AccountSubClass.ACCSUBCLASS_FIXED_ASSET, AccountType.ABSCLASSREPORT_OASSET) },
+                { "AccumulatedAmortizationOfOtherAssets", new AccInfo(AccountSubClass.NonCurrentAsset, AccountType.BalanceSheetBookIntangibles) },
+                { "Goodwill", new AccInfo(AccountSubClass.NonCurrentAsset, AccountType.BalanceSheetBookIntangibles) },
+                { "Licenses", new AccInfo(AccountSubClass.NonCurrentAsset, AccountType.BalanceSheetBookIntangibles) },
+                { "OrganizationalCosts", new AccInfo(AccountSubClass.NonCurrentAsset, AccountType.BalanceSheetOtherNonCurrentAssets) },
 
-                { "AccountsReceivable", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_ASSET, AccountType.ABSCLASSREPORT_ARACCT) },
+                { "AccountsReceivable", new AccInfo(AccountSubClass.CurrentAsset, AccountType.BalanceSheetTradeDebtors) },
 
-                { "OpeningBalanceEquity", new AccInfo(AccountSubClass.ACCSUBCLASS_EQUITY, AccountType.ABSCLASSREPORT_OWNSEQUITY) },
-                { "PartnersEquity", new AccInfo(AccountSubClass.ACCSUBCLASS_EQUITY, AccountType.ABSCLASSREPORT_PAIDINCAPITAL) },
-                { "RetainedEarnings", new AccInfo(AccountSubClass.ACCSUBCLASS_EQUITY, AccountType.ABSCLASSREPORT_RETAINEDEARN) },
+                { "OpeningBalanceEquity", new AccInfo(AccountSubClass.Equity, AccountType.BalanceSheetOrdinaryEquity) },
+                { "PartnersEquity", new AccInfo(AccountSubClass.Equity, AccountType.BalanceSheetOrdinaryEquity) },
+                { "RetainedEarnings", new AccInfo(AccountSubClass.Equity, AccountType.BalanceSheetRetainedProfitsOpeningBalance) },
 
-                { "AccumulatedAdjustment", new AccInfo(AccountSubClass.ACCSUBCLASS_EQUITY, AccountType.ABSCLASSREPORT_RETAINEDEARN) },
+                { "AccumulatedAdjustment", new AccInfo(AccountSubClass.Equity, AccountType.BalanceSheetRetainedProfitsOpeningBalance) },
 
-                { "OwnersEquity", new AccInfo(AccountSubClass.ACCSUBCLASS_EQUITY, AccountType.ABSCLASSREPORT_OWNSEQUITY) },
-                { "PaidInCapitalOrSurplus", new AccInfo(AccountSubClass.ACCSUBCLASS_EQUITY, AccountType.ABSCLASSREPORT_PAIDINCAPITAL) },
-                { "PartnerContributions", new AccInfo(AccountSubClass.ACCSUBCLASS_EQUITY, AccountType.ABSCLASSREPORT_PAIDINCAPITAL) },
-                { "PartnerDistributions", new AccInfo(AccountSubClass.ACCSUBCLASS_EQUITY, AccountType.ABSCLASSREPORT_PAIDINCAPITAL) },
-                { "PreferredStock", new AccInfo(AccountSubClass.ACCSUBCLASS_EQUITY, AccountType.ABSCLASSREPORT_PAIDINCAPITAL) },
+                { "OwnersEquity", new AccInfo(AccountSubClass.Equity, AccountType.BalanceSheetOrdinaryEquity) },
+                { "PaidInCapitalOrSurplus", new AccInfo(AccountSubClass.Equity, AccountType.BalanceSheetOrdinaryEquity) },
+                { "PartnerContributions", new AccInfo(AccountSubClass.Equity, AccountType.BalanceSheetOrdinaryEquity) },
+                { "PartnerDistributions", new AccInfo(AccountSubClass.Equity, AccountType.BalanceSheetOrdinaryEquity) },
+                { "PreferredStock", new AccInfo(AccountSubClass.Equity, AccountType.BalanceSheetOrdinaryEquity) },
 
-                { "CommonStock", new AccInfo(AccountSubClass.ACCSUBCLASS_EQUITY, AccountType.ABSCLASSREPORT_OWNSEQUITY) },
-                { "TreasuryStock", new AccInfo(AccountSubClass.ACCSUBCLASS_EQUITY, AccountType.ABSCLASSREPORT_PAIDINCAPITAL) },
+                { "CommonStock", new AccInfo(AccountSubClass.Equity, AccountType.BalanceSheetOrdinaryEquity) },
+                { "TreasuryStock", new AccInfo(AccountSubClass.Equity, AccountType.BalanceSheetOrdinaryEquity) },
 
-                { "AdvertisingPromotional", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_EXPENSE) },
-                { "BadDebts", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_EXPENSE) },
-                { "BankCharges", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_EXPENSE) },
-                { "CharitableContributions", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_EXPENSE) },
-                { "Entertainment", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_EXPENSE) },
-                { "EntertainmentMeals", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_EXPENSE) },
-                { "EquipmentRental", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_EXPENSE) },
-                { "GlobalTaxExpense", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_TAXES) },
-                { "Insurance", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_EXPENSE) },
+                { "AdvertisingPromotional", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOperatingExpenditure) },
+                { "BadDebts", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOperatingExpenditure) },
+                { "BankCharges", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOperatingExpenditure) },
+                { "CharitableContributions", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOperatingExpenditure) },
+                { "Entertainment", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOperatingExpenditure) },
+                { "EntertainmentMeals", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOperatingExpenditure) },
+                { "EquipmentRental", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOperatingExpenditure) },
+                { "GlobalTaxExpense", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementTaxExpense) },
+                { "Insurance", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOperatingExpenditure) },
 
-                { "InterestPaid", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_ITEXP) },
+                { "InterestPaid", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementDebtInterestExpense) },
 
-                { "LegalProfessionalFees", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_EXPENSE) },
-                { "OfficeGeneralAdministrativeExpenses", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_EXPENSE) },
-                { "OtherMiscellaneousServiceCost", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_EXPENSE) },
-                { "PromotionalMeals", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_EXPENSE) },
-                { "RentOrLeaseOfBuildings", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_EXPENSE) },
-                { "RepairMaintenance", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_EXPENSE) },
-                { "ShippingFreightDelivery", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_EXPENSE) },
-                { "SuppliesMaterials", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_EXPENSE) },
-                { "Travel", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_EXPENSE) },
-                { "TravelMeals", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_EXPENSE) },
-                { "Utilities", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_EXPENSE) },
-                { "Auto", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_EXPENSE) },
-                { "CostOfLabor", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_EXPENSE) },
-                { "DuesSubscriptions", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_EXPENSE) },
-                { "PayrollExpenses", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_EXPENSE) },
+                { "LegalProfessionalFees", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOperatingExpenditure) },
+                { "OfficeGeneralAdministrativeExpenses", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOperatingExpenditure) },
+                { "OtherMiscellaneousServiceCost", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOperatingExpenditure) },
+                { "PromotionalMeals", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOperatingExpenditure) },
+                { "RentOrLeaseOfBuildings", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOperatingExpenditure) },
+                { "RepairMaintenance", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOperatingExpenditure) },
+                { "ShippingFreightDelivery", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOperatingExpenditure) },
+                { "SuppliesMaterials", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOperatingExpenditure) },
+                { "Travel", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOperatingExpenditure) },
+                { "TravelMeals", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOperatingExpenditure) },
+                { "Utilities", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOperatingExpenditure) },
+                { "Auto", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOperatingExpenditure) },
+                { "CostOfLabor", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOperatingExpenditure) },
+                { "DuesSubscriptions", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOperatingExpenditure) },
+                { "PayrollExpenses", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOperatingExpenditure) },
 
-                { "TaxesPaid", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_TAXES) },
+                { "TaxesPaid", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementTaxExpense) },
 
-                { "Depreciation", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_DEPRECIATIONEXPENSE) },
+                { "Depreciation", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementBookAssetsDepreciation) },
 
-                { "ExchangeGainOrLoss", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_OTH) },
-                { "OtherMiscellaneousExpense", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_OTH) },
-                { "PenaltiesSettlements", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_OTH) },
+                { "ExchangeGainOrLoss", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOtherOperatingExpenditure) },
+                { "OtherMiscellaneousExpense", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOtherOperatingExpenditure) },
+                { "PenaltiesSettlements", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOtherOperatingExpenditure) },
 
-                { "Amortization", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_AMT) },
+                { "Amortization", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementBookIntangiblesAmortization) },
 
-                { "EquipmentRentalCos", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_COS) },
-                { "OtherCostsOfServiceCos", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_COS) },
-                { "ShippingFreightDeliveryCos", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_COS) },
-                { "SuppliesMaterialsCogs", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_COS) },
-                { "CostOfLaborCos", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_COS) },
+                { "EquipmentRentalCos", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementCostOfGoodsSold) },
+                { "OtherCostsOfServiceCos", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementCostOfGoodsSold) },
+                { "ShippingFreightDeliveryCos", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementCostOfGoodsSold) },
+                { "SuppliesMaterialsCogs", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementCostOfGoodsSold) },
+                { "CostOfLaborCos", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementCostOfGoodsSold) },
 
-                { "AccountsPayable", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_LIABILITY, AccountType.ABSCLASSREPORT_ACCTPAYABLE) },
-                { "CreditCard", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_LIABILITY, AccountType.ABSCLASSREPORT_ACCTPAYABLE) },
+                { "AccountsPayable", new AccInfo(AccountSubClass.CurrentLiability, AccountType.BalanceSheetTradeCreditors) },
+                { "CreditCard", new AccInfo(AccountSubClass.CurrentLiability, AccountType.BalanceSheetTradeCreditors) },
 
-                { "NotesPayable", new AccInfo(AccountSubClass.ACCSUBCLASS_LONG_TERM_LIABILITY, AccountType.ABSCLASSREPORT_LOANPAYABLE) },
-                { "OtherLongTermLiabilities", new AccInfo(AccountSubClass.ACCSUBCLASS_LONG_TERM_LIABILITY, AccountType.ABSCLASSREPORT_OTHERLONGTERMLIAB) },
-                { "ShareholderNotesPayable", new AccInfo(AccountSubClass.ACCSUBCLASS_LONG_TERM_LIABILITY, AccountType.ABSCLASSREPORT_OTHERLONGTERMLIAB) },
+                { "NotesPayable", new AccInfo(AccountSubClass.NonCurrentLiability, AccountType.BalanceSheetDebt) },
+                { "OtherLongTermLiabilities", new AccInfo(AccountSubClass.NonCurrentLiability, AccountType.BalanceSheetOtherNonCurrentLiabilities) },
+                { "ShareholderNotesPayable", new AccInfo(AccountSubClass.NonCurrentLiability, AccountType.BalanceSheetOtherNonCurrentLiabilities) },
 
-                { "DirectDepositPayable", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_LIABILITY, AccountType.ABSCLASSREPORT_OCLIAB) },
-                { "LineOfCredit", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_LIABILITY, AccountType.ABSCLASSREPORT_OCLIAB) },
-                { "LoanPayable", new AccInfo(AccountSubClass.ACCSUBCLASS_LONG_TERM_LIABILITY, AccountType.ABSCLASSREPORT_LOANPAYABLE) },
+                { "DirectDepositPayable", new AccInfo(AccountSubClass.CurrentLiability, AccountType.BalanceSheetOtherCurrentLiabilities) },
+                { "LineOfCredit", new AccInfo(AccountSubClass.CurrentLiability, AccountType.BalanceSheetOtherCurrentLiabilities) },
+                { "LoanPayable", new AccInfo(AccountSubClass.NonCurrentLiability, AccountType.BalanceSheetDebt) },
 
-                { "GlobalTaxPayable", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_LIABILITY, AccountType.ABSCLASSREPORT_OTHERCURRENTLIAB) },
-                { "GlobalTaxSuspense", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_LIABILITY, AccountType.ABSCLASSREPORT_OTHERCURRENTLIAB) },
+                { "GlobalTaxPayable", new AccInfo(AccountSubClass.CurrentLiability, AccountType.BalanceSheetOtherCurrentLiabilities) },
+                { "GlobalTaxSuspense", new AccInfo(AccountSubClass.CurrentLiability, AccountType.BalanceSheetOtherCurrentLiabilities) },
 
-                { "OtherCurrentLiabilities", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_LIABILITY, AccountType.ABSCLASSREPORT_OCLIAB) },
-                { "PayrollClearing", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_LIABILITY, AccountType.ABSCLASSREPORT_PAYROLLLIAB) },
-                { "PayrollTaxPayable", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_LIABILITY, AccountType.ABSCLASSREPORT_PAYROLLLIAB) },
-                { "PrepaidExpensesPayable", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_LIABILITY, AccountType.ABSCLASSREPORT_OCLIAB) },
-                { "RentsInTrustLiability", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_LIABILITY, AccountType.ABSCLASSREPORT_OCLIAB) },
-                { "TrustAccountsLiabilities", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_LIABILITY, AccountType.ABSCLASSREPORT_OCLIAB) },
+                { "OtherCurrentLiabilities", new AccInfo(AccountSubClass.CurrentLiability, AccountType.BalanceSheetOtherCurrentLiabilities) },
+                { "PayrollClearing", new AccInfo(AccountSubClass.CurrentLiability, AccountType.BalanceSheetEmploymentPayables) },
+                { "PayrollTaxPayable", new AccInfo(AccountSubClass.CurrentLiability, AccountType.BalanceSheetEmploymentPayables) },
+                { "PrepaidExpensesPayable", new AccInfo(AccountSubClass.CurrentLiability, AccountType.BalanceSheetOtherCurrentLiabilities) },
+                { "RentsInTrustLiability", new AccInfo(AccountSubClass.CurrentLiability, AccountType.BalanceSheetOtherCurrentLiabilities) },
+                { "TrustAccountsLiabilities", new AccInfo(AccountSubClass.CurrentLiability, AccountType.BalanceSheetOtherCurrentLiabilities) },
 
-                { "FederalIncomeTaxPayable", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_LIABILITY, AccountType.ABSCLASSREPORT_OTHERCURRENTLIAB) },
-                { "InsurancePayable", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_LIABILITY, AccountType.ABSCLASSREPORT_ACCTPAYABLE) },
+                { "FederalIncomeTaxPayable", new AccInfo(AccountSubClass.CurrentLiability, AccountType.BalanceSheetOtherCurrentLiabilities) },
+                { "InsurancePayable", new AccInfo(AccountSubClass.CurrentLiability, AccountType.BalanceSheetTradeCreditors) },
 
-                { "SalesTaxPayable", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_LIABILITY, AccountType.ABSCLASSREPORT_SALESTAXPAYABLE) },
+                { "SalesTaxPayable", new AccInfo(AccountSubClass.CurrentLiability, AccountType.BalanceSheetGSTPayable) },
 
-                { "StateLocalIncomeTaxPayable", new AccInfo(AccountSubClass.ACCSUBCLASS_CURRENT_LIABILITY, AccountType.ABSCLASSREPORT_OTHERCURRENTLIAB) },
+                { "StateLocalIncomeTaxPayable", new AccInfo(AccountSubClass.CurrentLiability, AccountType.BalanceSheetOtherCurrentLiabilities) },
 
-                { "NonProfitIncome", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_INC) },
-                { "OtherPrimaryIncome", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_INC) },
-                { "SalesOfProductIncome", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_INC) },
-                { "ServiceFeeIncome", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_INC) },
-                { "DiscountsRefundsGiven", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_INC) },
+                { "NonProfitIncome", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementRevenue) },
+                { "OtherPrimaryIncome", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementRevenue) },
+                { "SalesOfProductIncome", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementRevenue) },
+                { "ServiceFeeIncome", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementRevenue) },
+                { "DiscountsRefundsGiven", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementRevenue) },
 
-                { "DividendIncome", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_INTEXPSREPORT_OTHERMISCINCOME) },
+                { "DividendIncome", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOtherRevenue) },
 
-                { "InterestEarned", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_INTEXPSREPORT_INTINCOME) },
+                { "InterestEarned", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementInterestOnCash) },
 
-                { "OtherInvestmentIncome", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_INTEXPSREPORT_OTHERMISCINCOME) },
-                { "OtherMiscellaneousIncome", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_INTEXPSREPORT_OTHERMISCINCOME) },
-                { "TaxExemptInterest", new AccInfo(AccountSubClass.ACCSUBCLASS_NONE, AccountType.ABSCLASSREPORT_INTEXPSREPORT_OTHERMISCINCOME) }
+                { "OtherInvestmentIncome", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOtherRevenue) },
+                { "OtherMiscellaneousIncome", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOtherRevenue) },
+                { "TaxExemptInterest", new AccInfo(AccountSubClass.NoneOrOther, AccountType.IncomeStatementOtherRevenue) }
             };
 
         /// <summary>
@@ -604,23 +603,23 @@ namespace ixroVel
             switch (qbclass)
             {
                 case AccountClassificationEnum.Asset:
-                    accresult = AccountClass.ACCCLASS_ASSET;
+                    accresult = AccountClass.Asset;
                     break;
 
                 case AccountClassificationEnum.Liability:
-                    accresult = AccountClass.ACCCLASS_LIABILITY;
+                    accresult = AccountClass.Liability;
                     break;
 
                 case AccountClassificationEnum.Equity:
-                    accresult = AccountClass.ACCCLASS_EQUITY;
+                    accresult = AccountClass.Equity;
                     break;
 
                 case AccountClassificationEnum.Revenue:
-                    accresult = AccountClass.ACCCLASS_REVENUE;
+                    accresult = AccountClass.Revenue;
                     break;
 
                 case AccountClassificationEnum.Expense:
-                    accresult = AccountClass.ACCCLASS_EXPENSE;
+                    accresult = AccountClass.Expense;
                     break;
 
                 default:
@@ -651,84 +650,84 @@ namespace ixroVel
                 switch (qbaccSource.AccountType)
                 {
                     case AccountTypeEnum.Income:
-                        accountsubclRow = AccountSubClass.ACCSUBCLASS_NONE;
-                        accRow = AccountType.ABSCLASSREPORT_INC;
+                        accountsubclRow = AccountSubClass.NoneOrOther;
+                        accRow = AccountType.IncomeStatementRevenue;
                         break;
 
                     case AccountTypeEnum.CostofGoodsSold:
-                        accountsubclRow = AccountSubClass.ACCSUBCLASS_NONE;
-                        accRow = AccountType.ABSCLASSREPORT_COS;
+                        accountsubclRow = AccountSubClass.NoneOrOther;
+                        accRow = AccountType.IncomeStatementCostOfGoodsSold;
                         break;
 
                     case AccountTypeEnum.Expense:
-                        accountsubclRow = AccountSubClass.ACCSUBCLASS_NONE;
-                        accRow = AccountType.ABSCLASSREPORT_EXPENSE;
+                        accountsubclRow = AccountSubClass.NoneOrOther;
+                        accRow = AccountType.IncomeStatementOperatingExpenditure;
                         break;
 
                     case AccountTypeEnum.OtherExpense:
-                        accountsubclRow = AccountSubClass.ACCSUBCLASS_NONE;
-                        accRow = AccountType.ABSCLASSREPORT_OTH;
+                        accountsubclRow = AccountSubClass.NoneOrOther;
+                        accRow = AccountType.IncomeStatementOtherOperatingExpenditure;
                         break;
 
                     case AccountTypeEnum.OtherIncome:
-                        accountsubclRow = AccountSubClass.ACCSUBCLASS_NONE;
-                        accRow = AccountType.ABSCLASSREPORT_INTEXPSREPORT_OTHERMISCINCOME;
+                        accountsubclRow = AccountSubClass.NoneOrOther;
+                        accRow = AccountType.IncomeStatementOtherRevenue;
                         break;
 
                     case AccountTypeEnum.Bank:
-                        accountsubclRow = AccountSubClass.ACCSUBCLASS_CURRENT_ASSET;
-                        accRow = AccountType.ABSCLASSREPORT_BANK;
+                        accountsubclRow = AccountSubClass.CurrentAsset;
+                        accRow = AccountType.BalanceSheetCashClosingBalance;
                         break;
 
                     case AccountTypeEnum.AccountsReceivable:
-                        accountsubclRow = AccountSubClass.ACCSUBCLASS_CURRENT_ASSET;
-                        accRow = AccountType.ABSCLASSREPORT_ARACCT;
+                        accountsubclRow = AccountSubClass.CurrentAsset;
+                        accRow = AccountType.BalanceSheetTradeDebtors;
                         break;
 
                     case AccountTypeEnum.Equity:
-                        accountsubclRow = AccountSubClass.ACCSUBCLASS_EQUITY;
-                        accRow = AccountType.ABSCLASSREPORT_PAIDINCAPITAL;
+                        accountsubclRow = AccountSubClass.Equity;
+                        accRow = AccountType.BalanceSheetOrdinaryEquity;
                         break;
 
                     case AccountTypeEnum.AccountsPayable:
-                        accountsubclRow = AccountSubClass.ACCSUBCLASS_CURRENT_LIABILITY;
-                        accRow = AccountType.ABSCLASSREPORT_ACCTPAYABLE;
+                        accountsubclRow = AccountSubClass.CurrentLiability;
+                        accRow = AccountType.BalanceSheetTradeCreditors;
                         break;
 
                     case AccountTypeEnum.CreditCard:
-                        accountsubclRow = AccountSubClass.ACCSUBCLASS_CURRENT_LIABILITY;
-                        accRow = AccountType.ABSCLASSREPORT_ACCTPAYABLE;
+                        accountsubclRow = AccountSubClass.CurrentLiability;
+                        accRow = AccountType.BalanceSheetTradeCreditors;
                         break;
 
                     case AccountTypeEnum.OtherAsset:
-                        accountsubclRow = AccountSubClass.ACCSUBCLASS_FIXED_ASSET;
-                        accRow = AccountType.ABSCLASSREPORT_OASSET;
+                        accountsubclRow = AccountSubClass.NonCurrentAsset;
+                        accRow = AccountType.BalanceSheetOtherNonCurrentAssets;
                         break;
 
                     case AccountTypeEnum.FixedAsset:
-                        accountsubclRow = AccountSubClass.ACCSUBCLASS_FIXED_ASSET;
-                        accRow = AccountType.ABSCLASSREPORT_FIXASSET;
+                        accountsubclRow = AccountSubClass.NonCurrentAsset;
+                        accRow = AccountType.BalanceSheetBookAssets;
                         break;
 
                     case AccountTypeEnum.OtherCurrentLiability:
-                        accountsubclRow = AccountSubClass.ACCSUBCLASS_CURRENT_LIABILITY;
-                        accRow = AccountType.ABSCLASSREPORT_OCLIAB;
+                        accountsubclRow = AccountSubClass.CurrentLiability;
+                        accRow = AccountType.BalanceSheetOtherCurrentLiabilities;
                         break;
 
                     case AccountTypeEnum.OtherCurrentAsset:
-                        accountsubclRow = AccountSubClass.ACCSUBCLASS_CURRENT_ASSET;
-                        accRow = AccountType.ABSCLASSREPORT_OCASSET;
+                        accountsubclRow = AccountSubClass.CurrentAsset;
+                        accRow = AccountType.BalanceSheetOtherCurrentAssets;
                         break;
 
                     case AccountTypeEnum.LongTermLiability:
-                        accountsubclRow = AccountSubClass.ACCSUBCLASS_LONG_TERM_LIABILITY;
-                        accRow = AccountType.ABSCLASSREPORT_OTHERLONGTERMLIAB;
+                        accountsubclRow = AccountSubClass.NonCurrentLiability;
+                        accRow = AccountType.BalanceSheetOtherNonCurrentLiabilities;
                         break;
                     // Non-posting accounts get no subclass and no specific type rather than an
                     // error.
                     case AccountTypeEnum.NonPosting:
-                        accountsubclRow = AccountSubClass.ACCSUBCLASS_NONE;
-                        accRow = AccountType.ABSCLASSREPORT_NONE;
+                        accountsubclRow = AccountSubClass.NoneOrOther;
+                        accRow = AccountType.NoneOrOther;
                         break;
                     default:
                         // An account type missing from this switch throws a plain Exception, which

@@ -19,18 +19,19 @@ namespace ixroVel
     /// </summary>
     class ConnectCloud
     {
-        // the Connect Cloud web server and url paths to the Connect Cloud service...
-        private const string _strConnectServiceEndpoint       = "https://connect.example";
+        // the Connect Cloud web server and url paths to the Connect Cloud service; the environment
+        // variable IXROVEL_CONNECT_URL points a run at another server, e.g. a stand-in on this machine.
+        private static string _strConnectServiceEndpoint => Environment.GetEnvironmentVariable("IXROVEL_CONNECT_URL") ?? "https://connect.example";
         /// <summary>
         /// The query string is appended to this path in Connect, so the path must not carry a query
         /// of its own.
         /// </summary>
-        private const string _strConnectServiceEndpointIndex  = _strConnectServiceEndpoint+"/index.php";
+        private static string _strConnectServiceEndpointIndex => _strConnectServiceEndpoint+"/index.php";
         /// <summary>
         /// FetchAuthentication adds only user_key to this path; the response body must be XML whose
         /// root element is connect.
         /// </summary>
-        private const string _strConnectServiceEndpointFetch  = _strConnectServiceEndpoint+"/fetch.php";
+        private static string _strConnectServiceEndpointFetch => _strConnectServiceEndpoint+"/fetch.php";
 
         /// <summary>
         /// Logon to the SYRINOR Connet web service to then display access token and user informaiton
@@ -355,7 +356,7 @@ namespace ixroVel
             IFinancialStatementReportRow finsrr = null;
 
             // maybe the expected account type has been returned; see if it matches what is already added
-            if (accRow != AccountType.NotSet)
+            if (accRow != AccountType.NoneOrOther)
             {
                 // this row matches the account type that was sought
                 IFinancialStatementReportRow finsrrMatching = null;
@@ -576,7 +577,7 @@ namespace ixroVel
 
                 // A grouped row goes above the first row only when that row already has a type.
                 // Otherwise it falls through to the generic placement below.
-                if (finsrrFirstRow != null && finsrrFirstRow.AccountType != AccountType.NotSet)
+                if (finsrrFirstRow != null && finsrrFirstRow.AccountType != AccountType.NoneOrOther)
                 {
                     // The row is inserted before the first row, so after this call it becomes
                     // Rows[0] itself.
@@ -659,14 +660,14 @@ namespace ixroVel
                 // enumerating Rows here is allowed.
                 foreach (IFinancialStatementReportRow finsrrProbe in Rows)
                 {
-                    if (finsrrProbe.IsGroupedAccountsRow && finsrrProbe.AccountType == AccountType.NotSet)
+                    if (finsrrProbe.IsGroupedAccountsRow && finsrrProbe.AccountType == AccountType.NoneOrOther)
                     {
                         fFoundRow = false;
 
                         // The first pass copies from the nearest following row of the same type as
                         // the row above. If the probe is the last row, it copies from the row
                         // above directly.
-                        if (finsrrPrevious != null && finsrrPrevious.AccountType != AccountType.NotSet)
+                        if (finsrrPrevious != null && finsrrPrevious.AccountType != AccountType.NoneOrOther)
                         {
                             AccountType accBeingCriteria = finsrrPrevious.AccountType;
 
@@ -716,7 +717,7 @@ namespace ixroVel
                         }
 
                         // The second pass takes the first following row that is not a grouped row.
-                        // If that row has no type, the probe stays NotSet.
+                        // If that row has no type, the probe stays NoneOrOther.
                         if (!fFoundRow)
                         {
                             int iRow = Rows.IndexOf(finsrrProbe);
@@ -740,7 +741,7 @@ namespace ixroVel
                                     // just use the one that was not a grouped accounts row
                                     if (!finsrrCandidateRow.IsGroupedAccountsRow)
                                     {
-                                        if (finsrrCandidateRow.AccountType == AccountType.NotSet)
+                                        if (finsrrCandidateRow.AccountType == AccountType.NoneOrOther)
                                         {
                                             // if it occurs in this workflow it is an error that none of the
                                             // rows below had an account type already asssigned
@@ -962,11 +963,11 @@ namespace ixroVel
 
         private readonly bool _fIsGroupedAccountsRow;
 
-        private AccountType _acc = AccountType.NotSet;
+        private AccountType _acc = AccountType.NoneOrOther;
 
-        private AccountClass _accountcl = AccountClass.NotSet;
+        private AccountClass _accountcl = AccountClass.NoneOrOther;
 
-        private AccountSubClass _accountsubcl = AccountSubClass.NotSet;
+        private AccountSubClass _accountsubcl = AccountSubClass.NoneOrOther;
 
 		#endregion
     }

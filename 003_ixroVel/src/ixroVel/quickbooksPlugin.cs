@@ -11,7 +11,7 @@ using System.Xml.Serialization;
 
 namespace ixroVel
 {
-    class QuickbooksPlugin : pelreFen.IPlugin
+    public class QuickbooksPlugin : pelreFen.IPlugin
     {
         public string Name
         {
