@@ -5,6 +5,17 @@ public sealed class ConfigHost
 	public ConfigHost()
 	{
 	}
+
+	// Each character as its eight-bit binary code, e.g. "AB" gives "0100000101000010".
+	public static string StringToBinary(string text)
+	{
+		System.Text.StringBuilder binary = new System.Text.StringBuilder();
+		foreach (char character in text)
+		{
+			binary.Append(System.Convert.ToString(character, 2).PadLeft(8, '0'));
+		}
+		return binary.ToString();
+	}
 }
 internal sealed class Counters
 {
@@ -475,16 +486,9 @@ internal sealed class DataTableHelpers
 	public static int GetNextId(System.Data.DataTable table)
 	{
 		int nextId = 0;
-		if (table.Rows.Count > 0)
+		foreach (System.Data.DataRow dataRow in table.Rows)
 		{
-			new System.Data.DataView(table)
-			{
-				RowFilter = string.Empty,
-				Sort = StringTable.mn(1410803918)
-			};
-			System.Data.DataRow dataRow = table.Rows[table.Rows.Count - 1];
-			nextId = System.Convert.ToInt32(dataRow[StringTable.mn(1410803918)].ToString());
-			nextId++;
+			nextId = System.Math.Max(nextId, System.Convert.ToInt32(dataRow[StringTable.mn(1410803918)].ToString()) + 1);
 		}
 		return nextId;
 	}

@@ -94,6 +94,17 @@ public sealed class LicenceManager : ILicenceService
         }
     }
 
+    // The window's calls under their obfuscated names: registered, and the usage count.
+    public bool __n2c6714a2e8f9e8af0bda6093()
+    {
+        return this.IsRegistered;
+    }
+
+    public int? __n392dc97803565256c5dc08f5()
+    {
+        return this.UsageCount;
+    }
+
     /// <summary>
     /// Null until Activate has run; then empty or filled from the token items.
     /// </summary>

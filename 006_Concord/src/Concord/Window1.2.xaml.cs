@@ -428,7 +428,6 @@ namespace Concord {
             op.FileName = string.Empty;
             op.DefaultExt = StringTable.mn(1410808575);
             op.Filter = StringTable.mn(1410808564);
-            SearchState = new LicenceManager();
             bool? dialogResult = op.ShowDialog();
             if (dialogResult == true)
             {
@@ -436,8 +435,6 @@ namespace Concord {
                 DimmerBorder.Opacity = 1;
                 bool proceed;
                 proceed = false;
-                // A fresh manager is created after the dialog closes, so no state from the
-                // instance created before ShowDialog is carried over.
                 SearchState = new LicenceManager();
                 continueNonDbProcessing = SearchState.__n2c6714a2e8f9e8af0bda6093();
                 if (!continueNonDbProcessing)
@@ -803,7 +800,7 @@ namespace Concord {
             LabelsTwo.Clear();
             string dirVal = string.Empty;
             LabelsTwo = g.bz();
-            dirVal = this.GetWindowsServicePack();
+            dirVal = GetWindowsServicePack();
             LabelsTwo.Add(StringTable.mn(1410808310) + dirVal);
             ThirdTabListEight.ItemsSource = LabelsTwo;
             ThirdTabListEight.Visibility = System.Windows.Visibility.Visible;

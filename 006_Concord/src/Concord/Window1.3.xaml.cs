@@ -34,6 +34,11 @@ namespace Concord {
         {
 
             public string Label;
+
+            public bool aeb(System.Windows.Controls.RadioButton radio)
+            {
+                return radio.GroupName == this.Label;
+            }
         }
 
         // Helper for OS Version info from http://msdn2.microsoft.com/en-us/library/ms724858.aspx

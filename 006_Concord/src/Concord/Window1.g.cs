@@ -78,10 +78,7 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
         FileTable.Rows.Add(row);
         // STOP - Add default options to data table FileTable
 
-        if (System.IO.File.Exists((string)StringTable.mn(1410805464)))
-        {
-            FileTable.WriteXml((string)StringTable.mn(1410805464));
-        }
+        FileTable.WriteXml((string)StringTable.mn(1410805464));
     }
 
     private void ShowStatusMessage(bool firstMode, bool secondMode)
@@ -832,10 +829,10 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
                     }
                 }
             }
-
-            MessageLog.go(false);
-            MessageLog.gp(false);
         }
+
+        MessageLog.go(false);
+        MessageLog.gp(false);
 
         // STOP - Stop background search if the worker is asked to cancel
 

@@ -428,7 +428,7 @@ namespace Concord
 
     /// <summary>
     /// Deletes the session's selected entry by matching its rewritten id against the name column.
-    /// The first matching row is used.
+    /// The first matching row is used; when none matches, no row is deleted.
     /// </summary>
     private void DeleteSelectedRow2()
     {
@@ -436,7 +436,7 @@ namespace Concord
       if (SearchID.Contains(StringTable.Get(1410807553)))
         SearchID = SearchID.Replace(StringTable.Get(1410807553), StringTable.Get(1410805605));
       string searchTerm = SessionState.GetSearchTerm();
-      int index = 0;
+      int index = -1;
       for (int row = 0; row < ImportTable.Rows.Count; ++row)
       {
         if (ImportTable.Rows[row][StringTable.Get(1410805203)].ToString() == SearchID)
@@ -447,7 +447,8 @@ namespace Concord
       }
       // Delete followed by AcceptChanges removes the row outright before the table is written to
       // XML.
-      ImportTable.Rows[index].Delete();
+      if (index >= 0)
+        ImportTable.Rows[index].Delete();
       ImportTable.AcceptChanges();
       ImportTable.WriteXml(StringTable.Get(1410805153));
       RenameNewNameTextBox.Text = string.Empty;
@@ -504,7 +505,7 @@ namespace Concord
 
     private void OnSearchTextChanged(object sender, TextChangedEventArgs e)
     {
-      FilterState.SetFilterText(SearchBox.Text);
+      SessionState.SetFilterText(SearchBox.Text);
       ApplyFilter(SessionState.GetSearchTerm());
     }
 

@@ -1,0 +1,146 @@
+/// <summary>
+/// The entry being added: the values of the selected preview row and of the add form, read by
+/// SaveRecord, ShowSummary and ApplyFileActions.
+/// </summary>
+internal sealed class ItemCache
+{
+	private static string shortcutPath = string.Empty;
+
+	private static string group = string.Empty;
+
+	private static string name = string.Empty;
+
+	private static string version = string.Empty;
+
+	private static string path = string.Empty;
+
+	private static string description = string.Empty;
+
+	private static string linkName = string.Empty;
+
+	private static string target = string.Empty;
+
+	private static int mode;
+
+	private static int counter;
+
+	public static string fs()
+	{
+		return ItemCache.shortcutPath;
+	}
+
+	public static void fs(string value)
+	{
+		ItemCache.shortcutPath = value;
+	}
+
+	public static void fs(int value)
+	{
+		ItemCache.mode = value;
+	}
+
+	public static int aet()
+	{
+		return ItemCache.mode;
+	}
+
+	public static string ft()
+	{
+		return ItemCache.group;
+	}
+
+	public static void ft(string value)
+	{
+		ItemCache.group = value;
+	}
+
+	public static void ft(int value)
+	{
+		ItemCache.counter = value;
+	}
+
+	public static int aeu()
+	{
+		return ItemCache.counter;
+	}
+
+	public static string fu()
+	{
+		return ItemCache.name;
+	}
+
+	public static void fu(string value)
+	{
+		ItemCache.name = value;
+	}
+
+	public static string fw()
+	{
+		return ItemCache.version;
+	}
+
+	public static void fw(string value)
+	{
+		ItemCache.version = value;
+	}
+
+	public static string fx()
+	{
+		return ItemCache.path;
+	}
+
+	public static void fx(string value)
+	{
+		ItemCache.path = value;
+	}
+
+	public static string ga()
+	{
+		return ItemCache.description;
+	}
+
+	public static void ga(string value)
+	{
+		ItemCache.description = value;
+	}
+
+	public static string gc()
+	{
+		return ItemCache.linkName;
+	}
+
+	public static void gc(string value)
+	{
+		ItemCache.linkName = value;
+	}
+
+	// File name column of the selected row: the shortcut's own name for a dropped shortcut.
+	public static void fv(string value)
+	{
+		ItemCache.linkName = value;
+	}
+
+	public static void fy(string value)
+	{
+		ItemCache.target = value;
+	}
+
+	public static void gd(string value)
+	{
+		ItemCache.target = value;
+	}
+
+	public static void aes()
+	{
+		ItemCache.shortcutPath = string.Empty;
+		ItemCache.group = string.Empty;
+		ItemCache.name = string.Empty;
+		ItemCache.version = string.Empty;
+		ItemCache.path = string.Empty;
+		ItemCache.description = string.Empty;
+		ItemCache.linkName = string.Empty;
+		ItemCache.target = string.Empty;
+		ItemCache.mode = 0;
+		ItemCache.counter = 0;
+	}
+}
