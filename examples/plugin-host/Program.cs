@@ -22,6 +22,13 @@ namespace PluginHost
                 return 2;
             }
             var periods = args.Skip(3).Select(a => a.Split(':').Select(d => DateTime.ParseExact(d, "yyyy-MM-dd", CultureInfo.InvariantCulture)).ToArray()).ToArray();
+            // The plug-in's own dependencies are looked up beside it.
+            string pluginDir = System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(args[0]));
+            AppDomain.CurrentDomain.AssemblyResolve += (s, e) =>
+            {
+                string path = System.IO.Path.Combine(pluginDir, new AssemblyName(e.Name).Name + ".dll");
+                return System.IO.File.Exists(path) ? Assembly.LoadFrom(path) : null;
+            };
             Assembly assembly = Assembly.LoadFrom(args[0]);
             var pluginTypes = assembly.GetExportedTypes().Where(t => typeof(IPlugin).IsAssignableFrom(t) && !t.IsAbstract).ToList();
             if (pluginTypes.Count == 0)
@@ -34,8 +41,17 @@ namespace PluginHost
                 var plugin = (IPlugin)Activator.CreateInstance(type);
                 Console.WriteLine("plug-in {0}: {1} ({2}), icon {3}", type.FullName, plugin.Name, plugin.EndpointUrl,
                     plugin.Icon == null ? "none" : plugin.Icon.Width + "x" + plugin.Icon.Height);
-                bool codeRequired;
-                plugin.CreateConnection(args[1], args[2], out codeRequired);
+                bool codeRequired = false;
+                try
+                {
+                    plugin.CreateConnection(args[1], args[2], out codeRequired);
+                }
+                catch (System.ComponentModel.Win32Exception ex)
+                {
+                    // No browser could be started (Mono 6.8 starts none for a URL): the user opens
+                    // the sign-in page by hand, and the host goes on to authorize.
+                    Console.Error.WriteLine("CreateConnection could not open the browser: " + ex.Message);
+                }
                 if (!Authorize(plugin, codeRequired))
                 {
                     Console.Error.WriteLine("not authorized");
