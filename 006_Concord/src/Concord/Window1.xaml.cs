@@ -659,9 +659,9 @@ namespace Concord
       dataRowArray[0][StringTable.Get(1410805504)] = (object) text;
       dataRowArray[0][StringTable.Get(1410805553)] = (object) num1;
       dataRowArray[0][StringTable.Get(1410805538)] = (object) num2;
-      dataRowArray[0][StringTable.Get(1410808856)] = (object) num3;
-      dataRowArray[0][StringTable.Get(1410808840)] = (object) num4;
-      dataRowArray[0][StringTable.Get(1410808884)] = (object) num5;
+      dataRowArray[0][StringTable.Get(1410805716)] = (object) num3;
+      dataRowArray[0][StringTable.Get(1410805700)] = (object) num4;
+      dataRowArray[0][StringTable.Get(1410805744)] = (object) num5;
       dataRowArray[0][StringTable.Get(1410805662)] = (object) num8;
       dataRowArray[0][StringTable.Get(1410803845)] = (object) num9;
       dataRowArray[0][StringTable.Get(1410805695)] = (object) num10;
