@@ -132,3 +132,21 @@ Partial Public NotInheritable Class CredentialStore
     Return result
   End Function
 End Class
+
+Partial Public NotInheritable Class CredentialStore
+
+  ''' <summary>
+  ''' Entropy of the protected values; the same as the toolkit's proxy store, so both read one
+  ''' another's values.
+  ''' </summary>
+  Friend Shared Function GetEntropy() As Byte()
+    Return Encoding.ASCII.GetBytes("o6n5w4a3r2d1s0")
+  End Function
+
+  ''' <summary>
+  ''' Path of the credential key below HKEY_CURRENT_USER.
+  ''' </summary>
+  Friend Shared Function kp() As String
+    Return My.Resources.SoftwareFolder & "\" & My.Resources.MsgTitlInfo
+  End Function
+End Class

@@ -75,3 +75,17 @@ Partial Friend NotInheritable Class RetryingWebClient
     Return result
   End Function
 End Class
+
+Partial Friend NotInheritable Class RetryingWebClient
+
+  ''' <summary>
+  ''' Downloads the text at address through the proxy sign-in and retry above; Nothing on failure.
+  ''' </summary>
+  Public Overloads Function DownloadString(ByVal address As Uri) As String
+    Return DownloadString(AddressOf BaseDownloadString, address, Nothing)
+  End Function
+
+  Private Function BaseDownloadString(ByVal address As Uri, ByVal value As String) As String
+    Return MyBase.DownloadString(address)
+  End Function
+End Class

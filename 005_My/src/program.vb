@@ -19,10 +19,10 @@ Partial Module Program
     Trace.WriteLine(Assembly.GetExecutingAssembly().FullName)
 
     If (args IsNot Nothing AndAlso args.Length > 0) Then
-      argUpdate = CredentialStore.ConvStringToVersion(args(0), False)
+      argUpdate = Toolkit.VersionFromString(args(0), False)
 
       If (args.Length > 1) Then
-        argNewVersion = CredentialStore.ConvStringToVersion(args(1), False)
+        argNewVersion = Toolkit.VersionFromString(args(1), False)
 
         If (args.Length > 2) Then
           argApp = ParseFlag(args(2), False)
