@@ -412,16 +412,19 @@ namespace Concord {
             MessageLog.go(ScanPopupTextBox.Text.Trim());
         }
 
+        // Start searches with the typed extension; stop drops it.
         private void OnSubmitClick(object sender, RoutedEventArgs e) {
             ScanPopup.IsOpen = false;
             DimmerBorder.Opacity = 1;
+            ValidateSearchInput(sender, e);
         }
 
         private void OnCancelClick(object sender, RoutedEventArgs e) {
             ScanPopupTextBox.Text = string.Empty;
             MessageLog.go(string.Empty);
             LocationCombo.SelectedIndex = 0;
-            OnSubmitClick(sender, e);
+            ScanPopup.IsOpen = false;
+            DimmerBorder.Opacity = 1;
         }
 
         // Add form: the name may have 25 characters; the labels show what is left.
