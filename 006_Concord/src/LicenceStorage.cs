@@ -85,28 +85,36 @@ internal sealed class LicenceStorage : ILicenceSettings
 			}
 			else
 			{
-				// The security is copied from the base data folder and extended. The local Users
-				// group gets inherited full control, so other accounts on the machine can rewrite
-				// these files later.
-				DirectoryInfo usersProgramDataDir = new DirectoryInfo(roamingDataFolder);
-				DirectorySecurity dirSecurity = usersProgramDataDir.GetAccessControl();
-				SecurityIdentifier usersLocalGroup =
-					new SecurityIdentifier(WellKnownSidType.BuiltinUsersSid, null);
-				FileSystemAccessRule usersLocalGroupFullControlRule =
-					new FileSystemAccessRule(
-						usersLocalGroup,
-						FileSystemRights.FullControl,
-						InheritanceFlags.ContainerInherit |
-						InheritanceFlags.ObjectInherit,
-						PropagationFlags.None,
-						AccessControlType.Allow);
-				dirSecurity.AddAccessRule(usersLocalGroupFullControlRule);
+				try
+				{
+					// The security is copied from the base data folder and extended. The local Users
+					// group gets inherited full control, so other accounts on the machine can rewrite
+					// these files later.
+					DirectoryInfo usersProgramDataDir = new DirectoryInfo(roamingDataFolder);
+					DirectorySecurity dirSecurity = usersProgramDataDir.GetAccessControl();
+					SecurityIdentifier usersLocalGroup =
+						new SecurityIdentifier(WellKnownSidType.BuiltinUsersSid, null);
+					FileSystemAccessRule usersLocalGroupFullControlRule =
+						new FileSystemAccessRule(
+							usersLocalGroup,
+							FileSystemRights.FullControl,
+							InheritanceFlags.ContainerInherit |
+							InheritanceFlags.ObjectInherit,
+							PropagationFlags.None,
+							AccessControlType.Allow);
+					dirSecurity.AddAccessRule(usersLocalGroupFullControlRule);
 
-				// Setting the owner to the current account lets the creating account keep control
-				// of the new folder.
-				dirSecurity.SetOwner(WindowsIdentity.GetCurrent().User);
+					// Setting the owner to the current account lets the creating account keep control
+					// of the new folder.
+					dirSecurity.SetOwner(WindowsIdentity.GetCurrent().User);
 
-				Directory.CreateDirectory(dllDirectory, dirSecurity);
+					Directory.CreateDirectory(dllDirectory, dirSecurity);
+				}
+				catch (PlatformNotSupportedException)
+				{
+					// No access lists on this platform (Mono on Unix): the folder is made as above.
+					Directory.CreateDirectory(dllDirectory);
+				}
 			}
 		}
 
@@ -401,7 +409,7 @@ internal sealed class LicenceStorage : ILicenceSettings
     /// </summary>
     private string GetMD5Hash(string input)
     {
-        byte[] digest = Encoding.ASCII.GetBytes(input);
+        byte[] digest = Encoding.ASCII.GetBytes(input ?? String.Empty);
         MD5 hasher = new MD5CryptoServiceProvider();
         byte[] hash = hasher.ComputeHash(digest);
         StringBuilder hashStringBuilder = new StringBuilder();
