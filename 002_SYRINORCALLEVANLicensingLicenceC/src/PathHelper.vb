@@ -15,4 +15,18 @@ Friend Module PathHelper
 		Return combined
 	End Function
 
+	''' <summary>
+	''' The folder of this program.
+	''' </summary>
+	Friend Function GetApplicationFolder() As String
+		Return IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
+	End Function
+
+	''' <summary>
+	''' The path of a data file in the licensing data folder of the toolkit (008_SYRINOR).
+	''' </summary>
+	Friend Function GetDataPath(ByVal fileName As String) As String
+		Return CombinePaths(SYRINOR.Folders.LicensingDataDirectory(), fileName)
+	End Function
+
 End Module

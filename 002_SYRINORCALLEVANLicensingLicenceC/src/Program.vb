@@ -39,7 +39,7 @@ Partial Friend Module Program
 		installFolder = InstallInfo.GetInstallFolder()
 
 		' Write access is probed once and shared by both registry calls in the registry section.
-		canWrite = RegistryCleaner.CanWriteRegistry()
+		canWrite = RegistryChecker.CheckUserRegistryAccess(True)
 
 		If (reporter IsNot Nothing) Then
 			reporter.ReportProgress(0)
@@ -110,9 +110,9 @@ Partial Friend Module Program
 		End If
 		report += StringTable.GetString(-1795890130)
 		Try
-			report += StringTable.GetString(-1795889660) + RegistryCleaner.CheckEntries(canWrite, CurrentRegistration, registryResult)
+			report += StringTable.GetString(-1795889660) + RegistryChecker.CollectMissingEntries(canWrite, CurrentRegistration.Is64Bit, registryResult)
 			report += StringTable.GetString(-1795890115) + InstallInfo.Describe(InstallKind.Standard)
-			report += StringTable.GetString(-1795890095) + RegistryCleaner.GetEntriesSummary(canWrite)
+			report += StringTable.GetString(-1795890095) + RegistryChecker.GetEditionName(canWrite)
 		Catch ex As Exception
 			Trace.WriteLine(StringTable.GetString(-1795890077) + ex.Message + StringTable.GetString(-1795885822))
 			report += StringTable.GetString(-1795890006) + ex.Message + StringTable.GetString(-1795885822)
@@ -124,7 +124,7 @@ Partial Friend Module Program
 		End If
 		report += StringTable.GetString(-1795889933)
 		Try
-			report += StringTable.GetString(-1795889660) + RegistryCleaner.CheckBinaryValues(binaryResult)
+			report += StringTable.GetString(-1795889660) + RegistryChecker.FindSuspiciousKeys(binaryResult)
 		Catch ex As Exception
 			Trace.WriteLine(StringTable.GetString(-1795890424) + ex.Message + StringTable.GetString(-1795885822))
 			report += StringTable.GetString(-1795890356) + ex.Message + StringTable.GetString(-1795885822)

@@ -20,13 +20,13 @@ Partial Friend NotInheritable Class RegistryCleaner
 
 			useAlternate = False
 
-			For Each entry As RegistryEntry In CurrentEntries
+			For Each entry As RegistryEntry In RegistryChecker.MainEntries
 				If (Not String.IsNullOrEmpty(entry.KeyPath)) Then
 					' option2 is passed as False, so this checks the path a write with option2
 					' False would use.
-					key = OpenExistingSubKey(root, ExpandPath(useAlternate, entry.KeyPath, option1, False))
+					key = OpenExistingSubKey(root, RegistryChecker.BuildReplacedTemplate(useAlternate, entry.KeyPath, option1, False))
 					If (key IsNot Nothing) Then
-						success = VerifyEntry(entry, key)
+						success = RegistryChecker.IsEntryPresent(entry, key)
 
 						key.Close()
 					Else
@@ -70,20 +70,20 @@ Partial Friend NotInheritable Class RegistryCleaner
 
 			useAlternate = False
 
-			For Each entry As RegistryEntry In CurrentEntries
+			For Each entry As RegistryEntry In RegistryChecker.MainEntries
 				If (Not String.IsNullOrEmpty(entry.KeyPath)) Then
-					key = OpenOrCreateSubKey(root, ExpandPath(useAlternate, entry.KeyPath, option1, option2), True)
+					key = OpenOrCreateSubKey(root, RegistryChecker.BuildReplacedTemplate(useAlternate, entry.KeyPath, option1, option2), True)
 					If (key IsNot Nothing) Then
 						If (entry.ValueName IsNot Nothing) Then
 							Select Case (entry.ValueKind)
 								Case RegistryValueKind.String
 									' String data goes through ExpandPath too, so paths inside
 									' values follow the same option flags as key paths.
-									SetStringValue(key, entry.ValueName, ExpandPath(useAlternate, entry.Value.ToString(), option1, option2))
+									SetStringValue(key, entry.ValueName, RegistryChecker.BuildReplacedTemplate(useAlternate, entry.ValueData.ToString(), option1, option2))
 								Case RegistryValueKind.DWord
 									' If Value cannot convert, CInt throws and ends the loop.
 									' Later entries stay unwritten and False is returned.
-									SetDWordValue(key, entry.ValueName, CInt(entry.Value))
+									SetDWordValue(key, entry.ValueName, CInt(entry.ValueData))
 								Case Else
 									Trace.WriteLine(StringTable.GetString(-1795906459) + entry.ValueKind.ToString())
 							End Select
@@ -121,14 +121,14 @@ Partial Friend NotInheritable Class RegistryCleaner
 			root = Registry.CurrentUser
 			useAlternate = False
 
-			For Each legacyEntry In LegacyEntries
+			For Each legacyEntry In RegistryChecker.AlternateEntries
 				If (Not String.IsNullOrEmpty(legacyEntry.KeyPath)) Then
-					DeleteKeyTree(root, ExpandPath(useAlternate, legacyEntry.KeyPath, option1, option2))
+					DeleteKeyTree(root, RegistryChecker.BuildReplacedTemplate(useAlternate, legacyEntry.KeyPath, option1, option2))
 				End If
 			Next
-			For Each currentEntry In CurrentEntries
+			For Each currentEntry In RegistryChecker.MainEntries
 				If (Not String.IsNullOrEmpty(currentEntry.KeyPath)) Then
-					DeleteKeyTree(root, ExpandPath(useAlternate, currentEntry.KeyPath, option1, option2))
+					DeleteKeyTree(root, RegistryChecker.BuildReplacedTemplate(useAlternate, currentEntry.KeyPath, option1, option2))
 				End If
 			Next
 
@@ -309,7 +309,7 @@ Partial Friend NotInheritable Class RegistryCleaner
 				End If
 
 				If (baseKey IsNot Nothing) Then
-					For Each version As Integer In VersionNumbers
+					For Each version As Integer In RegistryChecker.PrimaryCodes
 						' The key name is the version number followed by a fixed suffix.
 						versionKeyName = version & StringTable.GetString(-1795907413)
 						versionKey = baseKey.OpenSubKey(versionKeyName, True)
@@ -402,7 +402,7 @@ Partial Friend NotInheritable Class RegistryCleaner
 		Dim index As Integer
 		Dim byteIndex As Integer
 
-		For Each version As Integer In VersionNumbers
+		For Each version As Integer In RegistryChecker.PrimaryCodes
 			For pass = 1 To 2
 				If (pass = 1) Then
 					keyPath = StringTable.GetString(-1795907259) & version.ToString & StringTable.GetString(-1795907222)

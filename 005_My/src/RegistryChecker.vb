@@ -8,7 +8,7 @@ Partial Friend NotInheritable Class RegistryChecker
     ''' One expected registry item: a key path template, an optional value name, and the kind and
     ''' data the value is declared with.
     ''' </summary>
-    Private Structure RegistryEntry
+    Friend Structure RegistryEntry
         Public ReadOnly KeyPath, ValueName As String
         Public ReadOnly ValueKind As RegistryValueKind
         Public ReadOnly ValueData As Object
@@ -53,7 +53,7 @@ Partial Friend NotInheritable Class RegistryChecker
     ''' compare ValueData, so the DWord entries with 3 pass with any DWord, and string entries pass
     ''' with any non-null string.
     ''' </summary>
-    Private Shared ReadOnly MainEntries As New List(Of RegistryEntry) From {New RegistryEntry(StringTable.ds(-823458432), StringTable.ds(-823456765), RegistryValueKind.String, StringTable.ds(-823458411)), _
+    Friend Shared ReadOnly MainEntries As New List(Of RegistryEntry) From {New RegistryEntry(StringTable.ds(-823458432), StringTable.ds(-823456765), RegistryValueKind.String, StringTable.ds(-823458411)), _
                                                                             New RegistryEntry(StringTable.ds(-823458432), StringTable.ds(-823459206), RegistryValueKind.String, StringTable.ds(-823459216)), _
                                                                             New RegistryEntry(StringTable.ds(-823459252), StringTable.ds(-823456765), RegistryValueKind.String, StringTable.ds(-823458411)), _
                                                                             New RegistryEntry(StringTable.ds(-823459252), StringTable.ds(-823459206), RegistryValueKind.String, StringTable.ds(-823459216)), _
@@ -171,7 +171,7 @@ Partial Friend NotInheritable Class RegistryChecker
     ''' <summary>
     ''' Same layout and rules as MainEntries.
     ''' </summary>
-    Private Shared ReadOnly AlternateEntries As New List(Of RegistryEntry) From {New RegistryEntry(StringTable.ds(-823449455), String.Empty, RegistryValueKind.String, StringTable.ds(-823459817)), _
+    Friend Shared ReadOnly AlternateEntries As New List(Of RegistryEntry) From {New RegistryEntry(StringTable.ds(-823449455), String.Empty, RegistryValueKind.String, StringTable.ds(-823459817)), _
                                                                                  New RegistryEntry(StringTable.ds(-823449259), String.Empty, RegistryValueKind.String, StringTable.ds(-823459817)), _
                                                                                  New RegistryEntry(StringTable.ds(-823449118)), _
                                                                                  New RegistryEntry(StringTable.ds(-823449201)), _
@@ -221,7 +221,7 @@ Partial Friend NotInheritable Class RegistryChecker
     ''' entry names no value. The caller has already opened key, so key existence is decided there.
     ''' Every exception counts as absent.
     ''' </summary>
-    Private Shared Function IsEntryPresent( _
+    Friend Shared Function IsEntryPresent( _
         ByVal entry As RegistryEntry, ByVal key As RegistryKey _
         ) As Boolean
 
@@ -345,7 +345,7 @@ Partial Friend NotInheritable Class RegistryChecker
     ''' when the install directory is empty or does not exist; CollectMissingEntries turns that into
     ''' its error report.
     ''' </summary>
-    Private Shared Function BuildReplacedTemplate( _
+    Friend Shared Function BuildReplacedTemplate( _
         ByVal machineWide As Boolean, _
         ByVal template As String, _
         ByVal requiresAdmin As Boolean, _
