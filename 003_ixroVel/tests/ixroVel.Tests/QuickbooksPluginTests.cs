@@ -42,10 +42,11 @@ namespace ixroVel.Tests
         {
             using (var server = new StubServer(Ledger.Sample()))
             {
+                IPlugin plugin = StubServer.Create("user-2");
                 server.SignIn("someone-else");
-                IPlugin plugin = new QuickbooksPlugin();
                 Assert.False(plugin.AuthorizeConnection(null));
-                Assert.NotNull(server.Connect("user-1"));
+                server.SignIn("user-2");
+                Assert.True(plugin.AuthorizeConnection(null));
             }
         }
 

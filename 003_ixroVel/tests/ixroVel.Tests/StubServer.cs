@@ -38,10 +38,10 @@ namespace ixroVel.Tests
                 web.DownloadString(Url + "/index.php?user_key=" + Uri.EscapeDataString(userKey) + "&licence_key=L-1");
         }
 
-        /// <summary>A plug-in signed in for the user key and authorized.</summary>
-        public QuickbooksPlugin Connect(string userKey = "user-1")
+        /// <summary>CreateConnection for the user key; Mono 6.8 starts no browser for a URL, so the
+        /// caller signs in with SignIn.</summary>
+        public static QuickbooksPlugin Create(string userKey)
         {
-            SignIn(userKey);
             var plugin = new QuickbooksPlugin();
             bool codeRequired;
             try
@@ -50,8 +50,15 @@ namespace ixroVel.Tests
             }
             catch (System.ComponentModel.Win32Exception)
             {
-                // Mono 6.8 starts no browser for a URL; the sign-in above stands in for it.
             }
+            return plugin;
+        }
+
+        /// <summary>A plug-in signed in for the user key and authorized.</summary>
+        public QuickbooksPlugin Connect(string userKey = "user-1")
+        {
+            QuickbooksPlugin plugin = Create(userKey);
+            SignIn(userKey);
             if (!plugin.AuthorizeConnection(null))
                 throw new InvalidOperationException("not authorized");
             return plugin;
