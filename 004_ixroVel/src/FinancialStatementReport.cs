@@ -303,7 +303,7 @@ namespace ixroVel
 		}
 
 		/// <summary>
-		/// Gives a type, class and subclass to grouped rows still NotSet. Typed rows pass nothing
+		/// Gives a type, class and subclass to grouped rows still NoneOrOther. Typed rows pass nothing
 		/// to each other. A grouped row copies from the next row with the same type as the row
 		/// above it. Failing that, if it is last, it copies from the row above. Otherwise it copies
 		/// from the first non-grouped row below.

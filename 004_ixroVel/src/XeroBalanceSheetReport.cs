@@ -135,7 +135,7 @@ namespace ixroVel
                                                 {
                                                     // get the account type from the account; if it's valid, set the account type
                                                     pelreFen.AccountType accountTypeFromXeroAccount = _AccountTypeBsFromXeroAccount(xaccFromId);
-                                                    // A _NotApplicable result leaves the row's type as
+                                                    // A NoneOrOther result leaves the row's type as
                                                     // AddRow set it.
                                                     if (accountTypeFromXeroAccount != pelreFen.AccountType.NoneOrOther)
                                                         finstatementrowAdded.AccountType = accountTypeFromXeroAccount;
@@ -628,7 +628,7 @@ namespace ixroVel
         /// Derives a balance sheet type in three stages, each accepting a result only when the
         /// account's class agrees. SystemAccount is tried first, then Type, then a default by class
         /// alone. Example: Type "CURRENT" on a Liability account matches nothing in the second
-        /// stage and ends as CurrentLiability. Returns _NotApplicable only when the class is not
+        /// stage and ends as BalanceSheetOtherCurrentLiabilities. Returns NoneOrOther only when the class is not
         /// Asset, Liability or Equity.
         /// </summary>
         static pelreFen.AccountType _AccountTypeBsFromXeroAccount(XeroApi.Model.Account xaccSource)

@@ -267,7 +267,7 @@ namespace ixroVel
 																							  strName );
 
 									// An account missing from the loaded list still gets a row,
-									// with kNone type and class, so that its value for this period
+									// with NoneOrOther type and class, so that its value for this period
 									// is kept.
 									var acctypePnl = default(AccountType);
 									var accclass = default(AccountClass);
@@ -500,7 +500,7 @@ namespace ixroVel
 				}
 			}
 
-			// The fallback guarantees a non-kNone result. Unknown or empty Type and SystemAccount
+			// The fallback guarantees a non-NoneOrOther result. Unknown or empty Type and SystemAccount
 			// values map by class alone.
 			if ( AccountType.NoneOrOther == acctypeRet )
 			{

@@ -136,7 +136,7 @@ namespace ixroVel
 			}
 		}
 		/// <summary>
-		/// Inverse of AccountClassFromXeroClass; NotSet or any unmapped class throws.
+		/// Inverse of AccountClassFromXeroClass; NoneOrOther or any unmapped class throws.
 		/// </summary>
 		public static string XeroClassFromAccountClass(AccountClass accountclSource)
 		{

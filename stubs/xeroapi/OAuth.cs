@@ -213,19 +213,10 @@ namespace XeroApi.OAuth
 			}
 		}
 
-		/// <summary>Percent-encoding of RFC 3986: every byte of the UTF-8 form but the unreserved characters.</summary>
+		/// <summary>Percent-encoding of RFC 3986 (all but the unreserved characters), as OAuth 1.0a requires.</summary>
 		internal static string Escape(string value)
 		{
-			var sb = new StringBuilder();
-			foreach (var b in Encoding.UTF8.GetBytes(value ?? ""))
-			{
-				char c = (char)b;
-				if ((c >= 'A' && c <= 'Z') || (c >= 'a' && c <= 'z') || (c >= '0' && c <= '9') || c == '-' || c == '.' || c == '_' || c == '~')
-					sb.Append(c);
-				else
-					sb.Append('%').Append(b.ToString("X2"));
-			}
-			return sb.ToString();
+			return Uri.EscapeDataString(value ?? "");
 		}
 
 		private readonly string _userAgent;
