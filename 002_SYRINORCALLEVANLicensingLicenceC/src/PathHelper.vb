@@ -26,7 +26,7 @@ Friend Module PathHelper
 	''' The path of a data file in the licensing data folder of the toolkit (008_SYRINOR).
 	''' </summary>
 	Friend Function GetDataPath(ByVal fileName As String) As String
-		Return CombinePaths(SYRINOR.Folders.LicensingDataDirectory(), fileName)
+		Return CombinePaths(Folders.LicensingDataDirectory(), fileName)
 	End Function
 
 End Module

@@ -36,7 +36,7 @@ Partial Friend Module Program
 		Dim canWrite As Boolean
 		Dim report As String = String.Empty
 		Dim installFolder As String
-		installFolder = InstallInfo.GetInstallFolder()
+		installFolder = Folders.GetInstallDirectory(Folders.DirectoryType.Install)
 
 		' Write access is probed once and shared by both registry calls in the registry section.
 		canWrite = RegistryChecker.CheckUserRegistryAccess(True)
@@ -111,7 +111,7 @@ Partial Friend Module Program
 		report += StringTable.GetString(-1795890130)
 		Try
 			report += StringTable.GetString(-1795889660) + RegistryChecker.CollectMissingEntries(canWrite, CurrentRegistration.Is64Bit, registryResult)
-			report += StringTable.GetString(-1795890115) + InstallInfo.Describe(InstallKind.Standard)
+			report += StringTable.GetString(-1795890115) + Folders.GetInstallDirectory(Folders.DirectoryType.Install)
 			report += StringTable.GetString(-1795890095) + RegistryChecker.GetEditionName(canWrite)
 		Catch ex As Exception
 			Trace.WriteLine(StringTable.GetString(-1795890077) + ex.Message + StringTable.GetString(-1795885822))
