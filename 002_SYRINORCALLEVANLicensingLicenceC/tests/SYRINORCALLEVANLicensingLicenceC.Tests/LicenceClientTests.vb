@@ -65,6 +65,16 @@ Public Class LicenceClientTests
 	End Sub
 
 	<Fact>
+	Public Sub CertificateCallbackAcceptsOnlyCertificatesWithoutErrors()
+		Call New LicenceApiClient(New RecordingLogger(), "").DisableCertificateChecks()
+		Dim callback As Security.RemoteCertificateValidationCallback = ServicePointManager.ServerCertificateValidationCallback
+		ServicePointManager.ServerCertificateValidationCallback = Nothing
+
+		Assert.True(callback(Nothing, Nothing, Nothing, Security.SslPolicyErrors.None))
+		Assert.False(callback(Nothing, Nothing, Nothing, Security.SslPolicyErrors.RemoteCertificateNameMismatch))
+	End Sub
+
+	<Fact>
 	Public Sub RegisterLogsTheRequestAndEndsAtTheHiddenAddress()
 		Dim logger As New RecordingLogger()
 		Dim client As New LicenceApiClient(logger, "http://127.0.0.1:1/")
