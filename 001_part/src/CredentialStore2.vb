@@ -4,6 +4,7 @@ Imports System.Security.Cryptography
 Imports System.Text
 
 Public NotInheritable Partial Class CredentialStore2
+    Implements ICredentialStore
 
 #Region " Methods "
 
@@ -123,7 +124,7 @@ Public NotInheritable Partial Class CredentialStore2
 
             ' CurrentUser scope means only the same Windows user can decrypt. GetEntropy must
             ' return the same bytes on every call, or stored values can no longer be read.
-            Encrypted = ProtectedData.Protect(Plain, GetEntropy(), DataProtectionScope.CurrentUser)
+            Encrypted = ProtectedData.Protect(Plain, CredentialStore.GetEntropy(), DataProtectionScope.CurrentUser)
 
             ' Base64 grows the data by a third; for example, 12 bytes become 16 characters.
             Return Convert.ToBase64String(Encrypted)
@@ -144,7 +145,7 @@ Public NotInheritable Partial Class CredentialStore2
 
         Try
             Encrypted = Convert.FromBase64String(iText)
-            Plain = ProtectedData.Unprotect(Encrypted, GetEntropy(), DataProtectionScope.CurrentUser)
+            Plain = ProtectedData.Unprotect(Encrypted, CredentialStore.GetEntropy(), DataProtectionScope.CurrentUser)
             Result = Encoding.Unicode.GetString(Plain)
 
         Catch ex As Exception
@@ -156,6 +157,14 @@ Public NotInheritable Partial Class CredentialStore2
         Return Result
 
     End Function
+
+    Private Function LoadCredential() As NetworkCredential Implements ICredentialStore.LoadCredential
+        Return LoadCredentials()
+    End Function
+
+    Private Sub SaveCredential(ByVal credential As NetworkCredential) Implements ICredentialStore.SaveCredential
+        SaveCredentials(credential)
+    End Sub
 
 #End Region
 

@@ -14,10 +14,10 @@ Friend NotInheritable Class LicenceManager
     Implements IProxyService
 
     ' Logging
-    Private mobjLogger As ILicenceLogger
+    Private mobjLogger As Logger
 
     ' Component to interact with the LRS
-    Private mobjWebRequestClient As LicenceClientBase
+    Private mobjWebRequestClient As LicenceApiClient
 
     Private mobjRegistrationPersistence As LicenceStore
 
@@ -64,6 +64,10 @@ Friend NotInheritable Class LicenceManager
         End Set
     End Property
 
+    Private Sub UseCredential(ByVal credential As NetworkCredential) Implements IProxyService.UseCredential
+        Credentials = credential
+    End Sub
+
     Private Sub Setup(ByVal version As System.Version, ByVal name As String)
         mLPM_TMVERSION = version
         ' The logger must exist before LicenceState, which takes it as an argument.
@@ -79,7 +83,7 @@ Friend NotInheritable Class LicenceManager
         End If
 
         Call LogClientVersion(mLPM_TMVERSION)
-        mobjWebRequestClient = New LicenceWebClient(mobjLogger, StringTable.nq(1478120651))
+        mobjWebRequestClient = New LicenceApiClient(mobjLogger, StringTable.nq(1478120651))
         ' This is a process-wide ServicePointManager setting, so it affects every HTTP request in
         ' the application domain, not only this client.
         ServicePointManager.Expect100Continue = False ' some proxy servers (e.g. smoothwall) have problems with Expect100Continue
@@ -88,11 +92,11 @@ Friend NotInheritable Class LicenceManager
     ''' <summary>
     ''' True only when a response is stored and its priority is 0.
     ''' </summary>
-    Friend ReadOnly Property SelectedServerOnline() As Boolean
+    Friend ReadOnly Property SelectedServerOnline() As Boolean Implements IProxyService.IsLicenceLoaded, IProxyService.IsLicensed
         Get
-            Dim rQMlicence As LicenceResponse
+            Dim rQMlicence As LicenceRequest
             rQMlicence = mobjRegistrationPersistence.LicenceResponse
-            If rQMlicence Is Nothing OrElse rQMlicence.GetPriority() <> 0 Then
+            If rQMlicence Is Nothing OrElse rQMlicence.GetDaysRemaining() <> 0 Then
                 Return False
             End If
             Return True
@@ -107,15 +111,15 @@ Friend NotInheritable Class LicenceManager
 
     Friend ReadOnly Property SelectedServerVersion() As System.Version
         Get
-            Dim qmLicence As ClientInfo
+            Dim qmLicence As LicenceDetails
 
             SelectedServerVersion = Nothing
 
             ' The stored data is parsed again on every read, and the result is Nothing when no
             ' data is stored.
             If mobjRegistrationPersistence.LicenceData IsNot Nothing Then
-                qmLicence = DirectCast(ResponseBase.ja(mobjRegistrationPersistence.LicenceData, mobjLogger, GetType(ClientInfo)), ClientInfo)
-                SelectedServerVersion = qmLicence.GetProductVersion()
+                qmLicence = DirectCast(SerializableRecord.FromXml(mobjRegistrationPersistence.LicenceData, mobjLogger, GetType(LicenceDetails)), LicenceDetails)
+                SelectedServerVersion = qmLicence.GetClientVersion()
             End If
 
         End Get
@@ -123,26 +127,26 @@ Friend NotInheritable Class LicenceManager
 
     Friend ReadOnly Property SelectedServerCompany() As String
         Get
-            Dim qmLicence As ClientInfo
+            Dim qmLicence As LicenceDetails
 
             SelectedServerCompany = Nothing
 
             If mobjRegistrationPersistence.LicenceData IsNot Nothing Then
-                qmLicence = DirectCast(ResponseBase.ja(mobjRegistrationPersistence.LicenceData, mobjLogger, GetType(ClientInfo)), ClientInfo)
-                SelectedServerCompany = qmLicence.GetCompanyName()
+                qmLicence = DirectCast(SerializableRecord.FromXml(mobjRegistrationPersistence.LicenceData, mobjLogger, GetType(LicenceDetails)), LicenceDetails)
+                SelectedServerCompany = qmLicence.GetCustomerName()
             End If
         End Get
     End Property
 
     Friend ReadOnly Property SelectedServerContactEmail() As String
         Get
-            Dim qmLicence As ClientInfo
+            Dim qmLicence As LicenceDetails
 
             SelectedServerContactEmail = Nothing
 
             If mobjRegistrationPersistence.LicenceData IsNot Nothing Then
-                qmLicence = DirectCast(ResponseBase.ja(mobjRegistrationPersistence.LicenceData, mobjLogger, GetType(ClientInfo)), ClientInfo)
-                SelectedServerContactEmail = qmLicence.GetContactEmail()
+                qmLicence = DirectCast(SerializableRecord.FromXml(mobjRegistrationPersistence.LicenceData, mobjLogger, GetType(LicenceDetails)), LicenceDetails)
+                SelectedServerContactEmail = qmLicence.GetProductCode()
             End If
         End Get
     End Property
@@ -150,15 +154,15 @@ Friend NotInheritable Class LicenceManager
     ''' <summary>
     ''' Returns the product name from the stored data; BuildRequest sends this value escaped.
     ''' </summary>
-    Friend ReadOnly Property CustomerCompany() As String
+    Friend ReadOnly Property CustomerCompany() As String Implements IProxyService.GetProductName
         Get
-            Dim qmLicence As ClientInfo
+            Dim qmLicence As LicenceDetails
 
             CustomerCompany = Nothing
 
             If mobjRegistrationPersistence.LicenceData IsNot Nothing Then
-                qmLicence = DirectCast(ResponseBase.ja(mobjRegistrationPersistence.LicenceData, mobjLogger, GetType(ClientInfo)), ClientInfo)
-                CustomerCompany = qmLicence.GetProductName()
+                qmLicence = DirectCast(SerializableRecord.FromXml(mobjRegistrationPersistence.LicenceData, mobjLogger, GetType(LicenceDetails)), LicenceDetails)
+                CustomerCompany = qmLicence.GetCustomerEmail()
             End If
 
         End Get
@@ -194,24 +198,24 @@ Friend NotInheritable Class LicenceManager
             StringTable.nq(1478119861))
 
         ' The logged text includes the full escaped licence data.
-        mobjLogger.Write(StringTable.nq(1478120710), requestText.Length, requestText)
+        mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478120710), requestText.Length, requestText)
         BuildRequest = requestText
 
     End Function
 
-    Friend Function Validate(ByVal forceCheck As Boolean) As ActivationResult
+    Friend Function Validate(ByVal forceCheck As Boolean) As ActivationResult Implements IProxyService.Activate
         Dim daysSinceServerTime As Integer
         Dim validateStatus As ActivationResult = ActivationResult.ErrorUnspecified
         Dim daysRemaining As Integer
         Dim failuresExceeded As Boolean
         Dim retryExpired As Boolean
-        Dim info As ClientInfo
+        Dim info As LicenceDetails
         Dim response As HttpWebResponse
         Dim entries As IList(Of LicenceEntry)
-        Dim licence As LicenceRecord
+        Dim licence As ProductItem
         Dim referenceCount As Nullable(Of Integer)
         Dim span As TimeSpan
-        Dim status As RegistrationStatus
+        Dim status As LicenceServiceStatus
 
         Try
             ' Nothing has been registered yet, so the network and the signature check are skipped,
@@ -223,7 +227,7 @@ Friend NotInheritable Class LicenceManager
 
             ' A revoked response needs a stored reference count; without one the state is treated
             ' as tampered.
-            If mobjRegistrationPersistence.LicenceResponse.GetIsRevoked() Then
+            If mobjRegistrationPersistence.LicenceResponse.GetIsUpgrade() Then
                 referenceCount = mobjRegistrationPersistence.ReferenceCount
                 If Not referenceCount.HasValue Then
                     validateStatus = ActivationResult.ErrorTampered
@@ -231,33 +235,33 @@ Friend NotInheritable Class LicenceManager
                 End If
             End If
 
-            info = DirectCast(ResponseBase.ja(mobjRegistrationPersistence.LicenceData, mobjLogger, GetType(ClientInfo)), ClientInfo)
+            info = DirectCast(SerializableRecord.FromXml(mobjRegistrationPersistence.LicenceData, mobjLogger, GetType(LicenceDetails)), LicenceDetails)
             ' TimeSpan.Days truncates toward zero, so 2.9 days counts as 2. The result is negative
             ' when the local clock is behind the server time.
-            span = mobjRegistrationPersistence.CurrentTime - mobjRegistrationPersistence.LicenceResponse.GetServerTime()
+            span = mobjRegistrationPersistence.CurrentTime - mobjRegistrationPersistence.LicenceResponse.GetExpiryDate()
             daysSinceServerTime = span.Days
             ' Only a valid response can trigger a retry. For example, with a retry-after of 7, day
             ' 7 and later trigger a re-registration.
-            retryExpired = mobjRegistrationPersistence.LicenceResponse.GetIsValid() AndAlso daysSinceServerTime >= mobjRegistrationPersistence.LicenceResponse.GetRetryAfter()
+            retryExpired = mobjRegistrationPersistence.LicenceResponse.GetIsOffline() AndAlso daysSinceServerTime >= mobjRegistrationPersistence.LicenceResponse.GetUserCount()
             ' The revoked case that reaches this line always has a reference count, because a
             ' revoked response without one already jumped to FinishedValidate. The
             ' non-short-circuit And is therefore only evaluated when the count has a value.
-            failuresExceeded = mobjRegistrationPersistence.LicenceResponse.GetIsRevoked() AndAlso _
-                (mobjRegistrationPersistence.ReferenceCount.HasValue And mobjRegistrationPersistence.ReferenceCount.Value >= mobjRegistrationPersistence.LicenceResponse.GetErrorCode())
+            failuresExceeded = mobjRegistrationPersistence.LicenceResponse.GetIsUpgrade() AndAlso _
+                (mobjRegistrationPersistence.ReferenceCount.HasValue And mobjRegistrationPersistence.ReferenceCount.Value >= mobjRegistrationPersistence.LicenceResponse.GetSeatCount())
 
             Try
                 ' Active licences are never re-registered here. Network failures become a status
                 ' and execution continues with the stored response.
-                If Not info.GetIsActive() AndAlso (forceCheck OrElse retryExpired OrElse failuresExceeded) Then
+                If Not info.GetIsActivated() AndAlso (forceCheck OrElse retryExpired OrElse failuresExceeded) Then
                     Call MyClass.PerformLocalLicenceRegistration(mobjRegistrationPersistence.LicenceData, mLPM_TMVERSION)
                 End If
             Catch ex As WebException
-                mobjLogger.Info(StringTable.nq(1478120765), ex.Message, ex.InnerException)
+                mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478120765), ex.Message, ex.InnerException)
                 If ex.Status = WebExceptionStatus.ProtocolError Then
                     response = TryCast(ex.Response, HttpWebResponse)
                     If response IsNot Nothing Then
                         Using mobjWebResponseStreamReader As New StreamReader(response.GetResponseStream())
-                            mobjLogger.Info(StringTable.nq(1478120807), mobjWebResponseStreamReader.ReadToEnd())
+                            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478120807), mobjWebResponseStreamReader.ReadToEnd())
                         End Using
                     End If
 
@@ -273,69 +277,69 @@ Friend NotInheritable Class LicenceManager
                     validateStatus = ActivationResult.ErrorCouldNotConnect
                 End If
             Catch ex As SocketException
-                mobjLogger.Info(StringTable.nq(1478120819), ex.Message)
+                mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478120819), ex.Message)
                 validateStatus = ActivationResult.ErrorCouldNotConnect
             End Try
 
             ' The earlier network outcome is kept, because each case below only replaces
             ' ErrorUnspecified. The exceptions are Case Else and a bad signature, which overwrite
             ' it.
-            If mobjRegistrationPersistence.LicenceResponse.HasValidSignature() Then
-                status = CType(mobjRegistrationPersistence.LicenceResponse.GetPriority(), RegistrationStatus)
+            If mobjRegistrationPersistence.LicenceResponse.VerifySignature() Then
+                status = CType(mobjRegistrationPersistence.LicenceResponse.GetDaysRemaining(), LicenceServiceStatus)
                 Select Case status
-                    Case RegistrationStatus.LrsOkay
+                    Case LicenceServiceStatus.LrsOkay
                         ' When an inactive licence's response error message differs from this
                         ' machine id, the records are emptied rather than left from an earlier
                         ' call.
-                        If Not info.GetIsActive() AndAlso mobjRegistrationPersistence.LicenceResponse.GetErrorMessage() <> mobjRegistrationPersistence.MachineId Then
+                        If Not info.GetIsActivated() AndAlso mobjRegistrationPersistence.LicenceResponse.GetProductCode() <> mobjRegistrationPersistence.MachineId Then
                             mobjValidationRecords = New ValidationRecordCollection(New List(Of LicenceEntry)())
                             If validateStatus = ActivationResult.ErrorUnspecified Then
                                 validateStatus = ActivationResult.ErrorMachineChanged
                             End If
                         Else
                             entries = New List(Of LicenceEntry)()
-                            For Each licence In mobjRegistrationPersistence.LicenceResponse.GetLicences()
+                            For Each licence In mobjRegistrationPersistence.LicenceResponse.GetItems()
                                 If mbUsingCachedLic Then
-                                    daysRemaining = licence.GetUsedSeats()
+                                    daysRemaining = licence.GetQuantity()
                                 Else
                                     ' Adding 1 makes a licence expiring later today count as 1
                                     ' day. For example, 0.5 days left gives Days 0 and becomes 1,
                                     ' and 1.5 days past gives Days -1 and becomes 0.
-                                    span = licence.GetExpiryDate() - mobjRegistrationPersistence.CurrentTime.ToUniversalTime()
+                                    span = licence.GetExpiry() - mobjRegistrationPersistence.CurrentTime.ToUniversalTime()
                                     daysRemaining = span.Days + 1
                                 End If
-                                entries.Add(New ValidationRecord(licence.GetLicenceKey(), daysRemaining, CType(licence.GetMaxSeats(), LicenceType), licence.GetExpiryDate(), licence.GetIssuer(), licence.GetIsTrial()))
+                                entries.Add(New ValidationRecord(licence.GetProductName(), daysRemaining, CType(licence.GetSeats(), LicenceType), licence.GetExpiry(), licence.GetEdition(), licence.GetIsTrial()))
                             Next
                             mobjValidationRecords = New ValidationRecordCollection(entries)
                             If validateStatus = ActivationResult.ErrorUnspecified Then
                                 validateStatus = ActivationResult.Okay
                             End If
                         End If
-                    Case RegistrationStatus.LrsErrorLicenceTampered
+                    Case LicenceServiceStatus.LrsErrorLicenceTampered
                         If validateStatus = ActivationResult.ErrorUnspecified Then
                             validateStatus = ActivationResult.ErrorTampered
                         End If
-                    Case RegistrationStatus.LrsLocked
+                    Case LicenceServiceStatus.LrsLocked
                         If validateStatus = ActivationResult.ErrorUnspecified Then
                             validateStatus = ActivationResult.ErrorLocked
                         End If
-                    Case RegistrationStatus.LrsNoClientsRemaining
+                    Case LicenceServiceStatus.LrsNoClientsRemaining
                         If validateStatus = ActivationResult.ErrorUnspecified Then
                             validateStatus = ActivationResult.ErrorNoClientsRemaining
                         End If
-                    Case RegistrationStatus.LrsWrongVersion
+                    Case LicenceServiceStatus.LrsWrongVersion
                         If validateStatus = ActivationResult.ErrorUnspecified Then
                             validateStatus = ActivationResult.ErrorWrongVersion
                         End If
-                    Case RegistrationStatus.LrsWrongProduct
+                    Case LicenceServiceStatus.LrsWrongProduct
                         If validateStatus = ActivationResult.ErrorUnspecified Then
                             validateStatus = ActivationResult.ErrorWrongProduct
                         End If
-                    Case RegistrationStatus.LrsErrorNotTSLicence
+                    Case LicenceServiceStatus.LrsErrorNotTSLicence
                         If validateStatus = ActivationResult.ErrorUnspecified Then
                             validateStatus = ActivationResult.ErrorNotTSLicence
                         End If
-                    Case RegistrationStatus.LrsErrorNotVirtualLicence
+                    Case LicenceServiceStatus.LrsErrorNotVirtualLicence
                         If validateStatus = ActivationResult.ErrorUnspecified Then
                             validateStatus = ActivationResult.ErrorNotVirtualLicence
                         End If
@@ -347,20 +351,20 @@ Friend NotInheritable Class LicenceManager
             End If
 
         Catch ex As XmlException
-            mobjLogger.Info(StringTable.nq(1478121147), ex.Message)
+            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478121147), ex.Message)
             validateStatus = ActivationResult.ErrorTampered
         Catch ex As ProxyAuthException
-            mobjLogger.Info(StringTable.nq(1478121185), ex.Message)
+            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478121185), ex.Message)
             validateStatus = ActivationResult.ErrorNoWmi
         Catch ex As Exception
-            mobjLogger.Info(StringTable.nq(1478120981), ex.Message)
-            mobjLogger.Write(ex.StackTrace)
+            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478120981), ex.Message)
+            mobjLogger.__n9140f6e78adb5c2b7d84ab39(ex.StackTrace)
             validateStatus = ActivationResult.ErrorUnspecified
         End Try
 
 ' Every path, including the early jumps, logs and returns the status exactly once.
 FinishedValidate:
-        mobjLogger.Warning(StringTable.nq(1478121031), validateStatus)
+        mobjLogger.__nb682f539089dda66cf081034(StringTable.nq(1478121031), validateStatus)
         Validate = validateStatus
 
     End Function
@@ -368,28 +372,28 @@ FinishedValidate:
     ''' <summary>
     ''' Without a registration file, single-product licences are always activated online.
     ''' </summary>
-    Friend Function RegisterWithKey(ByVal licenceFilename As String) As LicenceLoadResult
+    Friend Function RegisterWithKey(ByVal licenceFilename As String) As LicenceStatus Implements IProxyService.LoadLicence
         Return MyClass.RegisterWithKey(licenceFilename, Nothing)
     End Function
 
-    Friend Function RegisterWithKey(ByVal licenceFilename As String, ByVal registrationFilename As String) As LicenceLoadResult
-        Dim rawRegistrationFile As String, rawLicenceFile As String, loadStatus As LicenceLoadResult
-        Dim info As ClientInfo
+    Friend Function RegisterWithKey(ByVal licenceFilename As String, ByVal registrationFilename As String) As LicenceStatus
+        Dim rawRegistrationFile As String, rawLicenceFile As String, loadStatus As LicenceStatus
+        Dim info As LicenceDetails
         Dim response As HttpWebResponse
-        Dim status As RegistrationStatus
+        Dim status As LicenceServiceStatus
 
-        loadStatus = LicenceLoadResult.ErrorUnspecified
+        loadStatus = LicenceStatus.ErrorUnspecified
         rawRegistrationFile = Nothing
         ' Rejected before any file is read, so these platforms never reach the network.
         If System.Environment.OSVersion.Platform = PlatformID.Win32Windows Then
             If System.Environment.OSVersion.Version.Minor = 0 OrElse System.Environment.OSVersion.Version.Minor = 10 Then
-                loadStatus = LicenceLoadResult.ErrorUnsupportedOS
+                loadStatus = LicenceStatus.ErrorUnsupportedOS
                 GoTo FinishedRegister
             End If
         End If
 
         If String.IsNullOrEmpty(licenceFilename) Then
-            loadStatus = LicenceLoadResult.ErrorLicenceFilenameNullOrEmpty
+            loadStatus = LicenceStatus.ErrorLicenceFilenameNullOrEmpty
             GoTo FinishedRegister
         End If
 
@@ -402,112 +406,112 @@ FinishedValidate:
             rawLicenceFile = File.ReadAllText(licenceFilename)
             Call MyClass.PerformLocalLicenceRegistration(rawLicenceFile, mLPM_TMVERSION, rawRegistrationFile)
             ' An invalid signature falls through to ErrorTampered after the If block.
-            If mobjRegistrationPersistence.LicenceResponse.HasValidSignature() Then
-                status = CType(mobjRegistrationPersistence.LicenceResponse.GetPriority(), RegistrationStatus)
-                If status = RegistrationStatus.LrsOkay Then
-                    info = DirectCast(ResponseBase.ja(mobjRegistrationPersistence.LicenceData, mobjLogger, GetType(ClientInfo)), ClientInfo)
+            If mobjRegistrationPersistence.LicenceResponse.VerifySignature() Then
+                status = CType(mobjRegistrationPersistence.LicenceResponse.GetDaysRemaining(), LicenceServiceStatus)
+                If status = LicenceServiceStatus.LrsOkay Then
+                    info = DirectCast(SerializableRecord.FromXml(mobjRegistrationPersistence.LicenceData, mobjLogger, GetType(LicenceDetails)), LicenceDetails)
                     ' A client version newer than the licensed product version is refused, and
                     ' only for active licences.
-                    If info.GetIsActive() AndAlso mLPM_TMVERSION > info.GetProductVersion() Then
-                        loadStatus = LicenceLoadResult.ErrorWrongVersion
+                    If info.GetIsActivated() AndAlso mLPM_TMVERSION > info.GetClientVersion() Then
+                        loadStatus = LicenceStatus.ErrorWrongVersion
                         GoTo FinishedRegister
                     End If
                     ' The seat count must match the fixed value sent in BuildRequest and Activate.
-                    If info.GetIsActive() AndAlso 6 <> info.GetSeatCount() Then
-                        loadStatus = LicenceLoadResult.ErrorWrongProduct
+                    If info.GetIsActivated() AndAlso 6 <> info.GetMaxUsers() Then
+                        loadStatus = LicenceStatus.ErrorWrongProduct
                         GoTo FinishedRegister
                     End If
                     ' This is the only reset of the count on the multi-product path; the
                     ' single-product path already reset it.
                     mobjRegistrationPersistence.ReferenceCount = 0
-                    loadStatus = LicenceLoadResult.Okay
+                    loadStatus = LicenceStatus.Okay
                     GoTo FinishedRegister
-                ElseIf status = RegistrationStatus.LrsNoClientsRemaining Then
-                    loadStatus = LicenceLoadResult.ErrorNoClientsRemaining
+                ElseIf status = LicenceServiceStatus.LrsNoClientsRemaining Then
+                    loadStatus = LicenceStatus.ErrorNoClientsRemaining
                     GoTo FinishedRegister
-                ElseIf status = RegistrationStatus.LrsLocked Then
-                    loadStatus = LicenceLoadResult.ErrorLocked
+                ElseIf status = LicenceServiceStatus.LrsLocked Then
+                    loadStatus = LicenceStatus.ErrorLocked
                     GoTo FinishedRegister
-                ElseIf status = RegistrationStatus.LrsErrorLicenceTampered Then
-                    loadStatus = LicenceLoadResult.ErrorTampered
+                ElseIf status = LicenceServiceStatus.LrsErrorLicenceTampered Then
+                    loadStatus = LicenceStatus.ErrorTampered
                     GoTo FinishedRegister
-                ElseIf status = RegistrationStatus.LrsWrongVersion Then
-                    loadStatus = LicenceLoadResult.ErrorWrongVersion
+                ElseIf status = LicenceServiceStatus.LrsWrongVersion Then
+                    loadStatus = LicenceStatus.ErrorWrongVersion
                     GoTo FinishedRegister
-                ElseIf status = RegistrationStatus.LrsWrongProduct Then
-                    loadStatus = LicenceLoadResult.ErrorWrongProduct
+                ElseIf status = LicenceServiceStatus.LrsWrongProduct Then
+                    loadStatus = LicenceStatus.ErrorWrongProduct
                     GoTo FinishedRegister
-                ElseIf status = RegistrationStatus.LrsErrorNotTSLicence Then
-                    loadStatus = LicenceLoadResult.ErrorNotTSLicence
+                ElseIf status = LicenceServiceStatus.LrsErrorNotTSLicence Then
+                    loadStatus = LicenceStatus.ErrorNotTSLicence
                     GoTo FinishedRegister
-                ElseIf status = RegistrationStatus.LrsErrorNotVirtualLicence Then
-                    loadStatus = LicenceLoadResult.ErrorNotVirtualLicence
+                ElseIf status = LicenceServiceStatus.LrsErrorNotVirtualLicence Then
+                    loadStatus = LicenceStatus.ErrorNotVirtualLicence
                     GoTo FinishedRegister
                 Else
-                    mobjLogger.Info(StringTable.nq(1478121085), CType(mobjRegistrationPersistence.LicenceResponse.GetPriority(), RegistrationStatus))
-                    loadStatus = LicenceLoadResult.ErrorUnspecified
+                    mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478121085), CType(mobjRegistrationPersistence.LicenceResponse.GetDaysRemaining(), LicenceServiceStatus))
+                    loadStatus = LicenceStatus.ErrorUnspecified
                     GoTo FinishedRegister
                 End If
             End If
-            loadStatus = LicenceLoadResult.ErrorTampered
+            loadStatus = LicenceStatus.ErrorTampered
         Catch ex As IOException
-            mobjLogger.Info(StringTable.nq(1478121405), ex.Message)
-            loadStatus = LicenceLoadResult.ErrorCouldNotReadLicence
+            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478121405), ex.Message)
+            loadStatus = LicenceStatus.ErrorCouldNotReadLicence
         Catch ex As SocketException
-            mobjLogger.Info(StringTable.nq(1478121440), ex.Message)
-            loadStatus = LicenceLoadResult.ErrorCouldNotConnect
+            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478121440), ex.Message)
+            loadStatus = LicenceStatus.ErrorCouldNotConnect
         Catch ex As WebException
-            mobjLogger.Info(StringTable.nq(1478121253), ex.Message, ex.InnerException)
+            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478121253), ex.Message, ex.InnerException)
             If ex.Status = WebExceptionStatus.ProtocolError Then ' if we get a 400 Bad Request error it often means we are trying to register a licence against the wrong server
                 response = TryCast(ex.Response, HttpWebResponse)
                 If response IsNot Nothing Then
                     Using mobjWebResponseStreamReader As New StreamReader(response.GetResponseStream())
-                        mobjLogger.Info(StringTable.nq(1478120807), mobjWebResponseStreamReader.ReadToEnd())
+                        mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478120807), mobjWebResponseStreamReader.ReadToEnd())
                     End Using
                 End If
 
                 ' Check if proxy authentication is required
                 If response IsNot Nothing AndAlso response.StatusCode = HttpStatusCode.ProxyAuthenticationRequired Then
-                    loadStatus = LicenceLoadResult.ErrorProxyAuthenticationRequired
+                    loadStatus = LicenceStatus.ErrorProxyAuthenticationRequired
                 Else
-                    loadStatus = LicenceLoadResult.ErrorNoSuchLicence
+                    loadStatus = LicenceStatus.ErrorNoSuchLicence
                 End If
                 mbJustRegisteredOrReregistered = True
             Else
-                loadStatus = LicenceLoadResult.ErrorCouldNotConnect
+                loadStatus = LicenceStatus.ErrorCouldNotConnect
             End If
         Catch ex As XmlException
-            mobjLogger.Info(StringTable.nq(1478121327), ex.Message)
-            loadStatus = LicenceLoadResult.ErrorTampered
+            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478121327), ex.Message)
+            loadStatus = LicenceStatus.ErrorTampered
         Catch ex As ProxyAuthException
-            mobjLogger.Info(StringTable.nq(1478121185), ex.Message)
-            loadStatus = LicenceLoadResult.ErrorNoWmi
+            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478121185), ex.Message)
+            loadStatus = LicenceStatus.ErrorNoWmi
         Catch ex As Exception
-            mobjLogger.Info(StringTable.nq(1478117526), ex.Message)
-            mobjLogger.Write(ex.StackTrace)
-            loadStatus = LicenceLoadResult.ErrorUnspecified
+            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478117526), ex.Message)
+            mobjLogger.__n9140f6e78adb5c2b7d84ab39(ex.StackTrace)
+            loadStatus = LicenceStatus.ErrorUnspecified
         End Try
 
 FinishedRegister:
-        mobjLogger.Warning(StringTable.nq(1478117597), loadStatus)
+        mobjLogger.__nb682f539089dda66cf081034(StringTable.nq(1478117597), loadStatus)
         RegisterWithKey = loadStatus
 
     End Function
 
 
-    Friend Function Unregister() As ProbeResult
-        Dim info As ClientInfo
+    Friend Function Unregister() As RegistrationStatus Implements IProxyService.Probe
+        Dim info As LicenceDetails
         Dim response As HttpWebResponse
-        Dim probeStatus As ProbeResult = ProbeResult.ErrorUnspecified
+        Dim probeStatus As RegistrationStatus = RegistrationStatus.ErrorUnspecified
         Dim unregisterClientStatus As UnregisterStatus
         unregisterClientStatus = UnregisterStatus.UsOkay
 
         Try
             If mobjRegistrationPersistence.LicenceResponse IsNot Nothing Then
-                info = DirectCast(ResponseBase.ja(mobjRegistrationPersistence.LicenceData, mobjLogger, GetType(ClientInfo)), ClientInfo)
+                info = DirectCast(SerializableRecord.FromXml(mobjRegistrationPersistence.LicenceData, mobjLogger, GetType(LicenceDetails)), LicenceDetails)
                 ' Active licences are reported as Okay without contacting the server, because the
                 ' status starts as UsOkay.
-                If Not info.GetIsActive() Then
+                If Not info.GetIsActivated() Then
                     unregisterClientStatus = mobjWebRequestClient.Unregister(mobjRegistrationPersistence.LicenceResponse)
                     mbJustRegisteredOrReregistered = True
                 End If
@@ -515,45 +519,45 @@ FinishedRegister:
                 ' Statuses not listed leave the result as ErrorUnspecified.
                 Select Case unregisterClientStatus
                     Case UnregisterStatus.UsOkay
-                        probeStatus = ProbeResult.Okay
+                        probeStatus = RegistrationStatus.Okay
                     Case UnregisterStatus.UsErrorLicenceResponseTampered
-                        probeStatus = ProbeResult.ErrorTampered
+                        probeStatus = RegistrationStatus.ErrorTampered
                     Case UnregisterStatus.UsErrorNoSuchLicence
-                        probeStatus = ProbeResult.ErrorNoSuchLicence
+                        probeStatus = RegistrationStatus.ErrorNoSuchLicence
                     Case UnregisterStatus.UsErrorUnspecified
-                        probeStatus = ProbeResult.ErrorUnspecified
+                        probeStatus = RegistrationStatus.ErrorUnspecified
                 End Select
                 mbJustRegisteredOrReregistered = True
             Else
-                probeStatus = ProbeResult.ErrorNotYetRegistered
+                probeStatus = RegistrationStatus.ErrorNotYetRegistered
             End If
         Catch ex As SocketException
-            mobjLogger.Info(StringTable.nq(1478117620), ex.Message)
-            probeStatus = ProbeResult.ErrorCouldNotConnect
+            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478117620), ex.Message)
+            probeStatus = RegistrationStatus.ErrorCouldNotConnect
         Catch ex As WebException
             ' Unlike Validate and RegisterWithKey, any web error other than proxy authentication
             ' is reported as could not connect, including protocol errors.
             response = TryCast(ex.Response, HttpWebResponse)
             If response IsNot Nothing AndAlso response.StatusCode = HttpStatusCode.ProxyAuthenticationRequired Then
-                probeStatus = ProbeResult.ErrorProxyAuthenticationRequired
+                probeStatus = RegistrationStatus.ErrorProxyAuthenticationRequired
             Else
-                probeStatus = ProbeResult.ErrorCouldNotConnect
+                probeStatus = RegistrationStatus.ErrorCouldNotConnect
             End If
-            mobjLogger.Info(StringTable.nq(1478117620), ex.Message)
+            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478117620), ex.Message)
         Catch ex As Exception
-            mobjLogger.Info(StringTable.nq(1478117620), ex.Message)
-            mobjLogger.Write(ex.StackTrace)
-            probeStatus = ProbeResult.ErrorUnspecified
+            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478117620), ex.Message)
+            mobjLogger.__n9140f6e78adb5c2b7d84ab39(ex.StackTrace)
+            probeStatus = RegistrationStatus.ErrorUnspecified
         Finally
         End Try
 
-        mobjLogger.Warning(StringTable.nq(1478117437), probeStatus)
+        mobjLogger.__nb682f539089dda66cf081034(StringTable.nq(1478117437), probeStatus)
         Unregister = probeStatus
 
     End Function
 
     Private Sub LogClientVersion(ByVal version As System.Version)
-        mobjLogger.Warning(StringTable.nq(1478117462), version)
+        mobjLogger.__nb682f539089dda66cf081034(StringTable.nq(1478117462), version)
     End Sub
 
     Private Sub PerformLocalLicenceRegistration(ByVal rawLicence As String, ByVal LPM_TMVERSION As System.Version)
@@ -563,7 +567,7 @@ FinishedRegister:
     ' raw registration can be null if there is no existing registration to make use of
     Private Sub PerformLocalLicenceRegistration(ByVal rawLicence As String, ByVal LPM_TMVERSION As System.Version, ByVal rawRegistration As String)
         Dim isMultiProductLicence As Boolean
-        Dim response As LicenceResponse = Nothing
+        Dim response As LicenceRequest = Nothing
         Dim licenseNodeText As String
         Dim serverInfoText As String
         Dim licenceKeyText As String
@@ -587,14 +591,14 @@ FinishedRegister:
         If isMultiProductLicence Then
             licenseNodeText = XmlDom.SelectSingleNode(String.Format(StringTable.nq(1478117492), StringTable.nq(1478117799))).OuterXml
             serverInfoText = XmlDom.SelectSingleNode(String.Format(StringTable.nq(1478117492), StringTable.nq(1478117812))).OuterXml
-            mobjRegistrationPersistence.LicenceResponse = DirectCast(ResponseBase.ja(serverInfoText, mobjLogger, GetType(LicenceResponse)), LicenceResponse)
+            mobjRegistrationPersistence.LicenceResponse = DirectCast(SerializableRecord.FromXml(serverInfoText, mobjLogger, GetType(LicenceRequest)), LicenceRequest)
             mobjRegistrationPersistence.LicenceData = licenseNodeText
         Else
             If rawRegistration Is Nothing Then
                 ' The Version constructor used here needs Build and Revision to be non-negative. A
                 ' client version with an undefined build or revision throws
                 ' ArgumentOutOfRangeException before any request is sent.
-                response = mobjWebRequestClient.Activate(licenceKeyText, _
+                response = mobjWebRequestClient.RegisterLicence(licenceKeyText, _
                     mobjRegistrationPersistence.MachineId, _
                     mobjRegistrationPersistence.MachineName, _
                     mobjRegistrationPersistence.UserName, _
@@ -606,7 +610,7 @@ FinishedRegister:
                     mobjRegistrationPersistence.IsTerminalServer)
             Else
 
-                response = DirectCast(ResponseBase.ja(rawRegistration, mobjLogger, GetType(LicenceResponse)), LicenceResponse)
+                response = DirectCast(SerializableRecord.FromXml(rawRegistration, mobjLogger, GetType(LicenceRequest)), LicenceRequest)
                 Dim registerAt As Date
                 registerAt = mobjRegistrationPersistence.CurrentTime
 
@@ -614,7 +618,7 @@ FinishedRegister:
                 ' A cached registration more than 10 whole days older than the current UTC time is
                 ' rejected. For example, 12 days gives Days 12 and throws, while 10 days 23 hours
                 ' gives Days 10 and is accepted.
-                duration = registerAt.ToUniversalTime - response.GetServerTime()
+                duration = registerAt.ToUniversalTime - response.GetExpiryDate()
                 If duration.Days > 10 Then
                     Throw New Exception(StringTable.nq(1478117853))
                 End If

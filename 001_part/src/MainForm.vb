@@ -21,6 +21,13 @@ Partial Friend Class MainForm
     End Sub
 
 
+    ''' <summary>
+    ''' The user name box takes the focus when the form is activated.
+    ''' </summary>
+    Private Sub FocusInitialControl(ByVal sender As Object, ByVal e As EventArgs)
+        UserNameBox.Focus()
+    End Sub
+
     Friend Sub Noop()
 
     End Sub

@@ -30,7 +30,7 @@ Friend NotInheritable Class ProxyAuthenticator
         Me._proxyService = proxyService
         Me._dialogs = New LicenceDialogs()
         Me._clock = New SystemClock()
-        Me._credentialStore = New CredentialStore()
+        Me._credentialStore = New CredentialStore2()
     End Sub
 
     ''' <summary>
@@ -40,7 +40,7 @@ Friend NotInheritable Class ProxyAuthenticator
     Friend Function TryAuthenticate() As Boolean
         Dim isProxyConnectedOk As Boolean = False
         Dim passedProxyCredential As NetworkCredential
-        Dim connectionStatus As Nullable(Of ProbeResult)
+        Dim connectionStatus As Nullable(Of RegistrationStatus)
         connectionStatus = Nothing
         passedProxyCredential = Nothing
 
@@ -51,15 +51,15 @@ Friend NotInheritable Class ProxyAuthenticator
         End If
 
         connectionStatus = _proxyService.Probe()
-        If connectionStatus.Value = ProbeResult.Okay Then
+        If connectionStatus.Value = RegistrationStatus.Okay Then
             isProxyConnectedOk = True
-        ElseIf connectionStatus.Value = ProbeResult.ErrorProxyAuthenticationRequired Then
+        ElseIf connectionStatus.Value = RegistrationStatus.ErrorProxyAuthenticationRequired Then
             ' Only one retry is made. A second authentication demand ends as False.
             passedProxyCredential = RequestCredential()
             ' The credential is saved before the retry, so it is kept even when the retry fails.
             _credentialStore.SaveCredential(passedProxyCredential)
             _proxyService.UseCredential(passedProxyCredential)
-            isProxyConnectedOk = _proxyService.Probe() = ProbeResult.Okay
+            isProxyConnectedOk = _proxyService.Probe() = RegistrationStatus.Okay
         Else
             isProxyConnectedOk = False
         End If
@@ -104,7 +104,7 @@ Friend NotInheritable Class ProxyAuthenticator
         outcome = Nothing
         activation = Nothing
         Dim passedProxyCredential As NetworkCredential
-        Dim loadStatus As Nullable(Of LicenceLoadResult)
+        Dim loadStatus As Nullable(Of LicenceStatus)
         loadStatus = Nothing
         passedProxyCredential = Nothing
 
@@ -120,13 +120,13 @@ Friend NotInheritable Class ProxyAuthenticator
             password = RequestPassword()
             ' The same password is reused for the retry, so it is requested only once.
             loadStatus = _proxyService.LoadLicence(password)
-            If loadStatus.Value = LicenceLoadResult.ErrorProxyAuthenticationRequired Then
+            If loadStatus.Value = LicenceStatus.ErrorProxyAuthenticationRequired Then
                 passedProxyCredential = RequestCredential()
                 _credentialStore.SaveCredential(passedProxyCredential)
                 _proxyService.UseCredential(passedProxyCredential)
                 loadStatus = _proxyService.LoadLicence(password)
             End If
-            If loadStatus.Value <> LicenceLoadResult.Okay Then
+            If loadStatus.Value <> LicenceStatus.Okay Then
                 ReportResult(_proxyService.IsLicensed(), _proxyService.GetProductName(), loadStatus, Nothing, _clock.GetCurrentTime())
                 ' Setting outcome here skips the activation block below.
                 outcome = False
@@ -169,7 +169,7 @@ Friend NotInheritable Class ProxyAuthenticator
     ''' A ResultSink, when set, replaces the details dialog. The timestamp is the clock time at
     ''' failure.
     ''' </summary>
-    Private Sub ReportResult(ByVal isLicensed As Boolean, ByVal productName As String, ByVal loadStatus As Nullable(Of LicenceLoadResult), ByVal activation As Nullable(Of ActivationResult), ByVal timestamp As DateTime)
+    Private Sub ReportResult(ByVal isLicensed As Boolean, ByVal productName As String, ByVal loadStatus As Nullable(Of LicenceStatus), ByVal activation As Nullable(Of ActivationResult), ByVal timestamp As DateTime)
         If ResultSink Is Nothing Then
             _dialogs.ShowDetails(isLicensed, productName, loadStatus, activation, timestamp)
         Else
@@ -207,6 +207,6 @@ Friend NotInheritable Class ProxyAuthenticator
     ''' </summary>
     Friend Delegate Function PasswordProvider() As String
     Friend Delegate Function CredentialProvider() As NetworkCredential
-    Friend Delegate Sub ResultHandler(ByVal isLicensed As Boolean, ByVal productName As String, ByVal loadStatus As Nullable(Of LicenceLoadResult), ByVal activation As Nullable(Of ActivationResult), ByVal timestamp As DateTime)
+    Friend Delegate Sub ResultHandler(ByVal isLicensed As Boolean, ByVal productName As String, ByVal loadStatus As Nullable(Of LicenceStatus), ByVal activation As Nullable(Of ActivationResult), ByVal timestamp As DateTime)
 
 End Class

@@ -7,9 +7,22 @@ Imports System.Net
 Friend NotInheritable Partial Class ProxyAwareWebClient
     Inherits System.Net.WebClient
 
+    ''' <summary>
+    ''' Kept for the life of this client once loaded from the store or entered in the dialog.
+    ''' </summary>
+    Private mWebProxyCredentials As NetworkCredential
+
 #Region " Methods "
 
-    Private Function XmitPostParams(ByVal Post As WebPostString, ByVal Url As System.Uri, ByVal PostData As String) As String
+    ''' <summary>
+    ''' Posts the text to the address through the proxy, asking for proxy credentials on a 407.
+    ''' Nothing when the post failed or the dialog was cancelled.
+    ''' </summary>
+    Friend Function WebPostString(ByVal Url As System.Uri, ByVal PostData As String) As String
+        Return XmitPostParams(AddressOf UploadString, Url, PostData)
+    End Function
+
+    Private Function XmitPostParams(ByVal Post As DownloadDelegate, ByVal Url As System.Uri, ByVal PostData As String) As String
 
         Dim fShowCredentialDialog As Boolean = True
         Dim WebResp As HttpWebResponse

@@ -25,16 +25,16 @@ Friend NotInheritable Partial Class RegistryCleaner
 
             ' The loop stops at the first missing or failing item, so later items are never
             ' examined. The message names only the hive, not the item.
-            For Each Item As RegItem In RegItems
+            For Each Item As RegItem In RegistryChecker.MainEntries
                 Dim ItemKey As RegistryKey
 
-                If Not String.IsNullOrEmpty(Item.SubPath) Then
+                If Not String.IsNullOrEmpty(Item.KeyPath) Then
                     ' The key is opened read-only, and the fourth ExpandPath argument is False
                     ' here, where RestoreListedValues passes iAllUsers.
-                    ItemKey = OpenSubKey(RootKey, ExpandPath(fMachine, Item.SubPath, iUse64Bit, False))
+                    ItemKey = OpenSubKey(RootKey, RegistryChecker.BuildReplacedTemplate(fMachine, Item.KeyPath, iUse64Bit, False))
 
                     If Not (ItemKey Is Nothing) Then
-                        fResult = CheckRegItem(Item, ItemKey)
+                        fResult = RegistryChecker.IsEntryPresent(Item, ItemKey)
                         ItemKey.Close()
                     Else
                         fResult = False
@@ -83,32 +83,32 @@ Friend NotInheritable Partial Class RegistryCleaner
             RootKey = Registry.LocalMachine
             fMachine = True
 
-            For Each Item As RegItem In RegItems
+            For Each Item As RegItem In RegistryChecker.MainEntries
                 Dim ItemKey As RegistryKey
 
-                If Not String.IsNullOrEmpty(Item.SubPath) Then
+                If Not String.IsNullOrEmpty(Item.KeyPath) Then
                     ' The key is opened writable, or created if absent. A Nothing result skips the
                     ' item without making the call fail.
-                    ItemKey = OpenOrCreateSubKey(RootKey, ExpandPath(fMachine, Item.SubPath, iUse64Bit, iAllUsers), True)
+                    ItemKey = OpenOrCreateSubKey(RootKey, RegistryChecker.BuildReplacedTemplate(fMachine, Item.KeyPath, iUse64Bit, iAllUsers), True)
 
                     If Not (ItemKey Is Nothing) Then
 
                         ' An item without a value name only makes sure its key exists.
-                        If Not (Item.vName Is Nothing) Then
-                            Select Case Item.vKind
+                        If Not (Item.ValueName Is Nothing) Then
+                            Select Case Item.ValueKind
                                 Case RegistryValueKind.String
                                     ' String data passes through ExpandPath with the same flags as
                                     ' the key path.
-                                    SetStringValue(ItemKey, Item.vName, ExpandPath(fMachine, Item.vData.ToString, iUse64Bit, iAllUsers))
+                                    SetStringValue(ItemKey, Item.ValueName, RegistryChecker.BuildReplacedTemplate(fMachine, Item.ValueData.ToString, iUse64Bit, iAllUsers))
                                 Case RegistryValueKind.DWord
                                     ' DirectCast needs vData to be a boxed Integer. Any other type
                                     ' throws and ends the whole loop through the Catch, leaving
                                     ' the remaining items unwritten.
-                                    SetDwordValue(ItemKey, Item.vName, DirectCast(Item.vData, Integer))
+                                    SetDwordValue(ItemKey, Item.ValueName, DirectCast(Item.ValueData, Integer))
                                 Case Else
                                     ' Other value kinds are only traced; they do not make the
                                     ' result False.
-                                    Trace.WriteLine(StringTable.cTxt(1478107449) & Item.vKind.ToString)
+                                    Trace.WriteLine(StringTable.cTxt(1478107449) & Item.ValueKind.ToString)
                             End Select
                         End If
 
@@ -152,15 +152,15 @@ Friend NotInheritable Partial Class RegistryCleaner
 
             ' Obsolete keys are removed before the current ones. DeleteKeyIfExists returns False
             ' for a missing key and traces its own errors, so these loops never change fResult.
-            For Each OldItem In ObsoleteRegItems
-                If Not String.IsNullOrEmpty(OldItem.SubPath) Then
-                    DeleteKeyIfExists(RootKey, ExpandPath(fMachine, OldItem.SubPath, iUse64Bit, iAllUsers))
+            For Each OldItem In RegistryChecker.AlternateEntries
+                If Not String.IsNullOrEmpty(OldItem.KeyPath) Then
+                    DeleteKeyIfExists(RootKey, RegistryChecker.BuildReplacedTemplate(fMachine, OldItem.KeyPath, iUse64Bit, iAllUsers))
                 End If
             Next
 
-            For Each Item In RegItems
-                If Not String.IsNullOrEmpty(Item.SubPath) Then
-                    DeleteKeyIfExists(RootKey, ExpandPath(fMachine, Item.SubPath, iUse64Bit, iAllUsers))
+            For Each Item In RegistryChecker.MainEntries
+                If Not String.IsNullOrEmpty(Item.KeyPath) Then
+                    DeleteKeyIfExists(RootKey, RegistryChecker.BuildReplacedTemplate(fMachine, Item.KeyPath, iUse64Bit, iAllUsers))
                 End If
             Next
 
@@ -383,7 +383,7 @@ Friend NotInheritable Partial Class RegistryCleaner
 
                 If Not (BaseKey Is Nothing) Then
 
-                    For Each Version As Integer In OfficeVersions
+                    For Each Version As Integer In RegistryChecker.PrimaryCodes
 
                         ' The version key name is the version number plus a fixed suffix; for
                         ' example, 16 gives "16" followed by that suffix.
@@ -535,7 +535,7 @@ Friend NotInheritable Partial Class RegistryCleaner
 
         ' For each version, two current-user paths are built from a prefix, the version number and
         ' a shared suffix.
-        For Each Version In OfficeVersions
+        For Each Version In RegistryChecker.PrimaryCodes
 
             For Pass = 1 To 2
 

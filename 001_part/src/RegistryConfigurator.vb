@@ -19,7 +19,7 @@ Friend NotInheritable Partial Class RegistryConfigurator
         Dim Version As Integer
 
         Try
-            InstallDir = If(fLocal, StringTable.cTxt(1478109165), InstallPaths.GetPath(InstallPaths.PathKind.AddIns))
+            InstallDir = If(fLocal, StringTable.cTxt(1478109165), Folders.GetInstallDirectory(Folders.DirectoryType.Install))
 
             For Each Entry In AddInFiles
 
@@ -43,12 +43,12 @@ Friend NotInheritable Partial Class RegistryConfigurator
 
                 ' When patching and the add-in is managed, files are not registered. Without
                 ' patching, found files are registered either way.
-                If iPatch AndAlso RegistryCleaner.IsAddInManaged() Then
+                If iPatch AndAlso RegistryChecker.IsFlagEnabled() Then
                     fFound = False
                 End If
 
                 If fFound Then
-                    For Each Version In RegistryCleaner.AddInOfficeVersions
+                    For Each Version In RegistryChecker.SecondaryCodes
                         ' Only versions without an existing key are registered, so existing
                         ' registrations keep their values.
                         If Not IsAddInRegistered(Entry.Value, Version) Then
@@ -75,7 +75,7 @@ Friend NotInheritable Partial Class RegistryConfigurator
         Dim Pass As Integer
         Dim Entry As KeyValuePair(Of String, String)
 
-        For Each Version In RegistryCleaner.AddInOfficeVersions
+        For Each Version In RegistryChecker.SecondaryCodes
 
             For Pass = 1 To 2
 
@@ -99,6 +99,21 @@ Friend NotInheritable Partial Class RegistryConfigurator
         Trace.WriteLine(StringTable.cTxt(1478105217))
 
     End Sub
+
+    ''' <summary>
+    ''' The add-in files in the install folder (Key, the file name) with the add-in name each is
+    ''' registered under (Value): the toolkit's add-in file.
+    ''' </summary>
+    Private Shared ReadOnly AddInFiles As New Dictionary(Of String, String) From { _
+        {SharedConstant.syrinorBestPracticeModellingXLAShortFileNameStr, SharedConstant.syrinorBestPracticeModellingShortTitleStr}}
+
+    ''' <summary>
+    ''' Key of the Office version's add-ins below HKEY_CURRENT_USER, the first of the two roots that
+    ''' RemoveRegistryKeys clears.
+    ''' </summary>
+    Private Shared Function GetAddInBasePath(ByVal iVersion As Integer) As String
+        Return StringTable.cTxt(1478108197) & iVersion.ToString & StringTable.cTxt(1478109021)
+    End Function
 
     Private Shared Sub RegisterAddIn(ByVal iManifestPath As String, ByVal iAddInName As String, ByVal iVersion As Integer)
 
