@@ -42,6 +42,7 @@ namespace PluginHost
                 Console.WriteLine("plug-in {0}: {1} ({2}), icon {3}", type.FullName, plugin.Name, plugin.EndpointUrl,
                     plugin.Icon == null ? "none" : plugin.Icon.Width + "x" + plugin.Icon.Height);
                 bool codeRequired = false;
+                string code = null;
                 try
                 {
                     plugin.CreateConnection(args[1], args[2], out codeRequired);
@@ -51,8 +52,12 @@ namespace PluginHost
                     // No browser could be started (Mono 6.8 starts none for a URL): the user opens
                     // the sign-in page by hand, and the host goes on to authorize.
                     Console.Error.WriteLine("CreateConnection could not open the browser: " + ex.Message);
+                    // The plug-in stopped before it could say whether it wants a code: the user says.
+                    Console.Write("Verification code (empty if none): ");
+                    code = Console.ReadLine();
+                    codeRequired = !string.IsNullOrEmpty(code);
                 }
-                if (!Authorize(plugin, codeRequired))
+                if (!Authorize(plugin, codeRequired, code))
                 {
                     Console.Error.WriteLine("not authorized");
                     return 1;
@@ -73,12 +78,16 @@ namespace PluginHost
 
         // Asks for the verification code when the plug-in wants one; otherwise gives the browser
         // sign-in up to 20 seconds to finish.
-        private static bool Authorize(IPlugin plugin, bool codeRequired)
+        private static bool Authorize(IPlugin plugin, bool codeRequired, string code)
         {
             if (codeRequired)
             {
-                Console.Write("Verification code: ");
-                return plugin.AuthorizeConnection(Console.ReadLine());
+                if (code == null)
+                {
+                    Console.Write("Verification code: ");
+                    code = Console.ReadLine();
+                }
+                return plugin.AuthorizeConnection(code);
             }
             for (int i = 0; i < 20; i++)
             {
