@@ -11,7 +11,7 @@ Friend Module LockHelper
   ''' The update version file in the user's temporary update folder.
   ''' </summary>
   Friend Function mstrGetTempfile() As String
-    Return Path.Combine(Path.GetTempPath(), My.Resources.MsgTitlInfo & "Temp", "Updates", Path.GetFileName(New Uri(My.Settings.UpdateVersionFileUrl).LocalPath))
+    Return Path.Combine(SYRINOR.Folders.UpdatesDirectory(), Path.GetFileName(New Uri(My.Settings.UpdateVersionFileUrl).LocalPath))
   End Function
 
   ''' <summary>
