@@ -3,10 +3,23 @@
 ''' file never names the nodes the manager looks for, and no registration is ever stored.
 ''' </summary>
 Public Class LicenceManagerTests
+    Implements IDisposable
+
+    ''' <summary>
+    ''' A product name of its own for each manager, so no state is shared; all below one folder.
+    ''' </summary>
+    Private Shared Function NewName() As String
+        Return Path.Combine("SYRINORPart.Tests", Guid.NewGuid().ToString("N"))
+    End Function
 
     Private Shared Function NewManager() As LicenceManager
-        Return New LicenceManager(New Version(1, 2, 3, 4), "SYRINORPart.Tests." & Guid.NewGuid().ToString("N"))
+        Return New LicenceManager(New Version(1, 2, 3, 4), NewName())
     End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Dim folder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "SYRINORPart.Tests")
+        If Directory.Exists(folder) Then Directory.Delete(folder, True)
+    End Sub
 
     <Fact>
     Public Sub TryLoadAndActivate_MissingLicenceFile_ReportsItsErrorAndSkipsActivation()
@@ -40,6 +53,7 @@ Public Class LicenceManagerTests
         Assert.True(authenticator.TryAuthenticate())
         Assert.Equal("probe-user", service.Used.Last().UserName)
         Assert.Equal("probe-user", StoredUser())
+        CredentialStore2.ClearCredentials()
     End Sub
 
     <Fact>
@@ -88,7 +102,7 @@ Public Class LicenceManagerTests
 
     <Fact>
     Public Sub New_StoredReferenceCount_IsIncrementedByEachManager()
-        Dim name As String = "SYRINORPart.Tests." & Guid.NewGuid().ToString("N")
+        Dim name As String = NewName()
         Dim version As New Version(2, 0, 0, 0)
         Assert.Null(New LicenceManager(version, name).ReferenceCount)
         Dim state As New LicenceState(New TraceLogger(), version, name)
@@ -125,7 +139,7 @@ Public Class LicenceManagerTests
 
     <Fact>
     Public Sub BuildRequest_StoresTheLicenceFileBeforeFormingTheRequest()
-        Dim name As String = "SYRINORPart.Tests." & Guid.NewGuid().ToString("N")
+        Dim name As String = NewName()
         Dim version As New Version(1, 0, 0, 0)
         Dim manager As New LicenceManager(version, name)
         Dim licence As String = Path.GetTempFileName()

@@ -22,6 +22,7 @@ Public Class WebClientAndRegistryTests
         Assert.Equal("echo: a=1", Post(proxy, answerer))
         Assert.Equal(1, answerer.Shown)
         Assert.Equal("web-user", StoredUser())
+        CredentialStore2.ClearCredentials()
     End Sub
 
     <Fact>
@@ -52,6 +53,7 @@ Public Class WebClientAndRegistryTests
         Directory.CreateDirectory(folder)
         Dim addIn As String = Path.Combine(folder, "SYRINOR.xlam")
         File.WriteAllText(addIn, "a=" & StringTable.cTxt(1478108931) & ";b=" & StringTable.cTxt(1478108931))
+        Dim previous As Object = Registry.GetValue("HKEY_CURRENT_USER\Software\SYRINOR", "InstallDir", Nothing)
         Registry.SetValue("HKEY_CURRENT_USER\Software\SYRINOR", "InstallDir", folder)
         ' The toolkit's folder lookup writes the folder with backslashes.
         Dim installDir As String = folder.Replace("/"c, "\"c)
@@ -68,6 +70,8 @@ Public Class WebClientAndRegistryTests
         For Each version As Integer In {12, 14, 15}
             Assert.Null(Registry.CurrentUser.OpenSubKey(keyOf(version)))
         Next
+        If previous IsNot Nothing Then Registry.SetValue("HKEY_CURRENT_USER\Software\SYRINOR", "InstallDir", previous)
+        Directory.Delete(folder, True)
     End Sub
 
     <Fact>
