@@ -7,7 +7,13 @@ Public Class FoldersTests
         Dim strInstall As String = Path.Combine(Path.GetTempPath(), "syrinor-install-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(strInstall)
         ' The last of the four candidate keys: a folder read there without the file must not be taken.
-        Microsoft.Win32.Registry.SetValue("HKEY_LOCAL_MACHINE\Software\Wow6432Node\SYRINOR", "InstallDir", strInstall & "\")
+        ' The three keys tried before it are emptied for the test and put back after it.
+        Dim astrKeys As String() = {"HKEY_CURRENT_USER\Software\SYRINOR", "HKEY_CURRENT_USER\Software\Wow6432Node\SYRINOR", "HKEY_LOCAL_MACHINE\Software\SYRINOR", "HKEY_LOCAL_MACHINE\Software\Wow6432Node\SYRINOR"}
+        Dim aoSaved As Object() = Array.ConvertAll(astrKeys, Function(k) Microsoft.Win32.Registry.GetValue(k, "InstallDir", ""))
+        For j As Integer = 0 To 2
+            Microsoft.Win32.Registry.SetValue(astrKeys(j), "InstallDir", "")
+        Next
+        Microsoft.Win32.Registry.SetValue(astrKeys(3), "InstallDir", strInstall & "\")
         Try
             ' Without the add-in file no candidate is accepted, so the lookup fails.
             Assert.Throws(Of Exception)(Function() Folders.GetInstallDirectory(Folders.DirectoryType.Install))
@@ -17,7 +23,9 @@ Public Class FoldersTests
             Assert.Equal(strExpected, Folders.GetInstallDirectory(Folders.DirectoryType.Install))
             Assert.Equal(strExpected & "\Common\Settings", Folders.GetInstallDirectory(Folders.DirectoryType.CommonSettings))
         Finally
-            Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Wow6432Node\SYRINOR", True).DeleteValue("InstallDir", False)
+            For j As Integer = 0 To 3
+                Microsoft.Win32.Registry.SetValue(astrKeys(j), "InstallDir", If(aoSaved(j), ""))
+            Next
             Directory.Delete(strInstall, True)
         End Try
     End Sub
