@@ -23,6 +23,7 @@ Module Program
         ' Licence manager and the authenticator around it, with the dialogs replaced by delegates.
         Dim manager As New LicenceManager()
         Console.WriteLine("reference count:     " & If(manager.ReferenceCount?.ToString(), "(none stored)"))
+        manager.Credentials = New NetworkCredential(args(2), args(3))
         Dim authenticator As New ProxyAuthenticator(manager)
         authenticator.PasswordSource = Function() licenceFile
         authenticator.CredentialSource = Function() New NetworkCredential(args(2), args(3))
@@ -69,7 +70,7 @@ Module Program
         End Using
         timer.Stop()
         Dim stored As NetworkCredential = CredentialStore2.LoadCredentials()
-        Console.WriteLine("stored proxy user:   " & If(stored?.UserName, "(none)"))
+        Console.WriteLine("proxy user read back: " & If(stored?.UserName, "(none: the store's read path is a hidden string)"))
 
         ' Add-in files: the install folder is registered as an installer does, then patched.
         Registry.SetValue("HKEY_CURRENT_USER\Software\SYRINOR", "InstallDir", Path.GetFullPath(args(1)))
