@@ -14,12 +14,8 @@ for c in stubs/*/*.c; do
   gcc -shared -fPIC -O2 -o "$(dirname "$c")/lib$(basename "$c" .c).so" "$c"
 done
 
-# Every project in the tree, in one solution made for this build.
-mapfile -t projects < <(find . -path ./.git -prune -o \( -name bin -o -name obj -o -name "$out" \) -prune -o \( -name '*.vbproj' -o -name '*.csproj' \) -print | sort)
-rm -f "$out/All.sln"
-dotnet new sln --format sln -n All -o "$out" >/dev/null
-dotnet sln "$out/All.sln" add "${projects[@]}" >/dev/null
-dotnet build "$out/All.sln" -c Release -nologo -v q -clp:NoSummary
+# Every project in the tree (build.proj finds them).
+dotnet build build.proj -nologo -v q -clp:NoSummary
 
 [ "${1:-}" = "--no-test" ] && exit 0
 
