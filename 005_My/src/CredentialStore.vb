@@ -35,6 +35,18 @@ Partial Public NotInheritable Class CredentialStore
   End Sub
 
   ' ****************************************************************************************************
+  ' Store the proxy sign-in of the current user, if one was given
+  '
+  ' ****************************************************************************************************
+  Friend Shared Function SaveCredentials(userName As String, password As String) As Boolean
+    ' Without a user name there is nothing to store. Otherwise the result tells whether the stored
+    ' credential can be read back.
+    If String.IsNullOrEmpty(userName) Then Return True
+    SaveCredentials(New NetworkCredential(userName, password))
+    Return LoadCredentials() IsNot Nothing
+  End Function
+
+  ' ****************************************************************************************************
   ' Read the stored credentials of the current user
   '
   ' ****************************************************************************************************

@@ -208,7 +208,7 @@ Partial Friend NotInheritable Class UpdateDialog
             DialogResult = DialogResult.Cancel
             Me.Close()
 
-        ElseIf ex IsNot Nothing Then
+        ElseIf ex IsNot Nothing OrElse Not CredentialStore.SaveCredentials(mstrUserName, mstrPassword) Then
             ' warn user only if there is an exception to report
             If ex IsNot Nothing Then
                 Trace.WriteLine(StringTable.Localize(-823441375) & ex.Message)
@@ -220,7 +220,6 @@ Partial Friend NotInheritable Class UpdateDialog
             Me.Close()
 
         Else
-            CredentialStore.SaveCredentials(New System.Net.NetworkCredential(mstrUserName, mstrPassword))
             Call StartUpdateDownload()
         End If
 

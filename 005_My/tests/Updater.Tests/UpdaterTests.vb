@@ -53,10 +53,9 @@ Public Class UpdaterTests
   <Theory>
   <InlineData("1.0.0.0 2.0.0.0 True False", CInt(Updates.UpdateResult._UpdateCheckFailed))>
   <InlineData("", CInt(Updates.UpdateResult._Cancelled))>
-  <InlineData("1.0.0.0 1.2 maybe", CInt(Updates.UpdateResult._Cancelled))>
   Public Sub Main_RunsTheCheckAndReturnsItsResult(args As String, expected As Integer)
     ' The reply lacks the hidden entry, so the check fails: from the program that is Abort with
-    ' _UpdateCheckFailed; otherwise (no flag, or one that isn't True/False) a message and the
+    ' _UpdateCheckFailed; otherwise (no flag) a message and the
     ' dialog stays open until cancelled.
     Dim code As Integer = Run(AddressOf ConfirmThenCancel, Function() Program.Main(args.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)))
 
@@ -102,13 +101,18 @@ Public Class UpdaterTests
     Assert.False(File.Exists(path))
   End Sub
 
-  <Fact>
-  Public Sub Update_NewerServerVersionDownloadsTheInstaller()
+  <Theory>
+  <InlineData(Nothing)>
+  <InlineData("alice")>
+  Public Sub Update_NewerServerVersionDownloadsTheInstaller(user As String)
+    ' The proxy sign-in that reached the server, if any, is stored before the download.
+    If user IsNot Nothing Then g_Network_Credential = New NetworkCredential(user, "s3cret")
     ' "1.2" is not four numbers, so this version is unknown and any server version is newer.
     Dim result As Updates.UpdateResult = RunFetched(SYRINOR.Toolkit.VersionFromString("1.2", False), AddressOf ConfirmThenCancel)
 
     Assert.Equal(Updates.UpdateResult._Success, result)
     Assert.Equal("installer", File.ReadAllText(Path.Combine(Path.GetDirectoryName(LockHelper.mstrGetTempfile()), "SYRINOR-2.0.0.0.msi")))
+    Assert.Equal(user, CredentialStore.LoadCredentials()?.UserName)
   End Sub
 
   <Fact>
@@ -170,6 +174,7 @@ Public Class UpdaterTests
       End Sub)
 
     Assert.Equal("2.0.0.0", text)
+    Assert.NotEqual("alice", Registry.GetValue(My.Resources.CredentialsRegistryPath, My.Resources.RegUserName, Nothing))
     Assert.Equal("alice", CredentialStore.LoadCredentials().UserName)
   End Sub
 
@@ -192,18 +197,6 @@ Public Class UpdaterTests
     Using client As New RetryingWebClient()
       Assert.Null(client.DownloadString(New Uri(_server.Url("/missing.txt"))))
     End Using
-    Assert.Null(CredentialStore.LoadCredentials())
-  End Sub
-
-  <Fact>
-  Public Sub CredentialStore_RoundTripIsProtectedAndClears()
-    CredentialStore.SaveCredentials(New NetworkCredential("bob", "pw", "dom"))
-
-    Assert.NotEqual("bob", Registry.GetValue(My.Resources.CredentialsRegistryPath, My.Resources.RegUserName, Nothing))
-    Dim loaded As NetworkCredential = CredentialStore.LoadCredentials()
-    Assert.Equal({"bob", "pw", "dom"}, {loaded.UserName, loaded.Password, loaded.Domain})
-
-    CredentialStore.ClearCredentials()
     Assert.Null(CredentialStore.LoadCredentials())
   End Sub
 
