@@ -28,12 +28,6 @@ Friend NotInheritable Class DiagnosticsRunner
 		Controls.Add(_progress)
 	End Sub
 
-	Friend ReadOnly Property ReportText() As String
-		Get
-			Return _report.Text
-		End Get
-	End Property
-
 	Protected Overrides Sub OnShown(ByVal e As EventArgs)
 		Dim licenceResult, registryResult, binaryResult, hardwareResult As Boolean
 

@@ -28,7 +28,7 @@ Friend NotInheritable Class PropertyMapping
 	End Function
 
 	''' <summary>
-	''' All mappings of the type. A method with only one of the two attributes throws.
+	''' All mappings of the type.
 	''' </summary>
 	Friend Shared Function qp(ByVal recordType As Type) As List(Of PropertyMapping)
 		Dim mappings As New Dictionary(Of String, PropertyMapping)
@@ -38,10 +38,6 @@ Friend NotInheritable Class PropertyMapping
 			Dim orderAttributes As Object() = method.GetCustomAttributes(GetType(OrderAttribute), True)
 
 			If (nameAttributes.Length > 0 OrElse orderAttributes.Length > 0) Then
-				If (nameAttributes.Length = 0 OrElse orderAttributes.Length = 0) Then
-					Throw New InvalidOperationException(recordType.Name & "." & method.Name)
-				End If
-
 				Dim elementName As String = CType(nameAttributes(0), ElementNameAttribute).ElementName
 				Dim mapping As PropertyMapping = Nothing
 				If (Not mappings.TryGetValue(elementName, mapping)) Then

@@ -83,8 +83,8 @@ Public Class ProgramTests
 				For Each form As Form In Application.OpenForms
 					If (TypeOf form Is LicenceForm AndAlso form.Visible) Then
 						CType(If(accept, form.AcceptButton, form.CancelButton), Button).PerformClick()
-					ElseIf (TypeOf form Is DiagnosticsRunner AndAlso CType(form, DiagnosticsRunner).ReportText <> "") Then
-						report = CType(form, DiagnosticsRunner).ReportText
+					ElseIf (TypeOf form Is DiagnosticsRunner AndAlso form.Controls.OfType(Of TextBox)().Single().Text <> "") Then
+						report = form.Controls.OfType(Of TextBox)().Single().Text
 						form.Close()
 					End If
 					Exit For
