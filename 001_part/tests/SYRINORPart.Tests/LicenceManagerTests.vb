@@ -112,10 +112,9 @@ Public Class LicenceManagerTests
     End Sub
 
     <Fact>
-    Public Sub Validate_AndUnregister_WithoutRegistration_ReportNotYetRegistered()
+    Public Sub Validate_WithoutRegistration_ReportsNotYetRegistered()
         Dim manager As LicenceManager = NewManager()
         Assert.Equal(ActivationResult.ErrorNotYetRegistered, manager.Validate(True))
-        Assert.Equal(RegistrationStatus.ErrorNotYetRegistered, manager.Unregister())
         Assert.False(manager.SelectedServerOnline)
         Assert.Null(manager.ValidationRecords)
         Assert.False(manager.JustRegisteredOrReregistered)

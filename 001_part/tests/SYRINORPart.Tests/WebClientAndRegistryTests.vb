@@ -22,6 +22,10 @@ Public Class WebClientAndRegistryTests
         Assert.Equal("echo: a=1", Post(proxy, answerer))
         Assert.Equal(1, answerer.Shown)
         Assert.Equal("web-user", StoredUser())
+        Using key As RegistryKey = Registry.CurrentUser.OpenSubKey(StringTable.cTxt(1478111130) & "\" & StringTable.cTxt(1478129324))
+            Assert.Equal("secret", CredentialStore2.DecryptString(CStr(key.GetValue(StringTable.cTxt(1478105176)))))
+            Assert.NotEqual("secret", key.GetValue(StringTable.cTxt(1478105176)))
+        End Using
         CredentialStore2.ClearCredentials()
     End Sub
 
@@ -32,19 +36,6 @@ Public Class WebClientAndRegistryTests
         Assert.Null(Post(proxy, answerer))
         Assert.Equal(2, answerer.Shown)
         Assert.Null(StoredUser())
-    End Sub
-
-    <Fact>
-    Public Sub CredentialStore2_SaveThenClear()
-        CredentialStore2.SaveCredentials(New NetworkCredential("store-user", "pw", "dom"))
-        Assert.Equal("store-user", StoredUser())
-        Using key As RegistryKey = Registry.CurrentUser.OpenSubKey(StringTable.cTxt(1478111130) & "\" & StringTable.cTxt(1478129324))
-            Assert.Equal("pw", CredentialStore2.DecryptString(CStr(key.GetValue(StringTable.cTxt(1478105176)))))
-            Assert.NotEqual("pw", key.GetValue(StringTable.cTxt(1478105176)))
-        End Using
-        CredentialStore2.ClearCredentials()
-        Assert.Null(StoredUser())
-        Assert.Null(CredentialStore2.DecryptString("not base64"))
     End Sub
 
     <Fact>

@@ -69,15 +69,6 @@ namespace ixroVel.Tests
                 Assert.Equal(AccountSubClass.NoneOrOther, cogs.AccountSubClassType);
                 Assert.Equal(AccountType.IncomeStatementRevenue, report.GetRow("1").AccountType);
                 Assert.Same(report, plugin.Reports.Single());
-            }
-        }
-
-        [Fact]
-        public void SummaryOnlySectionsBecomeHeadingRowsAndNetIncomeIsTyped()
-        {
-            using (var server = new StubServer(Ledger.Sample()))
-            {
-                IFinancialStatementReport report = ProfitAndLoss(server.Connect());
                 Assert.Equal(new[] { 2500.0, 1250 }, report.GetRow(Heading("Gross Profit")).Data);
                 IFinancialStatementReportRow net = report.GetRow(Heading("Net Income"));
                 Assert.Equal(new[] { 1700.0, 450 }, net.Data);

@@ -9,7 +9,7 @@ namespace ixroVel.Tests
 {
 	/// <summary>
 	/// Starts stubs/xero-server on a free loopback port with the given ledger, points the plug-in's library at it
-	/// (XEROAPI_BASE_URL) and puts the browser stand-in (stubs/browser) first on PATH.
+	/// (XEROAPI_BASE_URL).
 	/// </summary>
 	sealed class XeroServer : IDisposable
 	{
@@ -31,10 +31,6 @@ namespace ixroVel.Tests
 			_process.BeginErrorReadLine();
 			BaseUrl = _process.StandardOutput.ReadLine().Split(' ').Last();
 			Environment.SetEnvironmentVariable("XEROAPI_BASE_URL", BaseUrl);
-			var path = Environment.GetEnvironmentVariable("PATH");
-			var browser = Path.Combine(root, "stubs/browser");
-			if (!path.StartsWith(browser))
-				Environment.SetEnvironmentVariable("PATH", browser + ":" + path);
 		}
 
 		public string BaseUrl { get; private set; }

@@ -14,6 +14,7 @@ public sealed class HelperTests
         {
             Assert.Equal("N" + Path.GetFileNameWithoutExtension(file).Substring(1), FileHelpers.GetFileDescription(file));
             Assert.Equal(Path.GetFileName(file), FileHelpers.GetFileName(file));
+            Assert.Equal(StringTable.mn(1410805169), FileHelpers.GetFileVersion(file));
         }
         finally { File.Delete(file); }
     }

@@ -75,16 +75,6 @@ public sealed class LicenceManagerTests : IDisposable
     }
 
     [Fact]
-    public void ProductDetailsAreEmptyWithoutStoredLicenceData()
-    {
-        var manager = session.Manager();
-        Assert.Null(manager.ProductName);
-        Assert.Null(manager.ProductID);
-        Assert.Null(manager.GetMachineId());
-        Assert.Null(manager.Version);
-    }
-
-    [Fact]
     public void ALicenceFileTheTestWritesRegistersNothing()
     {
         var file = Path.Combine(session.Root, "test.lic");

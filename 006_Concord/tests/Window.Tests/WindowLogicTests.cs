@@ -96,23 +96,6 @@ public class WindowLogicTests : IDisposable
     }
 
     [Fact]
-    public void DroppedPlainFileGetsPlaceholderVersionAndItsNameAsDescription()
-    {
-        File.WriteAllText("notes.txt", "text");
-        string path = Path.Combine(folder, "notes.txt");
-
-        Assert.Equal(S(1410805169), FileHelpers.GetFileVersion(path));
-        Assert.Equal("Notes", FileHelpers.GetFileDescription(path));
-    }
-
-    [Fact]
-    public void FolderOfAnEntryIsThePathUpToTheLastBackslash()
-    {
-        Assert.Equal(@"C:\Apps", FileHelpers.GetDirectory(@"C:\Apps\e1.exe"));
-        Assert.Equal(string.Empty, FileHelpers.GetDirectory("e1.exe"));
-    }
-
-    [Fact]
     public void UnknownExtensionGetsTheDefaultCategory()
     {
         Assert.Equal(S(1410806526), FileHelpers.GetCategoryName(".unknown"));

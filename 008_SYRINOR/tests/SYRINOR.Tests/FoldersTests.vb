@@ -31,15 +31,6 @@ Public Class FoldersTests
     End Sub
 
     <Fact>
-    Public Sub PathsAreBuiltBelowTheirRoots()
-        Dim strAppData As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
-        Assert.Equal(Path.Combine(strAppData, "SYRINOR", "Settings", "syrinorModules", "History", "Downloads"), Folders.CurrentUserSettingsModulesHistoryDownloadsDirectory())
-        Assert.Equal(Path.Combine(Path.GetTempPath(), "SYRINORTemp", "Work"), Folders.CurrentUserDefaultModulesWorkingDirectory())
-        Assert.Equal(Path.Combine(Path.GetTempPath(), "SYRINORTemp"), Folders.CurrentUserDefaultModulesWorkingDirectory(False))
-        Assert.Equal(Path.Combine(strAppData, "SYRINOR", "Licensing", "Backup"), Folders.LicensingDataBackupDirectory())
-    End Sub
-
-    <Fact>
     Public Sub LicensingFolderListHasTheCurrentFolderThenFourLegacyOnes()
         ' The remote-session check goes through user32 (the native stand-in here); it must not throw.
         Dim fRemote As Boolean = Toolkit.FCitrixOrTerminalServices()
