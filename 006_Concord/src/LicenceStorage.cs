@@ -219,13 +219,13 @@ internal sealed class LicenceStorage : ILicenceSettings
 	}
 
 	// ILicenceSettings under the names LicenceManager reads.
-	ProductRecord ILicenceSettings.Token => this.StaticInformation;
-	string ILicenceSettings.LicenceData => this.UserPreferencesRaw;
-	int? ILicenceSettings.Count => this.TrialCount;
-	string ILicenceSettings.HardwareId => this.Identifier;
-	string ILicenceSettings.MachineName => Environment.MachineName;
-	bool ILicenceSettings.IsTerminalServer => this.IsInRemoteSession;
-	string ILicenceSettings.LicenceId() => this.StaticInformation?.Title();
+	ProductRecord ILicenceSettings.Token { get { return this.StaticInformation; } }
+	string ILicenceSettings.LicenceData { get { return this.UserPreferencesRaw; } }
+	int? ILicenceSettings.Count { get { return this.TrialCount; } }
+	string ILicenceSettings.HardwareId { get { return this.Identifier; } }
+	string ILicenceSettings.MachineName { get { return Environment.MachineName; } }
+	bool ILicenceSettings.IsTerminalServer { get { return this.IsInRemoteSession; } }
+	string ILicenceSettings.LicenceId() { return this.StaticInformation?.Title(); }
 
 	/// <summary>
 	/// Returns null when the file is missing, unreadable or fails to deserialize; the failure is

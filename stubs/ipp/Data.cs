@@ -13,7 +13,6 @@ namespace Intuit.Ipp.Data
     public class Account
     {
         public string Id { get; set; }
-        public string Name { get; set; }
         public AccountClassificationEnum Classification { get; set; }
         public AccountTypeEnum AccountType { get; set; }
         public string AccountSubType { get; set; }

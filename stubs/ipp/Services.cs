@@ -101,15 +101,11 @@ namespace Intuit.Ipp.Core
     {
         public ServiceContext(string appToken, string realmId, IntuitServicesType serviceType, OAuthRequestValidator requestValidator)
         {
-            AppToken = appToken;
             RealmId = realmId;
-            ServiceType = serviceType;
             RequestValidator = requestValidator;
         }
 
-        public string AppToken { get; }
         public string RealmId { get; }
-        public IntuitServicesType ServiceType { get; }
         public OAuthRequestValidator RequestValidator { get; }
         public IppConfiguration IppConfiguration { get; } = new IppConfiguration();
 

@@ -133,10 +133,6 @@ def summary_only(parent, group, title, value):
 
 def report(name, ledger, start, end):
     rep = ET.Element("{%s}Report" % NS)
-    header = ET.SubElement(rep, "{%s}Header" % NS)
-    ET.SubElement(header, "{%s}ReportName" % NS).text = name
-    ET.SubElement(header, "{%s}StartPeriod" % NS).text = start.isoformat()
-    ET.SubElement(header, "{%s}EndPeriod" % NS).text = end.isoformat()
     rows = ET.SubElement(rep, "{%s}Rows" % NS)
     if name == "ProfitAndLoss":
         sums, totals, present = ledger.sums(start, end), {}, {}

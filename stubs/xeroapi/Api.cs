@@ -64,7 +64,7 @@ namespace XeroApi
 				return XElement.Parse(content);
 			if (status == HttpStatusCode.BadRequest && content.Contains("<ApiException"))
 				throw new ApiException((string)XElement.Parse(content).Element("Message"));
-			throw new ApiResponseException("The API answered " + (int)status + " " + status + " to " + pathAndQuery, new ConsumerResponse(status, content));
+			throw new ApiResponseException("The API answered " + (int)status + " " + status + " to " + pathAndQuery, new ConsumerResponse(content));
 		}
 
 		private readonly XeroApiPublicSession _session;
@@ -110,12 +110,10 @@ namespace XeroApi
 	/// <summary>The status and body of a reply, as handed on by ApiResponseException.</summary>
 	public class ConsumerResponse
 	{
-		public ConsumerResponse(HttpStatusCode statusCode, string content)
+		public ConsumerResponse(string content)
 		{
-			StatusCode = statusCode;
 			Content = content;
 		}
-		public HttpStatusCode StatusCode { get; private set; }
 		public string Content { get; private set; }
 	}
 }

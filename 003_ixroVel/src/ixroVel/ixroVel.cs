@@ -21,17 +21,26 @@ namespace ixroVel
     {
         // the Connect Cloud web server and url paths to the Connect Cloud service; the environment
         // variable IXROVEL_CONNECT_URL points a run at another server, e.g. a stand-in on this machine.
-        private static string _strConnectServiceEndpoint => Environment.GetEnvironmentVariable("IXROVEL_CONNECT_URL") ?? "https://connect.example";
+        private static string _strConnectServiceEndpoint
+        {
+            get { return Environment.GetEnvironmentVariable("IXROVEL_CONNECT_URL") ?? "https://connect.example"; }
+        }
         /// <summary>
         /// The query string is appended to this path in Connect, so the path must not carry a query
         /// of its own.
         /// </summary>
-        private static string _strConnectServiceEndpointIndex => _strConnectServiceEndpoint+"/index.php";
+        private static string _strConnectServiceEndpointIndex
+        {
+            get { return _strConnectServiceEndpoint+"/index.php"; }
+        }
         /// <summary>
         /// FetchAuthentication adds only user_key to this path; the response body must be XML whose
         /// root element is connect.
         /// </summary>
-        private static string _strConnectServiceEndpointFetch => _strConnectServiceEndpoint+"/fetch.php";
+        private static string _strConnectServiceEndpointFetch
+        {
+            get { return _strConnectServiceEndpoint+"/fetch.php"; }
+        }
 
         /// <summary>
         /// Logon to the SYRINOR Connet web service to then display access token and user informaiton
