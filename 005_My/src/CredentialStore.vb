@@ -148,11 +148,11 @@ End Class
 Partial Public NotInheritable Class CredentialStore
 
   ''' <summary>
-  ''' Entropy of the protected values; the same as the toolkit's proxy store, so both read one
-  ''' another's values.
+  ''' Entropy of the protected values: the toolkit's proxy store's, so both read one another's
+  ''' values.
   ''' </summary>
   Friend Shared Function GetEntropy() As Byte()
-    Return Encoding.ASCII.GetBytes("o6n5w4a3r2d1s0")
+    Return SYRINOR.Toolkit._RgbAdditionalEntropy()
   End Function
 
   ''' <summary>

@@ -173,7 +173,7 @@ Public Class Toolkit
     ''' The same entropy must be used to encrypt and decrypt. Changing it makes every stored
     ''' proxy value unreadable.
     ''' </summary>
-    Private Shared Function _RgbAdditionalEntropy() As Byte()
+    Friend Shared Function _RgbAdditionalEntropy() As Byte()
 
         Dim rgbEntropy As Byte() = System.Text.Encoding.ASCII.GetBytes("o6n5w4a3r2d1s0")
         Return rgbEntropy
