@@ -18,7 +18,7 @@ Public Class LicenceClientTests
 		End Sub
 	End Class
 
-	''' <summary>Answers one request with the status given and the method and body it received.</summary>
+	''' <summary>Answers one request with the status given and the method and body it received, then closes the connection.</summary>
 	Private Shared Function Serve(ByVal status As Integer, ByRef url As String) As Task(Of String)
 		Dim probe As New Sockets.TcpListener(IPAddress.Loopback, 0)
 		probe.Start()
@@ -32,6 +32,7 @@ Public Class LicenceClientTests
 							Dim received As String = context.Request.HttpMethod & " " & New StreamReader(context.Request.InputStream).ReadToEnd()
 							Dim reply As Byte() = Text.Encoding.UTF8.GetBytes("<r>" & received & "</r>")
 							context.Response.StatusCode = status
+							context.Response.KeepAlive = False
 							context.Response.ContentLength64 = reply.Length
 							context.Response.OutputStream.Write(reply, 0, reply.Length)
 							context.Response.Close()
