@@ -22,7 +22,11 @@ dotnet build build.proj -nologo -v q -clp:NoSummary
 # All test assemblies (tests/ folders), run by xunit's console runner under Mono.
 runner=$(find ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48 -name xunit.console.exe | head -n 1)
 mapfile -t dlls < <(find . -path '*/tests/*/bin/Release/*' -name '*Tests.dll' -not -path '*/obj/*' | sort)
+# One process each, without a test AppDomain: Mono can hang unloading a domain whose timer thread it aborts.
 rc=0
-xvfb-run -a mono "$runner" "${dlls[@]}" -parallel none -noshadow -xml "$out/results.xml" || rc=$?
-awk -F'"' '/<assembly /{for(i=1;i<NF;i++){if($i~/ passed=$/)p+=$(i+1); if($i~/ failed=$/)f+=$(i+1)}} END{print p+0 " passed, " f+0 " failed"}' "$out/results.xml"
+rm -f "$out"/*.xml
+for dll in "${dlls[@]}"; do
+  xvfb-run -a mono "$runner" "$dll" -noappdomain -parallel none -noshadow -xml "$out/$(basename "$dll" .dll).xml" || rc=$?
+done
+awk -F'"' '/<assembly /{for(i=1;i<NF;i++){if($i~/ passed=$/)p+=$(i+1); if($i~/ failed=$/)f+=$(i+1)}} END{print p+0 " passed, " f+0 " failed"}' "$out"/*.xml
 exit $rc

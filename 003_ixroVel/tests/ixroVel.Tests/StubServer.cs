@@ -18,7 +18,7 @@ namespace ixroVel.Tests
         public StubServer(Ledger ledger)
         {
             Write(ledger);
-            string dir = AppDomain.CurrentDomain.BaseDirectory;
+            string dir = Path.GetDirectoryName(typeof(StubServer).Assembly.Location);
             while (!File.Exists(Path.Combine(dir, "stubs/quickbooks-server/server.py")))
                 dir = Path.GetDirectoryName(dir);
             _process = Process.Start(new ProcessStartInfo("python3",

@@ -15,7 +15,7 @@ namespace ixroVel.Tests
 	{
 		public XeroServer(string ledgerJson)
 		{
-			var root = AppDomain.CurrentDomain.BaseDirectory;
+			var root = Path.GetDirectoryName(typeof(XeroServer).Assembly.Location);
 			while (!File.Exists(Path.Combine(root, "build.sh")))
 				root = Path.GetDirectoryName(root.TrimEnd('/'));
 			_ledger = Path.GetTempFileName();
