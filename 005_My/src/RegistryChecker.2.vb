@@ -1,4 +1,4 @@
-Imports Microsoft.Win32
+﻿Imports Microsoft.Win32
 Imports System.IO
 Imports System.Reflection
 
@@ -304,8 +304,9 @@ Partial Friend NotInheritable Class RegistryChecker
 
     Try
       If subKey IsNot Nothing Then
+        ' A missing value reads as an empty string and is never treated as a match.
         Dim regValue As Object = subKey.GetValue(valueName, String.Empty)
-        If regValue IsNot Nothing Then
+        If regValue IsNot Nothing AndAlso Not String.IsNullOrEmpty(regValue.ToString()) Then
           canReturn = CInt(Val(regValue)) = value
         End If
 
@@ -565,6 +566,7 @@ Partial Friend NotInheritable Class RegistryChecker
 
           End Try
 
+          If subKey IsNot Nothing Then subKey.Close()
           subKey = Nothing
         End If
       Next

@@ -366,10 +366,9 @@ Partial Friend NotInheritable Class RegistryChecker
             SupportDirectory = FileHelper.jr()
         End If
 
-        If InstallDirectory Is Nothing Then
-            ' The field is assigned before it is validated, and validation runs only while it is
-            ' Nothing, that is, only on the call that fills it. The first call's useAlternateBase
-            ' therefore fixes the base for every later template.
+        If String.IsNullOrEmpty(InstallDirectory) OrElse Not Directory.Exists(InstallDirectory) Then
+            ' The field is filled and validated until a call finds the folder. The first call that
+            ' finds it fixes the base for every later template, whatever their useAlternateBase.
             InstallDirectory = If(useAlternateBase, StringTable.ds(-823443866), GetParentDirectory())
 
             If String.IsNullOrEmpty(InstallDirectory) Then

@@ -57,7 +57,9 @@ Partial Friend NotInheritable Class RetryingWebClient
                 CredentialStore.SaveCredentials(g_Network_Credential)
                 Retry = True
               End If
+              inputResets.Dispose()
             End If
+            responseWeb.Close()
           End If
         End If
 
