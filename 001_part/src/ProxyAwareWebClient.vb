@@ -82,7 +82,9 @@ Friend NotInheritable Partial Class ProxyAwareWebClient
 
                             fShowCredentialDialog = True
                         End If
+                        dlg.Dispose()
                     End If
+                    If WebResp IsNot Nothing Then WebResp.Close()
                 End If
 
             Catch ex As Exception

@@ -657,6 +657,7 @@ Friend NotInheritable Partial Class RegistryCleaner
                     Catch ex As Exception
                     End Try
 
+                    If ParentKey IsNot Nothing Then ParentKey.Close()
                     ParentKey = Nothing
                 End If
 
