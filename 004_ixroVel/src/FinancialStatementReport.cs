@@ -125,7 +125,7 @@ namespace ixroVel
 					{
 						finrowTemp = finrowRawRow;
 						fRawRowFound = true;
-						if (string.Compare(strTitleOrHeading, finrowRawRow.Heading) < 0)
+						if (string.Compare(strTitleOrHeading, finrowRawRow.Heading, StringComparison.Ordinal) < 0)
 						{
 							finrow = this.AddRow(strAccountId, strTitleOrHeading, this.Term, fRowIsGroupedAccountsRow, finrowRawRow, null);
 							break;
@@ -159,7 +159,7 @@ namespace ixroVel
 						{
 							foreach(IFinancialStatementReportRow finRow in rgFinrows)
 							{
-								if (string.Compare(strTitleOrHeading, finRow.Heading) < 0)
+								if (string.Compare(strTitleOrHeading, finRow.Heading, StringComparison.Ordinal) < 0)
 								{
 									finrow = this.AddRow(strAccountId, strTitleOrHeading, this.Term, fRowIsGroupedAccountsRow, finRow, null);
 									// The new row takes its type and class from the neighbour it
@@ -225,7 +225,7 @@ namespace ixroVel
 				{
 					foreach (IFinancialStatementReportRow finRow in rgFinrows)
 					{
-						if (string.Compare(strTitleOrHeading, finRow.Heading) < 0)
+						if (string.Compare(strTitleOrHeading, finRow.Heading, StringComparison.Ordinal) < 0)
 						{
 							finrow = this.AddRow(strAccountId, strTitleOrHeading, this.Term, fRowIsGroupedAccountsRow, finRow, null);
 							accRow = finRow.AccountType; // Set
