@@ -80,7 +80,9 @@ internal sealed class DialogPresenter : ILicenceAuditLog
 		lblStatusCaption.Text = "License status:";
 		messageForm.Controls.Add(lblStatusCaption);
 
-		SizeF statusLabelSize = messageForm.CreateGraphics().MeasureString(lblStatusCaption.Text, lblStatusCaption.Font);
+		Graphics statusGraphics = messageForm.CreateGraphics();
+		SizeF statusLabelSize = statusGraphics.MeasureString(lblStatusCaption.Text, lblStatusCaption.Font);
+		statusGraphics.Dispose();
 		// Width is at least 480 pixels, or the caption width plus 16 pixels of margin if that is
 		// wider. Height is fixed at 216.
 		messageForm.Size = new Size(((int)statusLabelSize.Width + 16) > 480 ? (int)statusLabelSize.Width + 16 : 480, 216);
@@ -125,6 +127,7 @@ internal sealed class DialogPresenter : ILicenceAuditLog
 		messageForm.Controls.Add(tbDetails);
 
 		messageForm.ShowDialog();
+		messageForm.Dispose();
 	}
 
 	/// <summary>
@@ -176,7 +179,9 @@ internal sealed class DialogPresenter : ILicenceAuditLog
 		Form credForm = new Form();
 		// Width is at least 320 pixels, or the instruction text width plus 16 if wider, so both
 		// text lines fit.
-		SizeF instructionsSize = credForm.CreateGraphics().MeasureString(lblInstructions.Text, lblInstructions.Font);
+		Graphics instructionsGraphics = credForm.CreateGraphics();
+		SizeF instructionsSize = instructionsGraphics.MeasureString(lblInstructions.Text, lblInstructions.Font);
+		instructionsGraphics.Dispose();
 		credForm.Size = new Size(((int)instructionsSize.Width + 16) > 320 ? (int)instructionsSize.Width + 16 : 320, 200);
 		credForm.Text = "Proxy Login";
 		credForm.MaximizeBox = false;
@@ -245,6 +250,7 @@ internal sealed class DialogPresenter : ILicenceAuditLog
 		{
 			nc = new NetworkCredential(tbUsername.Text, tbPassword.Text, tbDomain.Text);
 		}
+		credForm.Dispose();
 		return nc;
 	}
 	#endregion
@@ -267,6 +273,7 @@ internal sealed class DialogPresenter : ILicenceAuditLog
 				maxLabelWidth = labelSize.Width;
 			}
 		}
+		g.Dispose();
 		
 		foreach (Label aLabel in controlsToAlign)
 		{

@@ -6,6 +6,10 @@ internal sealed class ItemCache
 {
 	private static string shortcutPath = string.Empty;
 
+	// Each dropped shortcut's path by its link name, so the selected row's shortcut is the one
+	// moved or deleted.
+	private static readonly System.Collections.Generic.Dictionary<string, string> droppedShortcuts = new System.Collections.Generic.Dictionary<string, string>();
+
 	private static string group = string.Empty;
 
 	private static string name = string.Empty;
@@ -112,12 +116,18 @@ internal sealed class ItemCache
 	public static void gc(string value)
 	{
 		ItemCache.linkName = value;
+		ItemCache.droppedShortcuts[value] = ItemCache.shortcutPath;
 	}
 
-	// File name column of the selected row: the shortcut's own name for a dropped shortcut.
+	// File name column of the selected row: the shortcut's own name for a dropped shortcut, whose
+	// path it selects; any other row selects no shortcut.
 	public static void fv(string value)
 	{
 		ItemCache.linkName = value;
+		if (!ItemCache.droppedShortcuts.TryGetValue(value, out ItemCache.shortcutPath))
+		{
+			ItemCache.shortcutPath = string.Empty;
+		}
 	}
 
 	public static void fy(string value)

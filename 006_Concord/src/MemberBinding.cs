@@ -269,6 +269,7 @@ internal sealed class MemberBinding
                 else
                 {
                     methodConfiguration.setter = methodInfo;
+                    methodConfiguration.ValueType = methodInfo.GetParameters()[0].ParameterType;
                 }
             }
         }

@@ -60,10 +60,10 @@ namespace Concord {
                 {
                     title = title.Substring(11, title.Length - 11);
                 }
-                // This runs after the 11-character trim and tests for the marker anywhere in the
-                // text, not only at the start. When it matches, the first 7 characters are always
-                // removed. For example, the 9 characters left above would become 2.
-                if (title.Contains(StringTable.mn(1410805183)))
+                // This runs after the 11-character trim. A title that starts with this marker
+                // loses its first 7 characters. For example, the 9 characters left above would
+                // become 2.
+                if (title.StartsWith(StringTable.mn(1410805183)))
                 {
                     title = title.Substring(7, title.Length - 7);
                 }

@@ -637,11 +637,12 @@ namespace Concord {
                     } catch (System.Exception) {
                     }
                 } else {
-                    // The existing target is deleted first because File.Move throws when the
-                    // destination already exists.
+                    // File.Move throws when the destination already exists, so the shortcut is
+                    // copied over the existing target, which stays when the copy fails, and then
+                    // removed.
                     try {
-                        System.IO.File.Delete(StringTable.mn(1410806496) + ItemCache.gc());
-                        System.IO.File.Move(ItemCache.fs(), StringTable.mn(1410806496) + ItemCache.gc());
+                        System.IO.File.Copy(ItemCache.fs(), StringTable.mn(1410806496) + ItemCache.gc(), true);
+                        System.IO.File.Delete(ItemCache.fs());
                     } catch (System.Exception) {
                     }
                 }

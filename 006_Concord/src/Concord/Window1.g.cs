@@ -638,6 +638,11 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
         // Cancel search if the selected directory doesn't exist
         if (!System.IO.Directory.Exists(MessageLog.aex()))
         {
+            NextButton.IsEnabled = true;
+            NextButton.Foreground = (System.Windows.Media.Brush)System.Windows.Media.Brushes.Black;
+            ScanProgressBar.IsIndeterminate = false;
+            ScanProgressBar.Visibility = System.Windows.Visibility.Hidden;
+            ScanPauseButton.Visibility = System.Windows.Visibility.Collapsed;
             return;
         }
 
@@ -721,7 +726,7 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
                             return;
                         }
 
-                        if (MessageLog.gr().Length > 1)
+                        if (MessageLog.gr().Length > 0)
                         {
                             name = System.IO.Path.GetFileNameWithoutExtension(file);
                             if (name.ToUpper().Contains(MessageLog.gr().ToUpper()))
@@ -749,45 +754,51 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
                 {
                     AppSettings.aee().Add(MessageLog.aex());
 
-                    foreach (string directory in System.IO.Directory.GetDirectories(MessageLog.aex(), pattern, System.IO.SearchOption.AllDirectories))
+                    try
                     {
-                        System.Threading.Thread.Sleep(200);
-
-                        if (FileWorker.CancellationPending)
+                        foreach (string directory in System.IO.Directory.GetDirectories(MessageLog.aex(), pattern, System.IO.SearchOption.AllDirectories))
                         {
-                            e.Cancel = true;
-                            return;
-                        }
+                            System.Threading.Thread.Sleep(200);
 
-                        if (MessageLog.gr().Length > 1)
-                        {
-                            name = System.IO.Path.GetFileNameWithoutExtension(directory);
-
-                            // Get the attributes of the directory
-                            System.IO.FileAttributes attributes = System.IO.File.GetAttributes(directory);
-
-                            // Only search for directories
-                            if ((attributes & System.IO.FileAttributes.Directory) == System.IO.FileAttributes.Directory)
+                            if (FileWorker.CancellationPending)
                             {
-                                if (name.ToUpper().Contains(MessageLog.gr().ToUpper()))
+                                e.Cancel = true;
+                                return;
+                            }
+
+                            if (MessageLog.gr().Length > 0)
+                            {
+                                name = System.IO.Path.GetFileNameWithoutExtension(directory);
+
+                                // Get the attributes of the directory
+                                System.IO.FileAttributes attributes = System.IO.File.GetAttributes(directory);
+
+                                // Only search for directories
+                                if ((attributes & System.IO.FileAttributes.Directory) == System.IO.FileAttributes.Directory)
+                                {
+                                    if (name.ToUpper().Contains(MessageLog.gr().ToUpper()))
+                                    {
+                                        // Add it to the results
+                                        AppSettings.aee().Add(directory);
+                                    }
+                                }
+                            }
+                            else
+                            {
+                                // Get the attributes of the directory
+                                System.IO.FileAttributes directoryAttributes = System.IO.File.GetAttributes(directory);
+
+                                // Only search for directories
+                                if ((directoryAttributes & System.IO.FileAttributes.Directory) == System.IO.FileAttributes.Directory)
                                 {
                                     // Add it to the results
                                     AppSettings.aee().Add(directory);
                                 }
                             }
                         }
-                        else
-                        {
-                            // Get the attributes of the directory
-                            System.IO.FileAttributes directoryAttributes = System.IO.File.GetAttributes(directory);
-
-                            // Only search for directories
-                            if ((directoryAttributes & System.IO.FileAttributes.Directory) == System.IO.FileAttributes.Directory)
-                            {
-                                // Add it to the results
-                                AppSettings.aee().Add(directory);
-                            }
-                        }
+                    }
+                    catch (System.Exception)
+                    {
                     }
                 }
 
@@ -807,7 +818,7 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
                                 return;
                             }
 
-                            if (MessageLog.gr().Length > 1)
+                            if (MessageLog.gr().Length > 0)
                             {
                                 name = System.IO.Path.GetFileNameWithoutExtension(nestedFile);
                                 if (name.ToUpper().Contains(MessageLog.gr().ToUpper()))

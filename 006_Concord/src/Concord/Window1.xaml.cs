@@ -150,6 +150,7 @@ namespace Concord
       {
         this.ShowPathStatus(FilePath, FileName);
       }
+      app.Dispose();
     }
 
     /// <summary>
