@@ -366,7 +366,7 @@ Partial Friend NotInheritable Class RegistryChecker
             SupportDirectory = FileHelper.jr()
         End If
 
-        If String.IsNullOrEmpty(InstallDirectory) OrElse Not Directory.Exists(InstallDirectory) Then
+        If Not Directory.Exists(InstallDirectory) Then
             ' The field is filled and validated until a call finds the folder. The first call that
             ' finds it fixes the base for every later template, whatever their useAlternateBase.
             InstallDirectory = If(useAlternateBase, StringTable.ds(-823443866), GetParentDirectory())
