@@ -1,5 +1,5 @@
 // Stand-in for Intuit's IPP .NET SDK (QuickBooks Online API v3): the data classes and enums that the
-// QuickBooks plug-in (003_ixroVel) reads, filled from the XML replies of the accounting API.
+// QuickBooks plug-in (ixroVel) reads, filled from the XML replies of the accounting API.
 using System.Xml.Serialization;
 
 namespace Intuit.Ipp.Data

@@ -1,6 +1,6 @@
 // Stand-in for Intuit's IPP .NET SDK (QuickBooks Online API v3): the service context, OAuth 1.0a
 // request signing (HMAC-SHA1), the data and report services, and SdkException, with only the members
-// that the QuickBooks plug-in (003_ixroVel) calls. Requests go to IppConfiguration.BaseUrl.Qbo, which
+// that the QuickBooks plug-in (ixroVel) calls. Requests go to IppConfiguration.BaseUrl.Qbo, which
 // the environment variable IPP_BASE_URL sets (default: the service's own address).
 using System;
 using System.Collections.Generic;

@@ -1,5 +1,5 @@
 #!/usr/bin/env python3
-"""Stand-in for the two web services the QuickBooks Online plug-in (003_ixroVel) talks to, on 127.0.0.1:
+"""Stand-in for the two web services the QuickBooks Online plug-in (ixroVel) talks to, on 127.0.0.1:
 
 - the Connect service: /index.php?user_key=K&licence_key=L is the sign-in page (the sign-in itself is a
   plain stand-in: the visit records new OAuth tokens and a company id for K); /fetch.php?user_key=K

@@ -1,5 +1,5 @@
 // Stand-in for the API part of XeroAPI.Net (Repository, reports, accounts, exceptions), which the package
-// registry does not serve. Only the types and members that the Xero plug-in (004_ixroVel) calls are here.
+// registry does not serve. Only the types and members that the Xero plug-in (ixroVel.Xero) calls are here.
 // It does the real work: signed GET requests to XeroApiEndpoints.CoreApiBaseUri and parsing of the XML replies.
 using System;
 using System.Collections.Generic;

@@ -1,5 +1,5 @@
 // Stand-in for the OAuth 1.0a part of XeroAPI.Net and its DevDefined.OAuth library, which the package
-// registry does not serve. Only the types and members that the Xero plug-in (004_ixroVel) calls are here.
+// registry does not serve. Only the types and members that the Xero plug-in (ixroVel.Xero) calls are here.
 // It does the real work: HMAC-SHA1 signed HTTP requests for the request token, the authorisation address
 // and the access token exchange, against the addresses of XeroApiEndpoints.
 using System;

@@ -23,7 +23,7 @@ Friend Module PathHelper
 	End Function
 
 	''' <summary>
-	''' The path of a data file in the licensing data folder of the toolkit (008_SYRINOR).
+	''' The path of a data file in the licensing data folder of the toolkit (SYRINOR).
 	''' </summary>
 	Friend Function GetDataPath(ByVal fileName As String) As String
 		Return CombinePaths(Folders.LicensingDataDirectory(), fileName)
