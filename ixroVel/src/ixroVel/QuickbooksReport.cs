@@ -15,7 +15,7 @@ namespace ixroVel
         /// </summary>
         protected static Report RunReport(QuickbooksPlugin currentPlugin, string strReportName, DateTime dtStart, DateTime dtEnd)
         {
-            Report reportCustomerIncomeDetailReport = null;
+            Report reportResult = null;
 
             if (currentPlugin != null && currentPlugin.QbReportService != null)
             {
@@ -26,10 +26,10 @@ namespace ixroVel
                 currentPlugin.QbReportService.end_date = dtEnd.ToString("yyyy-M-d");
                 // Returns null when there is no plugin or report service, and callers must allow
                 // for that. Any exception from ExecuteReport propagates to the caller.
-                reportCustomerIncomeDetailReport = currentPlugin.QbReportService.ExecuteReport(strReportName);
+                reportResult = currentPlugin.QbReportService.ExecuteReport(strReportName);
             }
 
-            return reportCustomerIncomeDetailReport;
+            return reportResult;
         }
         /// <summary>
         /// Recursively copies report rows into one period of finstatementreportTarget. Existing
@@ -74,8 +74,8 @@ namespace ixroVel
                             out fAccountIdFound);
                         string strRowIdentifier;
                         IFinancialStatementReportRow finsrTarget;
-                        IFinancialStatementReportRow finsrTarget1;
-                        IFinancialStatementReportRow finsrTarget2;
+                        IFinancialStatementReportRow finsrAdded;
+                        IFinancialStatementReportRow finsrAccountRow;
                         switch (reportRowType)
                         {
                             case DynamicReportRowType.Section:
@@ -112,14 +112,14 @@ namespace ixroVel
                                             // For a heading-derived identifier there is no account
                                             // lookup, so class and type come only from AddRow and
                                             // the text tests below.
-                                            finsrTarget1 = finstatementreportTarget.AddRow(strRowIdentifier, strTitleOrHeading, finstatementreportTarget.Term, false, null, null);
-                                            if (finsrTarget1 != null)
+                                            finsrAdded = finstatementreportTarget.AddRow(strRowIdentifier, strTitleOrHeading, finstatementreportTarget.Term, false, null, null);
+                                            if (finsrAdded != null)
                                             {
-                                                if (finsrTarget1.Data.Length > 0 && periodNumber <= finsrTarget1.Data.Length)
+                                                if (finsrAdded.Data.Length > 0 && periodNumber <= finsrAdded.Data.Length)
                                                 {
                                                     // A newly added row gets the value in its
                                                     // period's slot, as a row that already exists does.
-                                                    finsrTarget1.Data[periodNumber - 1] = FinancialStatementReport.DoubleFromString(strData);
+                                                    finsrAdded.Data[periodNumber - 1] = FinancialStatementReport.DoubleFromString(strData);
                                                 }
                                                 if (fBalanceSheet)
                                                 {
@@ -130,7 +130,7 @@ namespace ixroVel
                                                     if (strTitleOrHeading.Contains("Total Equity") ||
                                                         strTitleOrHeading.Contains("Total shareholders' equity"))
                                                     {
-                                                        finsrTarget1.AccountType = AccountType.BalanceSheetTotalEquity;
+                                                        finsrAdded.AccountType = AccountType.BalanceSheetTotalEquity;
                                                     }
                                                 }
                                                 else
@@ -142,7 +142,7 @@ namespace ixroVel
                                                     if (strTitleOrHeading.Contains("Net Income") ||
                                                         strTitleOrHeading.Contains("Net Earnings"))
                                                     {
-                                                        finsrTarget1.AccountType = AccountType.IncomeStatementNetProfitAfterTax;
+                                                        finsrAdded.AccountType = AccountType.IncomeStatementNetProfitAfterTax;
                                                     }
                                                 }
                                             }
@@ -162,14 +162,14 @@ namespace ixroVel
                                             // Data rows are matched only by account id. A data row
                                             // without an id never reaches this point and is
                                             // dropped, even when it has a title and an amount.
-                                            finsrTarget2 = finstatementreportTarget.GetRow(strAccountId);
-                                            if (finsrTarget2 != null)
+                                            finsrAccountRow = finstatementreportTarget.GetRow(strAccountId);
+                                            if (finsrAccountRow != null)
                                             {
-                                                if (finsrTarget2.Data.Length > 0 && periodNumber <= finsrTarget2.Data.Length)
+                                                if (finsrAccountRow.Data.Length > 0 && periodNumber <= finsrAccountRow.Data.Length)
                                                 {
-                                                    finsrTarget2.Data[periodNumber - 1] = FinancialStatementReport.DoubleFromString(strData);
+                                                    finsrAccountRow.Data[periodNumber - 1] = FinancialStatementReport.DoubleFromString(strData);
                                                 }
-                                                finsrrPriorAdded = finsrTarget2;
+                                                finsrrPriorAdded = finsrAccountRow;
                                             }
                                             else
                                             {
@@ -182,11 +182,11 @@ namespace ixroVel
                                                     // This throws for a classification that has no
                                                     // mapping. Nothing here catches it, so one unmapped
                                                     // account stops the whole copy partway through.
-                                                    AccountClass accclass1 = _AccountClassFromQbClassification(accParent.Classification);
+                                                    AccountClass accountclTarget = _AccountClassFromQbClassification(accParent.Classification);
                                                     AccountSubClass accountsubclassTarget;
                                                     AccountType accounttypeTarget;
                                                     _AccountSubClassAndTypeFromQbAccount(accParent, out accountsubclassTarget, out accounttypeTarget);
-                                                    finstatementreportTarget.AddRowByAccountType(accounttypeTarget, accclass1, false, strAccountId, strTitleOrHeading, strData, periodNumber, ref finsrrPriorAdded);
+                                                    finstatementreportTarget.AddRowByAccountType(accounttypeTarget, accountclTarget, false, strAccountId, strTitleOrHeading, strData, periodNumber, ref finsrrPriorAdded);
                                                     // This assumes AddRowByAccountType has set
                                                     // finsrrPriorAdded to the row it just created. The
                                                     // subclass is set on that reference, not on a row
@@ -337,10 +337,10 @@ namespace ixroVel
                     break;
 
                 case DynamicReportRowType.Row:
-                    object[] rgobjectAnyIntuitObjects2 = reportRow.AnyIntuitObjects as object[];
-                    if (rgobjectAnyIntuitObjects2 != null)
+                    object[] rgobjectDataRowObjects = reportRow.AnyIntuitObjects as object[];
+                    if (rgobjectDataRowObjects != null)
                     {
-                        foreach (object oInt in rgobjectAnyIntuitObjects2)
+                        foreach (object oInt in rgobjectDataRowObjects)
                         {
                             Intuit.Ipp.Data.ColData[] rgobjectCols = oInt as Intuit.Ipp.Data.ColData[];
                             if (rgobjectCols != null)
