@@ -48,11 +48,11 @@ namespace ixroVel
                 Intuit.Ipp.Data.Report report = RunReport(currentPlugin, "ProfitAndLoss", dtStart, dtEnd);
                 if (report != null)
                 {
-                    pelreFen.IFinancialStatementReportRow row0 = null;
+                    pelreFen.IFinancialStatementReportRow finsrrPriorAdded = null;
                     // The false flag marks profit-and-loss data; the balance-sheet loader passes
-                    // true. row0 starts null and is passed by reference so the shared row walker
-                    // can set it.
-                    AddReportDataCore(currentPlugin, report.Rows, (ixroVel.FinancialStatementReport)finstatementreportPnl, false, periodNumber, ref row0);
+                    // true. finsrrPriorAdded starts null and is passed by reference so the shared
+                    // row walker can set it.
+                    AddReportDataCore(currentPlugin, report.Rows, (ixroVel.FinancialStatementReport)finstatementreportPnl, false, periodNumber, ref finsrrPriorAdded);
                     success = true;
                 }
             }
@@ -95,8 +95,8 @@ namespace ixroVel
                 Intuit.Ipp.Data.Report report = RunReport(currentPlugin, "BalanceSheet", dtBalanceSheet, dtBalanceSheet);
                 if (report != null)
                 {
-                    pelreFen.IFinancialStatementReportRow row0 = null;
-                    AddReportDataCore(currentPlugin, report.Rows, (ixroVel.FinancialStatementReport)finstatementreportBal, true, periodNumber, ref row0);
+                    pelreFen.IFinancialStatementReportRow finsrrPriorAdded = null;
+                    AddReportDataCore(currentPlugin, report.Rows, (ixroVel.FinancialStatementReport)finstatementreportBal, true, periodNumber, ref finsrrPriorAdded);
                     success = true;
                 }
             }
