@@ -283,8 +283,7 @@ namespace ixroVel
                             // amount only for the two equity groups below.
                             if (rgobjectAnyIntuitObjects.Length == 1)
                             {
-                                object oIntuitRow = rgobjectAnyIntuitObjects[0];
-                                summary = oIntuitRow as Intuit.Ipp.Data.Summary;
+                                summary = rgobjectAnyIntuitObjects[0] as Intuit.Ipp.Data.Summary;
                                 if (summary != null)
                                 {
                                     // A two-column summary is title plus amount. A one-column
