@@ -291,11 +291,11 @@ namespace ixroVel
 		{
 			if (_consumerSession != null)
 			{
-				string strTokenUser = _consumerSession.GetUserAuthorizationUrl();
+				string strAuthorizationUrl = _consumerSession.GetUserAuthorizationUrl();
 
 				// Opens the authorisation page in the user's default browser; the code shown there
 				// is passed back through AuthorizeConnection.
-				Process.Start(strTokenUser);
+				Process.Start(strAuthorizationUrl);
 			}
 		}
 		private AccessToken _RequestAccessToken(string providedVerificationCode)
