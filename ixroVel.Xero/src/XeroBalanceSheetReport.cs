@@ -75,8 +75,8 @@ namespace ixroVel
                     // get the data from the row
                     DynamicReportRowType rrt = DynamicReportRowType.NoneOrOther;
                     string strRowTitle, strFinancialValue, strAccountId;
-                    bool fTitleNotNull, fHasCellValues, fHasAttributes, fIsAccountGroupedSum;
-                    XeroReport.GetDynamicReportRowData(row, ref rrt, out strRowTitle, out strFinancialValue, out strAccountId, out fTitleNotNull, out fHasCellValues, out fHasAttributes, out fIsAccountGroupedSum);
+                    bool fTitleNotNull, fHasCellValues, fHasAccountId, fIsAccountGroupedSum;
+                    XeroReport.GetDynamicReportRowData(row, ref rrt, out strRowTitle, out strFinancialValue, out strAccountId, out fTitleNotNull, out fHasCellValues, out fHasAccountId, out fIsAccountGroupedSum);
 
                     // based on the type of row, set the values
                     switch (rrt)
@@ -104,7 +104,7 @@ namespace ixroVel
                                 if (fTitleNotNull && fHasCellValues)
                                 {
                                     // load the FinancialStatement row object and set the value
-                                    string strRowIdentifier = (fHasAttributes ? strAccountId : FinancialStatementReportRow.GetNonAccountRowIdentifier(strRowTitle));
+                                    string strRowIdentifier = (fHasAccountId ? strAccountId : FinancialStatementReportRow.GetNonAccountRowIdentifier(strRowTitle));
                                     // The first row seen for an identifier wins; later rows with
                                     // the same account id or the same non-account title are
                                     // skipped, so their values are not read.
@@ -125,7 +125,7 @@ namespace ixroVel
 
                                             // if this account row is referring to an actual account (and not a summary of them, as all accounts of a type), 
                                             // load the account from the plugin's collection; if it doesn't exist, don't bother with type/class/subclass info...
-                                            if (fHasAttributes)
+                                            if (fHasAccountId)
                                             {
                                                 // The title is passed along with the id; if no
                                                 // account is found, the row keeps the defaults it
@@ -335,8 +335,8 @@ namespace ixroVel
                     // get the data from the row
                     DynamicReportRowType rrt = DynamicReportRowType.NoneOrOther;
                     string strRowTitle, strFinancialValue, strAccountId;
-                    bool fTitleNotNull, fHasCellValues, fHasAttributes, fIsAccountGroupedSum;
-                    XeroReport.GetDynamicReportRowData(row, ref rrt, out strRowTitle, out strFinancialValue, out strAccountId, out fTitleNotNull, out fHasCellValues, out fHasAttributes, out fIsAccountGroupedSum);
+                    bool fTitleNotNull, fHasCellValues, fHasAccountId, fIsAccountGroupedSum;
+                    XeroReport.GetDynamicReportRowData(row, ref rrt, out strRowTitle, out strFinancialValue, out strAccountId, out fTitleNotNull, out fHasCellValues, out fHasAccountId, out fIsAccountGroupedSum);
 
                     // based on the type of row, set the values
                     switch (rrt)
@@ -360,7 +360,7 @@ namespace ixroVel
                         case DynamicReportRowType.SummaryRow:
                             {
                                 // token rows referring to accounts have title and cell values
-                                if (fTitleNotNull && fHasCellValues && (rrt == DynamicReportRowType.Row) && fHasAttributes)
+                                if (fTitleNotNull && fHasCellValues && (rrt == DynamicReportRowType.Row) && fHasAccountId)
                                 {
                                     // check to see if we have a row that can be updated already...
                                     pelreFen.IFinancialStatementReportRow finsrrReplace = finstatementreportBal.GetRow(strAccountId);
@@ -497,7 +497,7 @@ namespace ixroVel
                                             fGroupedAccountsRowsAdded = true;
                                     }
                                 }
-                                else if (fTitleNotNull && fHasCellValues && !fHasAttributes)
+                                else if (fTitleNotNull && fHasCellValues && !fHasAccountId)
                                 {
                                     // check for rows without accounts - those might be updated by their row title
                                     string strRowIdentifier = FinancialStatementReportRow.GetNonAccountRowIdentifier(strRowTitle);
