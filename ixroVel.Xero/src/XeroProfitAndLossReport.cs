@@ -47,7 +47,7 @@ namespace ixroVel
 												  ref fGroupedAccountsRowsAdded );
 
 					// Grouped-row properties are set once after the whole tree is walked, not per
-					// row. The flag is raised only when some added row had attributes.
+					// row. The flag is raised only when some added row was a grouped-accounts row.
 					if ( fGroupedAccountsRowsAdded )
 					{
 						finstatementreportPnl.TryToSetGroupedAccountsRowProperties();
@@ -78,19 +78,19 @@ namespace ixroVel
 						{
 							var type = DynamicReportRowType.NoneOrOther;
 							string strName, strData, strAccountId;
-							bool fReportRowData, fCell0, fHasAttributes, fAccountRow;
+							bool fNameFound, fValueFound, fGroupedRow, fAccountRow;
 
 							XeroReport.GetDynamicReportRowData( rowPnlCurrent,
 																ref type,
 																out strName,
 																out strData,
 																out strAccountId,
-																out fReportRowData,
-																out fCell0,
+																out fNameFound,
+																out fValueFound,
 																out fAccountRow,
-																out fHasAttributes );
+																out fGroupedRow );
 
-							if ( fReportRowData && fCell0 )
+							if ( fNameFound && fValueFound )
 							{
 								if ( ( DynamicReportRowType.Row == type ) || ( DynamicReportRowType.SummaryRow == type ) )
 								{
@@ -98,23 +98,23 @@ namespace ixroVel
 									// are keyed by a name-derived identifier. This is the same key
 									// that _AddProfitAndLossReportDataCore later uses with GetRow,
 									// so both paths must derive keys the same way.
-									var strRowPriorAdded = ( true == fAccountRow ) ? strAccountId : FinancialStatementReportRow.GetNonAccountRowIdentifier(strName);
+									var strRowKey = ( true == fAccountRow ) ? strAccountId : FinancialStatementReportRow.GetNonAccountRowIdentifier(strName);
 
 									// Rows whose key is empty are skipped. When a key repeats,
 									// only the first occurrence creates a row, so a second row
 									// with the same name or id is ignored.
-									if ( ( false == string.IsNullOrEmpty( strRowPriorAdded ) ) && ( false == finstatementreportPnl.ContainsRow( strRowPriorAdded ) ) )
+									if ( ( false == string.IsNullOrEmpty( strRowKey ) ) && ( false == finstatementreportPnl.ContainsRow( strRowKey ) ) )
 									{
-										var finsrrAdded = finstatementreportPnl.AddRow( strRowPriorAdded,
+										var finsrrAdded = finstatementreportPnl.AddRow( strRowKey,
 																						strName,
 																						finstatementreportPnl.Term,
-																						fHasAttributes,
+																						fGroupedRow,
 																						null,
 																						null );
 
 										if ( null != finsrrAdded )
 										{
-											if ( true == fHasAttributes )
+											if ( true == fGroupedRow )
 											{
 												fGroupedAccountsRowsAdded = true;
 											}
@@ -224,23 +224,23 @@ namespace ixroVel
 						{
 							var type = DynamicReportRowType.NoneOrOther;
 							string strName, strData, strAccountId;
-							bool fReportRowData, fCell0, fHasAttributes, fAccountRow;
+							bool fNameFound, fValueFound, fGroupedRow, fAccountRow;
 
 							XeroReport.GetDynamicReportRowData(	rowPnlCurrent,
 																ref type,
 																out strName,
 																out strData,
 																out strAccountId,
-																out fReportRowData,
-																out fCell0,
+																out fNameFound,
+																out fValueFound,
 																out fAccountRow,
-																out fHasAttributes );
+																out fGroupedRow );
 
 							// Only plain account rows are handled here. Summary rows that belong
 							// to an account fall through to neither branch, because the else-if
 							// below requires fAccountRow to be false.
-							if (		( true == fReportRowData )
-									&&	( true == fCell0 )
+							if (		( true == fNameFound )
+									&&	( true == fValueFound )
 									&&	( DynamicReportRowType.Row == type )
 									&&	( true == fAccountRow ) )
 							{
@@ -285,20 +285,20 @@ namespace ixroVel
 
 									finstatementreportPnl.AddRowByAccountType(	acctypePnl,
 																				accclass,
-																				fHasAttributes,
+																				fGroupedRow,
 																				strAccountId,
 																				strName,
 																				strData,
 																				periodNumber,
 																				ref finsrrPriorAdded );
 
-									if ( fHasAttributes )
+									if ( fGroupedRow )
 									{
 										fGroupedAccountsRowsAdded = true;
 									}
 								}
 							}
-							else if ( ( true == fReportRowData ) && ( false == fAccountRow ) && ( true == fCell0 ) )
+							else if ( ( true == fNameFound ) && ( false == fAccountRow ) && ( true == fValueFound ) )
 							{
 								// Non-account rows are only updated, never created, here. A total
 								// that first appears in a later period gets no row.
