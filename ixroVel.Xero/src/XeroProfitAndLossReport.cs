@@ -473,8 +473,8 @@ namespace ixroVel
 						acctypeRet = ( AccountClass.Expense == accclass ) ? AccountType.IncomeStatementOperatingExpenditure : AccountType.IncomeStatementRevenue;
 						break;
 					case "REVENUE":
-						// For revenue and sales types the expense class maps to kSales, not
-						// kGeneralExpense, which is unlike every other case.
+						// For revenue and sales types the expense class maps to IncomeStatementRevenue,
+						// not IncomeStatementOperatingExpenditure, which is unlike every other case.
 						acctypeRet = ( accclass == AccountClass.Expense ) ? AccountType.IncomeStatementRevenue : AccountType.IncomeStatementRevenue;
 						break;
 					case "SALES":
