@@ -31,8 +31,8 @@ namespace ixroVel
                     currentPlugin.LoadAllAccounts();
 
                     // here, we have a balance sheet report's base report; let's populate the financial statement report (we'll add a single period for now)
-                    pelreFen.AccountClass accountclKnown = (pelreFen.AccountClass)(-1);
-                    pelreFen.AccountSubClass accountsubclKnown = (pelreFen.AccountSubClass)(-1);
+                    pelreFen.AccountClass accountclKnown = pelreFen.AccountClass.NoneOrOther;
+                    pelreFen.AccountSubClass accountsubclKnown = pelreFen.AccountSubClass.NoneOrOther;
                     bool fGroupedAccountsRowsAdded = false;
                     _LoadBalanceSheetReportRows(currentPlugin, reportBalanceSheet.Rows, ref finstatementreportBal, ref accountclKnown, ref accountsubclKnown, ref fGroupedAccountsRowsAdded);
 
@@ -146,19 +146,19 @@ namespace ixroVel
                                                     // The subclass comes only from the section heading,
                                                     // never from the account, and it is applied even
                                                     // when the account's class agrees with the section.
-                                                    if (accountsubclKnown != (pelreFen.AccountSubClass)(-1))
+                                                    if (accountsubclKnown != pelreFen.AccountSubClass.NoneOrOther)
                                                         finstatementrowAdded.AccountSubClassType = accountsubclKnown;
 
                                                     // on the contrary, if the type from the row is known, but its value from the account is not the same,
                                                     // dump the value from the account in favor of the "row-based" value
-                                                    if ((accountclKnown != (pelreFen.AccountClass)(-1)) && (accountClassFromXeroAccount != accountclKnown))
+                                                    if ((accountclKnown != pelreFen.AccountClass.NoneOrOther) && (accountClassFromXeroAccount != accountclKnown))
                                                     {
                                                         switch (accountclKnown)
                                                         {
                                                             case pelreFen.AccountClass.Asset:
                                                                 {
                                                                     // if we know the sub class, use it (but verify if it's well known)...
-                                                                    if (accountsubclKnown != (pelreFen.AccountSubClass)(-1))
+                                                                    if (accountsubclKnown != pelreFen.AccountSubClass.NoneOrOther)
                                                                     {
                                                                         switch (accountsubclKnown)
                                                                         {
@@ -200,7 +200,7 @@ namespace ixroVel
                                                             case pelreFen.AccountClass.Liability:
                                                                 {
                                                                     // if we know the sub class, use it (but verify if it's well known)...
-                                                                    if (accountsubclKnown != (pelreFen.AccountSubClass)(-1))
+                                                                    if (accountsubclKnown != pelreFen.AccountSubClass.NoneOrOther)
                                                                     {
                                                                         switch (accountsubclKnown)
                                                                         {
@@ -289,8 +289,8 @@ namespace ixroVel
                 if (reportBalanceSheet != null)
                 {
                     // here, we have a balance sheet report's base report; let's populate the financial statement report
-                    pelreFen.AccountClass accountclKnown = (pelreFen.AccountClass)(-1);
-                    pelreFen.AccountSubClass accountsubclKnown = (pelreFen.AccountSubClass)(-1);
+                    pelreFen.AccountClass accountclKnown = pelreFen.AccountClass.NoneOrOther;
+                    pelreFen.AccountSubClass accountsubclKnown = pelreFen.AccountSubClass.NoneOrOther;
                     // Tracks the last row updated or added during the walk, and is handed to
                     // AddRowByAccountType so new rows can be placed relative to it. It starts
                     // null, so a new row found before any known row has no predecessor.
@@ -382,7 +382,7 @@ namespace ixroVel
                                     {
                                         // setup a row since it doesn't exist yet, and set the row properties...
                                         pelreFen.AccountType accountTypeFromXeroAccount = pelreFen.AccountType.NoneOrOther;
-                                        pelreFen.AccountClass accountClassFromXeroAccount = (pelreFen.AccountClass)(-1);
+                                        pelreFen.AccountClass accountClassFromXeroAccount = pelreFen.AccountClass.NoneOrOther;
                                         XeroApi.Model.Account xaccFromId = currentPlugin.GetAccountFromAccountId(strAccountId, strRowTitle);
                                         if (xaccFromId != null)
                                         {
@@ -394,14 +394,14 @@ namespace ixroVel
 
                                             // on the contrary, if the type from the row is known, but its value from the account is not the same,
                                             // dump the value from the account in favor of the "row-based" value
-                                            if ((accountclKnown != (pelreFen.AccountClass)(-1)) && (accountClassFromXeroAccount != accountclKnown))
+                                            if ((accountclKnown != pelreFen.AccountClass.NoneOrOther) && (accountClassFromXeroAccount != accountclKnown))
                                             {
                                                 switch (accountclKnown)
                                                 {
                                                     case pelreFen.AccountClass.Asset:
                                                         {
                                                             // if we know the sub class, use it (but verify if it's well known)...
-                                                            if (accountsubclKnown != (pelreFen.AccountSubClass)(-1))
+                                                            if (accountsubclKnown != pelreFen.AccountSubClass.NoneOrOther)
                                                             {
                                                                 switch (accountsubclKnown)
                                                                 {
@@ -439,7 +439,7 @@ namespace ixroVel
                                                     case pelreFen.AccountClass.Liability:
                                                         {
                                                             // if we know the sub class, use it (but verify if it's well known)...
-                                                            if (accountsubclKnown != (pelreFen.AccountSubClass)(-1))
+                                                            if (accountsubclKnown != pelreFen.AccountSubClass.NoneOrOther)
                                                             {
                                                                 switch (accountsubclKnown)
                                                                 {
