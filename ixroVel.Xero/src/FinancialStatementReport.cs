@@ -115,7 +115,7 @@ namespace ixroVel
 			if (accRow != AccountType.NoneOrOther) // Get data from priorly added account row as group or summary row is to have same AccountType.
 			{
 				#region Find: bail out if not first row or matches found by account type, and else, check if can populated row is found before or after accountRow type, else add to end of report / document
-				IFinancialStatementReportRow finrowTemp = null;
+				IFinancialStatementReportRow finrowMatching = null;
 				bool fRawRowFound = false;
 				foreach (IFinancialStatementReportRow finrowRawRow in this.Rows)
 				{
@@ -123,7 +123,7 @@ namespace ixroVel
 					// before the anchor's is inserted just ahead of it.
 					if (finrowRawRow.AccountType == accRow && !string.IsNullOrEmpty(finrowRawRow.Heading))
 					{
-						finrowTemp = finrowRawRow;
+						finrowMatching = finrowRawRow;
 						fRawRowFound = true;
 						if (string.Compare(strTitleOrHeading, finrowRawRow.Heading, StringComparison.Ordinal) < 0)
 						{
@@ -139,16 +139,16 @@ namespace ixroVel
 						int cRows = Rows.Count;
 						Collection<IFinancialStatementReportRow> rgFinrows = new Collection<IFinancialStatementReportRow>();
 						bool fRowTypeMatchFound = false;
-						IFinancialStatementReportRow finrowTemp2 = null;
+						IFinancialStatementReportRow finrowCandidate = null;
 						if (iIndexOfFirstRowFound < cRows - 1)
 						{
 							for (int iit = iIndexOfFirstRowFound + 1; iit <= cRows - 1; iit++)
 							{
-								finrowTemp2 = Rows[iit];
-								if (finrowTemp2 != null && (finrowTemp2.AccountType == accRow || finrowTemp2.IsGroupedAccountsRow))
+								finrowCandidate = Rows[iit];
+								if (finrowCandidate != null && (finrowCandidate.AccountType == accRow || finrowCandidate.IsGroupedAccountsRow))
 								{
-									rgFinrows.Add(finrowTemp2);
-									if (finrowTemp2.AccountType == accRow)
+									rgFinrows.Add(finrowCandidate);
+									if (finrowCandidate.AccountType == accRow)
 										fRowTypeMatchFound = true;
 								}
 								else
@@ -174,13 +174,13 @@ namespace ixroVel
 							// block's last row.
 							if (finrow == null)
 							{
-								finrowTemp = rgFinrows[rgFinrows.Count - 1];
-								if (finrowTemp != null)
+								finrowMatching = rgFinrows[rgFinrows.Count - 1];
+								if (finrowMatching != null)
 								{
-									finrow = this.AddRow(strAccountId, strTitleOrHeading, this.Term, fRowIsGroupedAccountsRow, null, finrowTemp);
-									accRow = finrowTemp.AccountType;
-									accountclRow = finrowTemp.AccountClassType;
-									finrow.AccountSubClassType = finrowTemp.AccountSubClassType;
+									finrow = this.AddRow(strAccountId, strTitleOrHeading, this.Term, fRowIsGroupedAccountsRow, null, finrowMatching);
+									accRow = finrowMatching.AccountType;
+									accountclRow = finrowMatching.AccountClassType;
+									finrow.AccountSubClassType = finrowMatching.AccountSubClassType;
 								}
 							}
 						}
@@ -189,9 +189,9 @@ namespace ixroVel
 				}
 				// Every matching row sorted earlier, or the block held no same-type row, so the
 				// row is placed after the last matching row seen.
-				if (finrow == null && finrowTemp != null && Rows.Count > 0)
+				if (finrow == null && finrowMatching != null && Rows.Count > 0)
 				{
-					finrow = this.AddRow(strAccountId, strTitleOrHeading, this.Term, fRowIsGroupedAccountsRow, null, finrowTemp);
+					finrow = this.AddRow(strAccountId, strTitleOrHeading, this.Term, fRowIsGroupedAccountsRow, null, finrowMatching);
 				}
 				#endregion
 			}
