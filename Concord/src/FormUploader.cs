@@ -9,7 +9,7 @@ internal sealed class FormUploader : IWebTransport
 {
     public FormUploader() {}
 
-    public byte[] PostRequest(string url, string dataAlreadyEncoded, NameValueCollection oHeaders, NetworkCredential creds)
+    public byte[] PostRequest(string url, string httpMethod, NameValueCollection formValues, NetworkCredential creds)
     {
         WebClient oClient = null;
         byte[] bytes = null;
@@ -35,7 +35,7 @@ internal sealed class FormUploader : IWebTransport
                 oClient.Proxy = oProxy;
             }
 
-            bytes = oClient.UploadValues(url, dataAlreadyEncoded, oHeaders);
+            bytes = oClient.UploadValues(url, httpMethod, formValues);
         }
         catch (WebException proxyException)
         {
@@ -52,7 +52,7 @@ internal sealed class FormUploader : IWebTransport
                 oClient.Proxy = oProxy;
             }
 
-            bytes = oClient.UploadValues(url, dataAlreadyEncoded, oHeaders);
+            bytes = oClient.UploadValues(url, httpMethod, formValues);
         }
 
         return bytes;

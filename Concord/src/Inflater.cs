@@ -452,7 +452,7 @@ public sealed class AppState
 		return AppState.latitude;
 	}
 
-	public static void Username(double value)
+	public static void Latitude(double value)
 	{
 		AppState.latitude = value;
 	}
@@ -462,7 +462,7 @@ public sealed class AppState
 		return AppState.longitude;
 	}
 
-	public static void Password(double value)
+	public static void Longitude(double value)
 	{
 		AppState.longitude = value;
 	}
@@ -472,7 +472,7 @@ public sealed class AppState
 		return AppState.altitude;
 	}
 
-	public static void Server(double value)
+	public static void Altitude(double value)
 	{
 		AppState.altitude = value;
 	}

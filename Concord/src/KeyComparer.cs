@@ -7,23 +7,23 @@ using System.Runtime.InteropServices;
 [ComVisible(false)]
 internal sealed class KeyComparer : IComparer<Dictionary<string, string>>
 {
-    private string m_fnjSortProperty;
+    private string m_sortProperty;
 
     [Obsolete("This constructor should never be used.")]
     private KeyComparer() {}
 
     public KeyComparer( string sortProperty )
     {
-        m_fnjSortProperty = sortProperty;
+        m_sortProperty = sortProperty;
     }
 
     public int Compare( Dictionary<string, string> dict1, Dictionary<string, string> dict2 )
     {
-        if (!dict1.ContainsKey(m_fnjSortProperty) || !dict2.ContainsKey(m_fnjSortProperty))
+        if (!dict1.ContainsKey(m_sortProperty) || !dict2.ContainsKey(m_sortProperty))
         {
-            throw new ArgumentException("Couldn't locate property: " + m_fnjSortProperty + " in one of the objects being compared.");
+            throw new ArgumentException("Couldn't locate property: " + m_sortProperty + " in one of the objects being compared.");
         }
 
-        return System.String.Compare(dict1[m_fnjSortProperty], dict2[m_fnjSortProperty]);
+        return System.String.Compare(dict1[m_sortProperty], dict2[m_sortProperty]);
     }
 }

@@ -274,9 +274,9 @@ internal sealed class MemberBinding
             }
         }
         retVal = new List<MemberBinding>();
-        foreach (MemberBinding try1 in retValMap.Values)
+        foreach (MemberBinding memberBinding in retValMap.Values)
         {
-            retVal.Add(try1);
+            retVal.Add(memberBinding);
         }
         return retVal;
     }
