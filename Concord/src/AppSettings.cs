@@ -20,78 +20,78 @@ internal sealed class AppSettings
 
 	private static bool serverFilter;
 
-	public static System.Collections.Generic.List<string> aee()
+	public static System.Collections.Generic.List<string> FoundPaths()
 	{
 		return AppSettings.results;
 	}
 
-	public static string dy()
+	public static string CurrentCategory()
 	{
 		return AppSettings.category;
 	}
 
-	public static void dy(string value)
+	public static void CurrentCategory(string value)
 	{
 		AppSettings.category = value;
 	}
 
 	// Text or URL drop, set when the drag enters the drop list.
-	public static bool aen()
+	public static bool IsTextDrop()
 	{
 		return AppSettings.textDrop;
 	}
 
-	public static void dv(bool value)
+	public static void IsTextDrop(bool value)
 	{
 		AppSettings.textDrop = value;
 	}
 
 	// File drop.
-	public static bool aem()
+	public static bool IsFileDrop()
 	{
 		return AppSettings.fileDrop;
 	}
 
-	public static void dw(bool value)
+	public static void IsFileDrop(bool value)
 	{
 		AppSettings.fileDrop = value;
 	}
 
 	// Each dropped file is read (version, shortcut target).
-	public static bool aek()
+	public static bool ReadDroppedFiles()
 	{
 		return AppSettings.readFiles;
 	}
 
-	public static void dx(bool value)
+	public static void ReadDroppedFiles(bool value)
 	{
 		AppSettings.readFiles = value;
 	}
 
 	// Items come from a drop: the pending list is the preview of the dropped items.
-	public static bool aeo()
+	public static bool DropImport()
 	{
 		return AppSettings.dropImport;
 	}
 
-	public static void dy(bool value)
+	public static void DropImport(bool value)
 	{
 		AppSettings.dropImport = value;
 	}
 
 	// Items come from the folder search.
-	public static bool aep()
+	public static bool SearchImport()
 	{
 		return AppSettings.searchImport;
 	}
 
-	public static void ea(bool value)
+	public static void SearchImport(bool value)
 	{
 		AppSettings.searchImport = value;
 	}
 
 	// Filter the catalogue by AppState.Server() instead of the search term; nothing sets it.
-	public static bool ek()
+	public static bool ServerFilter()
 	{
 		return AppSettings.serverFilter;
 	}

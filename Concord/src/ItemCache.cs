@@ -28,92 +28,92 @@ internal sealed class ItemCache
 
 	private static int counter;
 
-	public static string fs()
+	public static string ShortcutPath()
 	{
 		return ItemCache.shortcutPath;
 	}
 
-	public static void fs(string value)
+	public static void ShortcutPath(string value)
 	{
 		ItemCache.shortcutPath = value;
 	}
 
-	public static void fs(int value)
+	public static void EntryMode(int value)
 	{
 		ItemCache.mode = value;
 	}
 
-	public static int aet()
+	public static int EntryMode()
 	{
 		return ItemCache.mode;
 	}
 
-	public static string ft()
+	public static string EntryGroup()
 	{
 		return ItemCache.group;
 	}
 
-	public static void ft(string value)
+	public static void EntryGroup(string value)
 	{
 		ItemCache.group = value;
 	}
 
-	public static void ft(int value)
+	public static void LaunchCount(int value)
 	{
 		ItemCache.counter = value;
 	}
 
-	public static int aeu()
+	public static int LaunchCount()
 	{
 		return ItemCache.counter;
 	}
 
-	public static string fu()
+	public static string EntryName()
 	{
 		return ItemCache.name;
 	}
 
-	public static void fu(string value)
+	public static void EntryName(string value)
 	{
 		ItemCache.name = value;
 	}
 
-	public static string fw()
+	public static string EntryVersion()
 	{
 		return ItemCache.version;
 	}
 
-	public static void fw(string value)
+	public static void EntryVersion(string value)
 	{
 		ItemCache.version = value;
 	}
 
-	public static string fx()
+	public static string EntryPath()
 	{
 		return ItemCache.path;
 	}
 
-	public static void fx(string value)
+	public static void EntryPath(string value)
 	{
 		ItemCache.path = value;
 	}
 
-	public static string ga()
+	public static string EntryDescription()
 	{
 		return ItemCache.description;
 	}
 
-	public static void ga(string value)
+	public static void EntryDescription(string value)
 	{
 		ItemCache.description = value;
 	}
 
-	public static string gc()
+	public static string LinkName()
 	{
 		return ItemCache.linkName;
 	}
 
-	public static void gc(string value)
+	public static void LinkName(string value)
 	{
 		ItemCache.linkName = value;
 		ItemCache.droppedShortcuts[value] = ItemCache.shortcutPath;
@@ -121,7 +121,7 @@ internal sealed class ItemCache
 
 	// File name column of the selected row: the shortcut's own name for a dropped shortcut, whose
 	// path it selects; any other row selects no shortcut.
-	public static void fv(string value)
+	public static void SelectLinkName(string value)
 	{
 		ItemCache.linkName = value;
 		if (!ItemCache.droppedShortcuts.TryGetValue(value, out ItemCache.shortcutPath))
@@ -130,17 +130,17 @@ internal sealed class ItemCache
 		}
 	}
 
-	public static void fy(string value)
+	public static void SelectedTarget(string value)
 	{
 		ItemCache.target = value;
 	}
 
-	public static void gd(string value)
+	public static void ShortcutTarget(string value)
 	{
 		ItemCache.target = value;
 	}
 
-	public static void aes()
+	public static void ClearEntry()
 	{
 		ItemCache.shortcutPath = string.Empty;
 		ItemCache.group = string.Empty;

@@ -16,62 +16,62 @@ internal sealed class MessageLog
 
 	private static bool directories;
 
-	public static string aex()
+	public static string SearchFolder()
 	{
 		return MessageLog.folder;
 	}
 
-	public static void gp(string value)
+	public static void SearchFolder(string value)
 	{
 		MessageLog.folder = value;
 	}
 
-	public static bool gp()
+	public static bool IncludeSubfolders()
 	{
 		return MessageLog.subfolders;
 	}
 
-	public static void gp(bool value)
+	public static void IncludeSubfolders(bool value)
 	{
 		MessageLog.subfolders = value;
 	}
 
-	public static string gr()
+	public static string NamePart()
 	{
 		return MessageLog.namePart;
 	}
 
-	public static void gr(string value)
+	public static void NamePart(string value)
 	{
 		MessageLog.namePart = value;
 	}
 
-	public static string gq()
+	public static string ExtensionPatterns()
 	{
 		return MessageLog.patterns;
 	}
 
-	public static void gq(string value)
+	public static void ExtensionPatterns(string value)
 	{
 		MessageLog.patterns = value;
 	}
 
-	public static string aew()
+	public static string TypedExtension()
 	{
 		return MessageLog.extension;
 	}
 
-	public static void go(string value)
+	public static void TypedExtension(string value)
 	{
 		MessageLog.extension = value;
 	}
 
-	public static bool go()
+	public static bool SearchDirectories()
 	{
 		return MessageLog.directories;
 	}
 
-	public static void go(bool value)
+	public static void SearchDirectories(bool value)
 	{
 		MessageLog.directories = value;
 	}

@@ -9,32 +9,32 @@ internal sealed class PageRanges
 
 	private static bool text;
 
-	public static bool ho()
+	public static bool ProgramDropped()
 	{
 		return PageRanges.program;
 	}
 
-	public static void ho(bool value)
+	public static void ProgramDropped(bool value)
 	{
 		PageRanges.program = value;
 	}
 
-	public static bool hp()
+	public static bool ShortcutDropped()
 	{
 		return PageRanges.shortcut;
 	}
 
-	public static void hp(bool value)
+	public static void ShortcutDropped(bool value)
 	{
 		PageRanges.shortcut = value;
 	}
 
-	public static bool hq()
+	public static bool TextDropped()
 	{
 		return PageRanges.text;
 	}
 
-	public static void hq(bool value)
+	public static void TextDropped(bool value)
 	{
 		PageRanges.text = value;
 	}

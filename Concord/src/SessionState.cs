@@ -42,12 +42,12 @@ internal sealed class SessionState
 	// The result lists hold dropped items or items found by the folder search.
 	public static bool DecideOnAdvMain()
 	{
-		return AppSettings.aeo();
+		return AppSettings.DropImport();
 	}
 
 	public static bool DecideOnAdvSub()
 	{
-		return AppSettings.aep();
+		return AppSettings.SearchImport();
 	}
 
 	public static string GetDirectory()

@@ -17,9 +17,9 @@ namespace Concord {
             ExpanderTextBoxThree.Text = string.Empty;
             ExpanderTextBoxOne.Text = string.Empty;
             ExpanderTextBoxFour.Text = string.Empty;
-            ItemCache.fu(string.Empty);
-            ItemCache.fw(string.Empty);
-            ItemCache.fx(string.Empty);
+            ItemCache.EntryName(string.Empty);
+            ItemCache.EntryVersion(string.Empty);
+            ItemCache.EntryPath(string.Empty);
             ExpanderTwo.IsExpanded = false;
             ExpanderThree.IsExpanded = false;
             ExpanderTextBoxOne.FontWeight = System.Windows.FontWeights.Normal;
@@ -37,22 +37,22 @@ namespace Concord {
             // rows are selected, the last one wins.
             foreach (System.Data.DataRowView row in ExpanderListOne.SelectedItems)
             {
-                ItemCache.fy(row[0].ToString());
-                ItemCache.fu(row[1].ToString());
-                ItemCache.fw(row[2].ToString());
-                ItemCache.fx(row[3].ToString());
-                ItemCache.fv(row[4].ToString());
+                ItemCache.SelectedTarget(row[0].ToString());
+                ItemCache.EntryName(row[1].ToString());
+                ItemCache.EntryVersion(row[2].ToString());
+                ItemCache.EntryPath(row[3].ToString());
+                ItemCache.SelectLinkName(row[4].ToString());
             }
             // The title shown in box two depends on three mode flags, and the blocks run in this
-            // order. A later block overwrites an earlier one. When hp is true and both ho and hq
+            // order. A later block overwrites an earlier one. When ShortcutDropped is true and both ProgramDropped and TextDropped
             // are false, the text set here is replaced by the bare file name below.
-            if (PageRanges.ho() || PageRanges.hp())
+            if (PageRanges.ProgramDropped() || PageRanges.ShortcutDropped())
             {
-                ExpanderTextBoxTwo.Text = ItemCache.fu();
+                ExpanderTextBoxTwo.Text = ItemCache.EntryName();
             }
-            if (PageRanges.hq())
+            if (PageRanges.TextDropped())
             {
-                string title = ItemCache.fx();
+                string title = ItemCache.EntryPath();
                 // Substring(11, Length - 11) drops the first 11 characters and needs at least 11
                 // of them, otherwise it throws ArgumentOutOfRangeException. For example, a
                 // 20-character title becomes 9 characters.
@@ -69,29 +69,29 @@ namespace Concord {
                 }
                 ExpanderTextBoxTwo.Text = title;
             }
-            else if (!PageRanges.ho() && !PageRanges.hq())
+            else if (!PageRanges.ProgramDropped() && !PageRanges.TextDropped())
             {
-                string path = ItemCache.fx();
+                string path = ItemCache.EntryPath();
                 string title = string.Empty;
                 title = System.IO.Path.GetFileNameWithoutExtension(path);
                 ExpanderTextBoxTwo.Text = title;
             }
             // Boxes three and one show the raw cached values. Only box two gets a derived title.
-            ExpanderTextBoxThree.Text = ItemCache.fw();
-            ExpanderTextBoxOne.Text = ItemCache.fx();
+            ExpanderTextBoxThree.Text = ItemCache.EntryVersion();
+            ExpanderTextBoxOne.Text = ItemCache.EntryPath();
             string description = string.Empty;
             // The description is looked up from the cached value set from column 1, not from the
             // path in column 3.
-            description = FileHelpers.GetFileDescription(ItemCache.fu());
+            description = FileHelpers.GetFileDescription(ItemCache.EntryName());
             ExpanderTextBoxFour.Text = description;
             string filePath = string.Empty;
             string directory = string.Empty;
-            string extension = System.IO.Path.GetExtension(ItemCache.fx());
+            string extension = System.IO.Path.GetExtension(ItemCache.EntryPath());
             FileHelpers.GetCategoryName(extension);
-            filePath = ItemCache.fx();
-            directory = FileHelpers.GetDirectory(ItemCache.fx());
+            filePath = ItemCache.EntryPath();
+            directory = FileHelpers.GetDirectory(ItemCache.EntryPath());
             string fileName = string.Empty;
-            fileName = FileHelpers.GetFileName(ItemCache.fx());
+            fileName = FileHelpers.GetFileName(ItemCache.EntryPath());
             // The two launch checkboxes mirror each other through SetSecondCheckFromFirst and
             // SetFirstCheckFromSecond, so checking either one enables opening the target on
             // selection.
@@ -360,13 +360,13 @@ namespace Concord {
         }
         
         /// <summary>
-        /// The dy(true) flag is set on every drop, even when the checks below do nothing further.
+        /// The DropImport flag is set on every drop, even when the checks below do nothing further.
         /// </summary>
         private void OnFileDropped(object sender, System.Windows.DragEventArgs e) {
-            AppSettings.dy(true);
-            // The view switches to the second tab only when aeo is true, aep is false and the pin
+            AppSettings.DropImport(true);
+            // The view switches to the second tab only when DropImport is true, SearchImport is false and the pin
             // checkbox is unchecked.
-            if (AppSettings.aeo() == true && AppSettings.aep() == false)
+            if (AppSettings.DropImport() == true && AppSettings.SearchImport() == false)
             {
                 if (PinCheckBox.IsChecked == false)
                 {
@@ -386,7 +386,7 @@ namespace Concord {
         /// <summary>
         /// Clearing the input works differently depending on the pin checkbox. When it is pinned,
         /// the filter is cleared with an empty string and the result tabs are disabled. When it is
-        /// not pinned, the category last stored through AppSettings.dy is shown and filtered again.
+        /// not pinned, the category last stored through AppSettings.CurrentCategory is shown and filtered again.
         /// </summary>
         private void ClearInputAndReset(object sender, System.Windows.RoutedEventArgs e) {
             SearchBox.Text = string.Empty;
@@ -402,8 +402,8 @@ namespace Concord {
             {
                 StatusLabel.Content = StringTable.mn(1410808371);
                 this.EnableResultTabs();
-                this.ShowCategoryFor(AppSettings.dy());
-                this.ApplyFilter(AppSettings.dy());
+                this.ShowCategoryFor(AppSettings.CurrentCategory());
+                this.ApplyFilter(AppSettings.CurrentCategory());
             }
         }
         
@@ -471,8 +471,8 @@ namespace Concord {
                     SeventhButton.Foreground = System.Windows.Media.Brushes.Gray;
                     SeventhButton.IsEnabled = false;
                     // The search runs again on both the success path and the failure path, using
-                    // the category stored through AppSettings.dy.
-                    this.RunSearch(AppSettings.dy());
+                    // the category stored through AppSettings.CurrentCategory.
+                    this.RunSearch(AppSettings.CurrentCategory());
                 }
             }
             // Runs when the dialog is cancelled or when the licence could not be checked or
@@ -492,7 +492,7 @@ namespace Concord {
                 EighthButtonOne.Visibility = System.Windows.Visibility.Hidden;
                 EighthButtonTwo.Visibility = System.Windows.Visibility.Hidden;
                 this.FadeOut();
-                this.RunSearch(AppSettings.dy());
+                this.RunSearch(AppSettings.CurrentCategory());
             }
         }
         
@@ -569,7 +569,7 @@ namespace Concord {
         
         /// <summary>
         /// Paints the button, filters by the category's name, and stores that name through
-        /// AppSettings.dy so that ClearInputAndReset and later searches restore it. A null name or
+        /// AppSettings.CurrentCategory so that ClearInputAndReset and later searches restore it. A null name or
         /// an unknown name falls back to filtering by the first category, without painting the
         /// button and without storing anything.
         /// </summary>
@@ -605,92 +605,92 @@ namespace Concord {
                         case 0:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802779));
-                            AppSettings.dy(StringTable.mn(1410802779));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802779));
                             break;
                         case 1:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802767));
-                            AppSettings.dy(StringTable.mn(1410802767));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802767));
                             break;
                         case 2:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802755));
-                            AppSettings.dy(StringTable.mn(1410802755));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802755));
                             break;
                         case 3:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802785));
-                            AppSettings.dy(StringTable.mn(1410802785));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802785));
                             break;
                         case 4:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802807));
-                            AppSettings.dy(StringTable.mn(1410802807));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802807));
                             break;
                         case 5:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802796));
-                            AppSettings.dy(StringTable.mn(1410802796));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802796));
                             break;
                         case 6:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802706));
-                            AppSettings.dy(StringTable.mn(1410802706));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802706));
                             break;
                         case 7:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802694));
-                            AppSettings.dy(StringTable.mn(1410802694));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802694));
                             break;
                         case 8:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802746));
-                            AppSettings.dy(StringTable.mn(1410802746));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802746));
                             break;
                         case 9:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802735));
-                            AppSettings.dy(StringTable.mn(1410802735));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802735));
                             break;
                         case 10:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802910));
-                            AppSettings.dy(StringTable.mn(1410802910));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802910));
                             break;
                         case 11:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802893));
-                            AppSettings.dy(StringTable.mn(1410802893));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802893));
                             break;
                         case 12:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802942));
-                            AppSettings.dy(StringTable.mn(1410802942));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802942));
                             break;
                         case 13:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802926));
-                            AppSettings.dy(StringTable.mn(1410802926));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802926));
                             break;
                         case 14:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802912));
-                            AppSettings.dy(StringTable.mn(1410802912));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802912));
                             break;
                         case 15:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802833));
-                            AppSettings.dy(StringTable.mn(1410802833));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802833));
                             break;
                         case 16:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802822));
-                            AppSettings.dy(StringTable.mn(1410802822));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802822));
                             break;
                         case 17:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802871));
-                            AppSettings.dy(StringTable.mn(1410802871));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802871));
                             break;
                     }
                 } else {
@@ -985,7 +985,7 @@ namespace Concord {
             ImportTable.WriteXml(StringTable.mn(1410805153));
             // The search is refreshed before the summary opens, so the list no longer shows the
             // removed entries.
-            this.RunSearch(AppSettings.dy());
+            this.RunSearch(AppSettings.CurrentCategory());
             this.ShowResultsSummary(cnt, dt);
         }
         

@@ -169,7 +169,7 @@ namespace Concord {
         // A group icon puts its three categories on the manage tab's buttons.
         private void SelectGroup(int firstName) {
             SetButtonLabelsByGroup(StringTable.mn(firstName));
-            HighlightCategory(AppSettings.dy());
+            HighlightCategory(AppSettings.CurrentCategory());
         }
 
         private void SelectFirstGroup() { SelectGroup(1410802779); }
@@ -246,7 +246,7 @@ namespace Concord {
         /// </summary>
         private void ImportFiles(DataTable knownFiles, DataTable newFiles) {
             int directoryCount = 0;
-            foreach (string path in AppSettings.aee()) {
+            foreach (string path in AppSettings.FoundPaths()) {
                 bool isDirectory = System.IO.Directory.Exists(path);
                 string version = isDirectory ? StringTable.mn(1410805169) : FileHelpers.GetFileVersion(path);
                 if (isDirectory) {
@@ -262,7 +262,7 @@ namespace Concord {
             PendingView = new DataView(newFiles);
             PendingView.Sort = StringTable.mn(1410807644);
             ExpanderListOne.ItemsSource = PendingView;
-            ShowCountSummary(AppSettings.aee().Count - directoryCount, directoryCount);
+            ShowCountSummary(AppSettings.FoundPaths().Count - directoryCount, directoryCount);
         }
 
         private void OnTitleBarMouseDown(object sender, MouseButtonEventArgs e) {
@@ -311,7 +311,7 @@ namespace Concord {
         }
 
         private void OnRefreshListClick(object sender, MouseButtonEventArgs e) {
-            RunSearch(AppSettings.dy());
+            RunSearch(AppSettings.CurrentCategory());
         }
 
         /// <summary>
@@ -349,7 +349,7 @@ namespace Concord {
 
         private void OnTabSelectionChanged(object sender, SelectionChangedEventArgs e) {
             if (e.OriginalSource == MainTabControl && MainTabControl.SelectedIndex == 0) {
-                ApplyFilter(AppSettings.dy());
+                ApplyFilter(AppSettings.CurrentCategory());
             }
         }
 
@@ -389,7 +389,7 @@ namespace Concord {
             if (label == null) {
                 return;
             }
-            MessageLog.go(label.Text == StringTable.mn(1410804677));
+            MessageLog.SearchDirectories(label.Text == StringTable.mn(1410804677));
             if (label.Text == StringTable.mn(1410808154)) {
                 ScanPopup.IsOpen = true;
                 DimmerBorder.Opacity = 0.5;
@@ -402,14 +402,14 @@ namespace Concord {
         /// </summary>
         private void OnFileDragEnter(object sender, DragEventArgs e) {
             bool files = e.Data.GetDataPresent(DataFormats.FileDrop);
-            AppSettings.dw(files);
-            AppSettings.dx(files);
-            AppSettings.dv(!files && e.Data.GetDataPresent(typeof(string)));
+            AppSettings.IsFileDrop(files);
+            AppSettings.ReadDroppedFiles(files);
+            AppSettings.IsTextDrop(!files && e.Data.GetDataPresent(typeof(string)));
             e.Effects = DragDropEffects.Copy;
         }
 
         private void OnCodeTextChanged(object sender, TextChangedEventArgs e) {
-            MessageLog.go(ScanPopupTextBox.Text.Trim());
+            MessageLog.TypedExtension(ScanPopupTextBox.Text.Trim());
         }
 
         // Start searches with the typed extension; stop drops it.
@@ -421,7 +421,7 @@ namespace Concord {
 
         private void OnCancelClick(object sender, RoutedEventArgs e) {
             ScanPopupTextBox.Text = string.Empty;
-            MessageLog.go(string.Empty);
+            MessageLog.TypedExtension(string.Empty);
             LocationCombo.SelectedIndex = 0;
             ScanPopup.IsOpen = false;
             DimmerBorder.Opacity = 1;
@@ -584,7 +584,7 @@ namespace Concord {
                     count = count + 1;
                 }
             }
-            AppSettings.dy(category);
+            AppSettings.CurrentCategory(category);
             ApplyFilter(category);
             FifthPopupTextOne.Text = category;
             FifthPopupTextTwo.Text = count.ToString();

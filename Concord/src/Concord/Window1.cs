@@ -42,7 +42,7 @@ namespace Concord {
         /// each branch is gated by its own AppSettings flag.
         /// </summary>
         private void OnFilesDropped(object sender, System.Windows.DragEventArgs e) {
-            AppSettings.dy(true);
+            AppSettings.DropImport(true);
             this.ExpanderListOne.ItemsSource = null;
             this.DisableActionButtons();
             // Both tables must keep the same six columns in the same order. The Rows.Add calls
@@ -73,16 +73,16 @@ namespace Concord {
             // This is the text-drop branch. It always counts as one item, even when the text fails
             // the check below and no row is added, so totalCount can exceed knownCount plus
             // newCount.
-            if (AppSettings.aen()) {
+            if (AppSettings.IsTextDrop()) {
                 totalCount = 1;
                 // GetData returns null when no string format is present, and ToUpper would then
-                // throw. This branch relies on aen() only being true for text drops.
+                // throw. This branch relies on IsTextDrop() only being true for text drops.
                 string droppedText = e.Data.GetData(typeof(string)) as string;
                 // The match is done on the upper-cased text, so these tokens are compared
                 // case-insensitively.
                 if (droppedText.ToUpper().Contains(StringTable.mn(1410805950)) || droppedText.ToUpper().Contains(StringTable.mn(1410805940))) {
                     path = droppedText;
-                    PageRanges.hq(true);
+                    PageRanges.TextDropped(true);
                     isKnown = DataTableHelpers.RowExists(path, ImportTable);
                     if (isKnown == true) {
                         knownCount = knownCount + 1;
@@ -104,9 +104,9 @@ namespace Concord {
                     }
                 }
             }
-            if (AppSettings.aem()) {
+            if (AppSettings.IsFileDrop()) {
                 // This is the file-drop branch. The cast assumes FileDrop data is present whenever
-                // aem() is true.
+                // IsFileDrop() is true.
                 string[] droppedFiles = (string[])e.Data.GetData(System.Windows.DataFormats.FileDrop);
                 if (droppedFiles.Length > 0) {
                     totalCount = droppedFiles.Length;
@@ -118,7 +118,7 @@ namespace Concord {
                         fileName = string.Empty;
                         displayName = string.Empty;
                         category = string.Empty;
-                        if (AppSettings.aek()) {
+                        if (AppSettings.ReadDroppedFiles()) {
                             string extension = System.IO.Path.GetExtension(droppedFiles[index]);
                             path = droppedFiles[index];
                             // Files with no extension get a substitute value so the upper-case
@@ -130,7 +130,7 @@ namespace Concord {
                             // Plain executable-style files get their version and name read from
                             // the file itself.
                             if (upperExtension == StringTable.mn(1410805148)) {
-                                PageRanges.ho(true);
+                                PageRanges.ProgramDropped(true);
                                 fileName = FileHelpers.GetFileName(path);
                                 isKnown = DataTableHelpers.RowExists(path, ImportTable);
                                 // The description result is discarded. Only the call itself
@@ -147,13 +147,13 @@ namespace Concord {
                                     newFiles.Rows.Add(path, displayName, version, path, fileName, category);
                                 }
                             } else if (upperExtension == StringTable.mn(1410806111)) {
-                                PageRanges.hp(true);
+                                PageRanges.ShortcutDropped(true);
                                 IWshRuntimeLibrary.IWshShell shell = new IWshRuntimeLibrary.WshShellClass();
                                 IWshRuntimeLibrary.IWshShortcut shortcut = shell.CreateShortcut(droppedFiles[index]) as IWshRuntimeLibrary.IWshShortcut;
                                 path = shortcut.TargetPath;
                                 string shortcutPath = shortcut.FullName;
-                                ItemCache.fs(shortcutPath);
-                                ItemCache.gd(shortcut.TargetPath);
+                                ItemCache.ShortcutPath(shortcutPath);
+                                ItemCache.ShortcutTarget(shortcut.TargetPath);
                                 string linkPath = droppedFiles[index];
                                 // If no separator is found, lastSeparator is -1 and the whole path
                                 // becomes the link name. For example, with "C:\a\b.lnk" the
@@ -161,7 +161,7 @@ namespace Concord {
                                 int lastSeparator = linkPath.LastIndexOf(StringTable.mn(1410806100));
                                 int length = linkPath.Length;
                                 string linkName = linkPath.Substring(lastSeparator + 1, length - (lastSeparator + 1));
-                                ItemCache.gc(linkName);
+                                ItemCache.LinkName(linkName);
                                 isKnown = DataTableHelpers.RowExists(path, ImportTable);
                                 FileHelpers.GetFileDescription(path);
                                 version = FileHelpers.GetFileVersion(path);
@@ -200,7 +200,7 @@ namespace Concord {
                                 }
                             }
                         }
-                        // isKnown is not reset at the top of each pass. If aek() is false, the
+                        // isKnown is not reset at the top of each pass. If ReadDroppedFiles() is false, the
                         // item is counted using the previous item's result, or false for the first
                         // item.
                         if (isKnown == true) {
@@ -262,9 +262,9 @@ namespace Concord {
         /// re-enabling the controls.
         /// </summary>
         private void EnableActionButtons() {
-            AppSettings.dv(false);
-            AppSettings.dw(false);
-            AppSettings.dx(false);
+            AppSettings.IsTextDrop(false);
+            AppSettings.IsFileDrop(false);
+            AppSettings.ReadDroppedFiles(false);
             this.SettingsLabelOne.Foreground = System.Windows.Media.Brushes.Black;
             this.SettingsLabelTwo.Foreground = System.Windows.Media.Brushes.Black;
             this.NameFilterBox.IsEnabled = true;
@@ -311,7 +311,7 @@ namespace Concord {
                 this.SaveRecord();
                 this.DeleteSelectedRow();
                 this.ShowSummary();
-                this.RunSearch(AppSettings.dy());
+                this.RunSearch(AppSettings.CurrentCategory());
             }
         }
         /// <summary>
@@ -381,33 +381,33 @@ namespace Concord {
         /// XML file. The id comes from GetNextId before the row is created.
         /// </summary>
         private void SaveRecord() {
-            ItemCache.fx();
+            ItemCache.EntryPath();
             int nextId = DataTableHelpers.GetNextId(this.ImportTable);
             System.Data.DataRow row = this.ImportTable.NewRow();
             // An empty table has no columns yet, so the schema is built before the same fields are
             // filled. Both branches must write the same set of columns.
             if (this.ImportTable.Columns.Count > 0) {
                 row[StringTable.mn(1410803918)] = nextId;
-                row[StringTable.mn(1410803909)] = ItemCache.fu();
-                row[StringTable.mn(1410803958)] = ItemCache.ft();
-                row[StringTable.mn(1410803942)] = AppSettings.dy();
-                row[StringTable.mn(1410805203)] = ItemCache.fx();
-                row[StringTable.mn(1410805137)] = ItemCache.fw();
-                row[StringTable.mn(1410805184)] = ItemCache.ga();
-                row[StringTable.mn(1410803859)] = ItemCache.aet();
-                row[StringTable.mn(1410805538)] = ItemCache.aeu();
+                row[StringTable.mn(1410803909)] = ItemCache.EntryName();
+                row[StringTable.mn(1410803958)] = ItemCache.EntryGroup();
+                row[StringTable.mn(1410803942)] = AppSettings.CurrentCategory();
+                row[StringTable.mn(1410805203)] = ItemCache.EntryPath();
+                row[StringTable.mn(1410805137)] = ItemCache.EntryVersion();
+                row[StringTable.mn(1410805184)] = ItemCache.EntryDescription();
+                row[StringTable.mn(1410803859)] = ItemCache.EntryMode();
+                row[StringTable.mn(1410805538)] = ItemCache.LaunchCount();
                 this.ImportTable.Rows.Add(row);
             } else {
                 this.BuildResultSchema();
                 row[StringTable.mn(1410803918)] = nextId;
-                row[StringTable.mn(1410803909)] = ItemCache.fu();
-                row[StringTable.mn(1410803958)] = ItemCache.ft();
-                row[StringTable.mn(1410803942)] = AppSettings.dy();
-                row[StringTable.mn(1410805203)] = ItemCache.fx();
-                row[StringTable.mn(1410805137)] = ItemCache.fw();
-                row[StringTable.mn(1410805184)] = ItemCache.ga();
-                row[StringTable.mn(1410803859)] = ItemCache.aet();
-                row[StringTable.mn(1410805538)] = ItemCache.aeu();
+                row[StringTable.mn(1410803909)] = ItemCache.EntryName();
+                row[StringTable.mn(1410803958)] = ItemCache.EntryGroup();
+                row[StringTable.mn(1410803942)] = AppSettings.CurrentCategory();
+                row[StringTable.mn(1410805203)] = ItemCache.EntryPath();
+                row[StringTable.mn(1410805137)] = ItemCache.EntryVersion();
+                row[StringTable.mn(1410805184)] = ItemCache.EntryDescription();
+                row[StringTable.mn(1410803859)] = ItemCache.EntryMode();
+                row[StringTable.mn(1410805538)] = ItemCache.LaunchCount();
                 this.ImportTable.Rows.Add(row);
             }
             // The table must have a name before WriteXml can serialise it.
@@ -425,7 +425,7 @@ namespace Concord {
             System.Data.DataView view = new System.Data.DataView();
             int selectedIndex = this.ExpanderListOne.SelectedIndex;
             try {
-                if (AppSettings.aeo() == false) {
+                if (AppSettings.DropImport() == false) {
                     table = this.PendingView.ToTable();
                     if (table.Rows.Count > 0) {
                         table.Rows[selectedIndex].Delete();
@@ -444,7 +444,7 @@ namespace Concord {
                 }
                 // Once the list is empty, the flag set at the start of the drop is cleared.
                 if (view.Count == 0) {
-                    AppSettings.dy(false);
+                    AppSettings.DropImport(false);
                     this.ExpanderListOne.ItemsSource = null;
                 } else {
                     this.ExpanderListOne.ItemsSource = view;
@@ -489,7 +489,7 @@ namespace Concord {
         /// </summary>
         private void ShowSummary() {
             string state = string.Empty;
-            if (ItemCache.aet() == 0) {
+            if (ItemCache.EntryMode() == 0) {
                 state = StringTable.mn(1410806366);
             } else {
                 state = StringTable.mn(1410806349);
@@ -501,16 +501,16 @@ namespace Concord {
             this.ExpanderPopupTextThree.Text = string.Empty;
             this.ExpanderPopupTextFour.Text = string.Empty;
             this.ExpanderPopupTextOne.TextWrapping = System.Windows.TextWrapping.NoWrap;
-            this.ExpanderPopupTextOne.Inlines.Add(new System.Windows.Documents.Bold(new System.Windows.Documents.Run(ItemCache.fu())));
+            this.ExpanderPopupTextOne.Inlines.Add(new System.Windows.Documents.Bold(new System.Windows.Documents.Run(ItemCache.EntryName())));
             this.ExpanderPopupTextOne.Inlines.Add(new System.Windows.Documents.Run(StringTable.mn(1410806392)));
             this.ExpanderPopupTextTwo.TextWrapping = System.Windows.TextWrapping.NoWrap;
             this.ExpanderPopupTextTwo.Inlines.Add(new System.Windows.Documents.Run(StringTable.mn(1410806288)));
-            this.ExpanderPopupTextTwo.Inlines.Add(new System.Windows.Documents.Bold(new System.Windows.Documents.Run(ItemCache.ft())));
+            this.ExpanderPopupTextTwo.Inlines.Add(new System.Windows.Documents.Bold(new System.Windows.Documents.Run(ItemCache.EntryGroup())));
             this.ExpanderPopupTextThree.TextWrapping = System.Windows.TextWrapping.NoWrap;
             this.ExpanderPopupTextThree.Inlines.Add(new System.Windows.Documents.Run(StringTable.mn(1410806331)));
-            this.ExpanderPopupTextThree.Inlines.Add(new System.Windows.Documents.Bold(new System.Windows.Documents.Run(AppSettings.dy())));
+            this.ExpanderPopupTextThree.Inlines.Add(new System.Windows.Documents.Bold(new System.Windows.Documents.Run(AppSettings.CurrentCategory())));
             this.ExpanderPopupTextFour.TextWrapping = System.Windows.TextWrapping.NoWrap;
-            this.ExpanderPopupTextFour.Inlines.Add(new System.Windows.Documents.Bold(new System.Windows.Documents.Run(ItemCache.fu())));
+            this.ExpanderPopupTextFour.Inlines.Add(new System.Windows.Documents.Bold(new System.Windows.Documents.Run(ItemCache.EntryName())));
             this.ExpanderPopupTextFour.Inlines.Add(new System.Windows.Documents.Run(StringTable.mn(1410806311)));
             this.ExpanderPopupTextFour.Inlines.Add(new System.Windows.Documents.Bold(new System.Windows.Documents.Run(state)));
             this.ExpanderPopupTextFour.Inlines.Add(new System.Windows.Documents.Run(StringTable.mn(1410806490)));
@@ -518,7 +518,7 @@ namespace Concord {
             this.ExpanderPopupBorder.Width = 370;
             this.ExpanderPopup.IsOpen = true;
             this.DimmerBorder.Opacity = 0.5D;
-            if (PageRanges.hp() == true) {
+            if (PageRanges.ShortcutDropped() == true) {
                 this.ApplyFileActions();
             }
         }
@@ -528,99 +528,97 @@ namespace Concord {
         /// is checked, the later checks win.
         /// </summary>
         private void SaveFormValues() {
-            ItemCache.fu(this.ExpanderTextBoxTwo.Text);
+            ItemCache.EntryName(this.ExpanderTextBoxTwo.Text);
             if (this.ExpanderTextBoxThree.Text != string.Empty) {
-                ItemCache.fw(this.ExpanderTextBoxThree.Text);
+                ItemCache.EntryVersion(this.ExpanderTextBoxThree.Text);
             } else {
-                ItemCache.fw(StringTable.mn(1410806526));
+                ItemCache.EntryVersion(StringTable.mn(1410806526));
             }
             // This token is replaced with another in the stored text before it is saved.
-            if (ItemCache.fw().Contains(StringTable.mn(1410806512))) {
-                ItemCache.fw(ItemCache.fw().Replace(StringTable.mn(1410806512), StringTable.mn(1410806504)));
+            if (ItemCache.EntryVersion().Contains(StringTable.mn(1410806512))) {
+                ItemCache.EntryVersion(ItemCache.EntryVersion().Replace(StringTable.mn(1410806512), StringTable.mn(1410806504)));
             }
-            ItemCache.ga(this.ExpanderTextBoxFour.Text);
+            ItemCache.EntryDescription(this.ExpanderTextBoxFour.Text);
             if (this.OptionRadioOne.IsChecked == true) {
-                AppSettings.dy(StringTable.mn(1410802779));
+                AppSettings.CurrentCategory(StringTable.mn(1410802779));
             }
             if (this.OptionRadioTwo.IsChecked == true) {
-                AppSettings.dy(StringTable.mn(1410802767));
+                AppSettings.CurrentCategory(StringTable.mn(1410802767));
             }
             if (this.OptionRadioThree.IsChecked == true) {
-                AppSettings.dy(StringTable.mn(1410802755));
+                AppSettings.CurrentCategory(StringTable.mn(1410802755));
             }
             if (this.OptionRadioOne.IsChecked == true || this.OptionRadioTwo.IsChecked == true || this.OptionRadioThree.IsChecked == true) {
-                ItemCache.ft(StringTable.mn(1410803721));
+                ItemCache.EntryGroup(StringTable.mn(1410803721));
             }
             if (this.OptionRadioSix.IsChecked == true) {
-                AppSettings.dy(StringTable.mn(1410802785));
+                AppSettings.CurrentCategory(StringTable.mn(1410802785));
             }
             if (this.OptionRadioFour.IsChecked == true) {
-                AppSettings.dy(StringTable.mn(1410802807));
+                AppSettings.CurrentCategory(StringTable.mn(1410802807));
             }
             if (this.OptionRadioFive.IsChecked == true) {
-                AppSettings.dy(StringTable.mn(1410802796));
+                AppSettings.CurrentCategory(StringTable.mn(1410802796));
             }
             if (this.OptionRadioSix.IsChecked == true || this.OptionRadioFour.IsChecked == true || this.OptionRadioFive.IsChecked == true) {
-                ItemCache.ft(StringTable.mn(1410802785));
+                ItemCache.EntryGroup(StringTable.mn(1410802785));
             }
             if (this.OptionRadioNine.IsChecked == true) {
-                AppSettings.dy(StringTable.mn(1410802746));
+                AppSettings.CurrentCategory(StringTable.mn(1410802746));
             }
             if (this.OptionRadioSeven.IsChecked == true) {
-                AppSettings.dy(StringTable.mn(1410802706));
+                AppSettings.CurrentCategory(StringTable.mn(1410802706));
             }
             if (this.OptionRadioEight.IsChecked == true) {
-                AppSettings.dy(StringTable.mn(1410802694));
+                AppSettings.CurrentCategory(StringTable.mn(1410802694));
             }
             if (this.OptionRadioNine.IsChecked == true || this.OptionRadioSeven.IsChecked == true || this.OptionRadioEight.IsChecked == true) {
-                ItemCache.ft(StringTable.mn(1410802746));
+                ItemCache.EntryGroup(StringTable.mn(1410802746));
             }
             if (this.OptionRadioTwelve.IsChecked == true) {
-                AppSettings.dy(StringTable.mn(1410802893));
+                AppSettings.CurrentCategory(StringTable.mn(1410802893));
             }
             if (this.OptionRadioTen.IsChecked == true) {
-                AppSettings.dy(StringTable.mn(1410802735));
+                AppSettings.CurrentCategory(StringTable.mn(1410802735));
             }
             if (this.OptionRadioEleven.IsChecked == true) {
-                AppSettings.dy(StringTable.mn(1410802910));
+                AppSettings.CurrentCategory(StringTable.mn(1410802910));
             }
             if (this.OptionRadioTwelve.IsChecked == true || this.OptionRadioTen.IsChecked == true || this.OptionRadioEleven.IsChecked == true) {
-                ItemCache.ft(StringTable.mn(1410802893));
+                ItemCache.EntryGroup(StringTable.mn(1410802893));
             }
             if (this.OptionRadioFifteen.IsChecked == true) {
-                AppSettings.dy(StringTable.mn(1410802912));
+                AppSettings.CurrentCategory(StringTable.mn(1410802912));
             }
             if (this.OptionRadioThirteen.IsChecked == true) {
-                AppSettings.dy(StringTable.mn(1410802942));
+                AppSettings.CurrentCategory(StringTable.mn(1410802942));
             }
             if (this.OptionRadioFourteen.IsChecked == true) {
-                AppSettings.dy(StringTable.mn(1410802926));
+                AppSettings.CurrentCategory(StringTable.mn(1410802926));
             }
             if (this.OptionRadioFifteen.IsChecked == true || this.OptionRadioThirteen.IsChecked == true || this.OptionRadioFourteen.IsChecked == true) {
-                ItemCache.ft(StringTable.mn(1410803033));
+                ItemCache.EntryGroup(StringTable.mn(1410803033));
             }
             if (this.OptionRadioSixteen.IsChecked == true) {
-                AppSettings.dy(StringTable.mn(1410802833));
+                AppSettings.CurrentCategory(StringTable.mn(1410802833));
             }
             if (this.OptionRadioSeventeen.IsChecked == true) {
-                AppSettings.dy(StringTable.mn(1410802822));
+                AppSettings.CurrentCategory(StringTable.mn(1410802822));
             }
             if (this.OptionRadioEighteen.IsChecked == true) {
-                AppSettings.dy(StringTable.mn(1410802871));
+                AppSettings.CurrentCategory(StringTable.mn(1410802871));
             }
             if (this.OptionRadioSixteen.IsChecked == true || this.OptionRadioSeventeen.IsChecked == true || this.OptionRadioEighteen.IsChecked == true) {
-                ItemCache.ft(StringTable.mn(1410802871));
+                ItemCache.EntryGroup(StringTable.mn(1410802871));
             }
-            // ft(0) is a different overload from the string ft calls above. The shown code does
-            // not tell whether it affects the group value just set.
-            ItemCache.ft(0);
-            // The expander radio chooses 0 or 1 for fs(int). The string overload of fs holds the
-            // shortcut path.
+            // A new entry starts with a launch count of zero; the group value just set stays.
+            ItemCache.LaunchCount(0);
+            // The expander radio chooses 0 or 1 for EntryMode.
             if (this.ExpanderRadioOne.IsChecked == true) {
-                ItemCache.fs(0);
+                ItemCache.EntryMode(0);
                 return;
             }
-            ItemCache.fs(1);
+            ItemCache.EntryMode(1);
         }
         /// <summary>
         /// Moves the dropped shortcut into the fixed folder, replacing any file with the same name,
@@ -628,12 +626,12 @@ namespace Concord {
         /// swallowed, so the shortcut may simply stay where it was.
         /// </summary>
         private void ApplyFileActions() {
-            string sourcePath = ItemCache.fs();
-            string targetPath = StringTable.mn(1410806496) + ItemCache.gc();
+            string sourcePath = ItemCache.ShortcutPath();
+            string targetPath = StringTable.mn(1410806496) + ItemCache.LinkName();
             if (this.FourthTabRadioFive.IsChecked == true && System.IO.File.Exists(sourcePath)) {
                 if (System.IO.File.Exists(targetPath) == false) {
                     try {
-                        System.IO.File.Move(ItemCache.fs(), StringTable.mn(1410806496) + ItemCache.gc());
+                        System.IO.File.Move(ItemCache.ShortcutPath(), StringTable.mn(1410806496) + ItemCache.LinkName());
                     } catch (System.Exception) {
                     }
                 } else {
@@ -641,15 +639,15 @@ namespace Concord {
                     // copied over the existing target, which stays when the copy fails, and then
                     // removed.
                     try {
-                        System.IO.File.Copy(ItemCache.fs(), StringTable.mn(1410806496) + ItemCache.gc(), true);
-                        System.IO.File.Delete(ItemCache.fs());
+                        System.IO.File.Copy(ItemCache.ShortcutPath(), StringTable.mn(1410806496) + ItemCache.LinkName(), true);
+                        System.IO.File.Delete(ItemCache.ShortcutPath());
                     } catch (System.Exception) {
                     }
                 }
             }
-            if (this.FourthTabRadioSix.IsChecked == true && System.IO.File.Exists(ItemCache.fs())) {
+            if (this.FourthTabRadioSix.IsChecked == true && System.IO.File.Exists(ItemCache.ShortcutPath())) {
                 try {
-                    System.IO.File.Delete(ItemCache.fs());
+                    System.IO.File.Delete(ItemCache.ShortcutPath());
                 } catch (System.Exception) {
                 }
             }
@@ -659,7 +657,7 @@ namespace Concord {
         /// reuse the previous shortcut path in ApplyFileActions.
         /// </summary>
         private void OnNewClicked(object sender, System.Windows.RoutedEventArgs e) {
-            AppSettings.dy(false);
+            AppSettings.DropImport(false);
             this.IconImageOne.IsEnabled = true;
             this.IconImageTwo.IsEnabled = true;
             this.IconImageThree.IsEnabled = true;
@@ -675,10 +673,10 @@ namespace Concord {
             this.SecondTabBorder.Visibility = System.Windows.Visibility.Visible;
             this.BottomBorder.BorderThickness = new System.Windows.Thickness(1, 1, 1, 1);
             this.ExpanderTextBoxOne.Text = string.Empty;
-            ItemCache.aes();
-            PageRanges.ho(false);
-            PageRanges.hq(false);
-            PageRanges.hp(false);
+            ItemCache.ClearEntry();
+            PageRanges.ProgramDropped(false);
+            PageRanges.TextDropped(false);
+            PageRanges.ShortcutDropped(false);
             this.EnableActionButtons();
             this.ResetInputState();
         }

@@ -132,7 +132,7 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
         SearchBox.Focus();
         string server = string.Empty;
         server = AppState.Server();
-        ItemCache.aes();
+        ItemCache.ClearEntry();
         ImportTable.Clear();
         try
         {
@@ -162,12 +162,12 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
 
         if (ImportTable.Rows.Count > 0)
         {
-            if (AppSettings.ek())
+            if (AppSettings.ServerFilter())
             {
                 ApplyFilter(server);
             }
 
-            if (!AppSettings.ek())
+            if (!AppSettings.ServerFilter())
             {
                 ApplyFilter(filter);
             }
@@ -416,11 +416,11 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
         }
 
         HideDropTargets();
-        RunSearch(AppSettings.dy());
+        RunSearch(AppSettings.CurrentCategory());
         bool? pinned = PinCheckBox.IsChecked;
         if (pinned.GetValueOrDefault() == false && pinned.HasValue)
         {
-            ShowCategoryFor(AppSettings.dy());
+            ShowCategoryFor(AppSettings.CurrentCategory());
         }
     }
 
@@ -608,35 +608,35 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
     {
         NextButton.IsEnabled = false;
         NextButton.Foreground = (System.Windows.Media.Brush)System.Windows.Media.Brushes.Gray;
-        AppSettings.dy(false);
-        AppSettings.ea(true);
+        AppSettings.DropImport(false);
+        AppSettings.SearchImport(true);
 
         ScanProgressBar.Visibility = System.Windows.Visibility.Visible;
         ScanProgressBar.IsIndeterminate = true;
         ScanPauseButton.Visibility = System.Windows.Visibility.Visible;
 
         // Clean results
-        AppSettings.aee().Clear();
+        AppSettings.FoundPaths().Clear();
 
         // START - Check what to search and set additional conditions for search
-        MessageLog.gr(string.Empty);
-        MessageLog.gr(NameFilterBox.Text.Trim());
+        MessageLog.NamePart(string.Empty);
+        MessageLog.NamePart(NameFilterBox.Text.Trim());
 
-        MessageLog.gp(string.Empty);
-        MessageLog.gp(ErrorText.Text);
+        MessageLog.SearchFolder(string.Empty);
+        MessageLog.SearchFolder(ErrorText.Text);
 
-        MessageLog.gq(string.Empty);
+        MessageLog.ExtensionPatterns(string.Empty);
 
         // Set a file extension
         System.Windows.Controls.ComboBoxItem selectedItem = LocationCombo.SelectedItem as System.Windows.Controls.ComboBoxItem;
         System.Windows.Controls.StackPanel panel = selectedItem.Content as System.Windows.Controls.StackPanel;
         System.Windows.Controls.TextBlock label = (object)panel.Children[1] as System.Windows.Controls.TextBlock;
-        MessageLog.gq(FileHelpers.GetCodeDescription(label.Text));
+        MessageLog.ExtensionPatterns(FileHelpers.GetCodeDescription(label.Text));
 
         // STOP - Check what to search and set additional conditions for search
 
         // Cancel search if the selected directory doesn't exist
-        if (!System.IO.Directory.Exists(MessageLog.aex()))
+        if (!System.IO.Directory.Exists(MessageLog.SearchFolder()))
         {
             NextButton.IsEnabled = true;
             NextButton.Foreground = (System.Windows.Media.Brush)System.Windows.Media.Brushes.Black;
@@ -650,15 +650,15 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
         bool? includeSubfolders = IncludeSubfoldersCheck.IsChecked;
         if (includeSubfolders.GetValueOrDefault() == true && includeSubfolders.HasValue)
         {
-            MessageLog.gp(true);
+            MessageLog.IncludeSubfolders(true);
         }
         else
         {
-            MessageLog.gp(false);
+            MessageLog.IncludeSubfolders(false);
         }
         if (label.Text == (string)StringTable.mn(1410804677))
         {
-            MessageLog.gp(true);
+            MessageLog.IncludeSubfolders(true);
         }
 
         if (FileWorker.IsBusy != true)
@@ -673,10 +673,10 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
         string pattern = string.Empty;
         string name = string.Empty;
 
-        string extensions = MessageLog.gq();
-        if (MessageLog.aew() != string.Empty)
+        string extensions = MessageLog.ExtensionPatterns();
+        if (MessageLog.TypedExtension() != string.Empty)
         {
-            extensions = MessageLog.aew();
+            extensions = MessageLog.TypedExtension();
         }
 
         string extensionList = extensions;
@@ -692,7 +692,7 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
             string trimmed = part.Trim();
             if (trimmed != string.Empty)
             {
-                if (MessageLog.aew() != string.Empty)
+                if (MessageLog.TypedExtension() != string.Empty)
                 {
                     patterns.Add((string)StringTable.mn(1410804728) + trimmed);
                 }
@@ -703,20 +703,20 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
             }
         }
 
-        MessageLog.gq(string.Empty);
+        MessageLog.ExtensionPatterns(string.Empty);
 
         // Loop through collection
         for (int index = 0; index < patterns.Count; index++)
         {
             pattern = patterns[index].ToString();
 
-            if (!MessageLog.gp())
+            if (!MessageLog.IncludeSubfolders())
             {
                 // Search for files in the selected directory
                 try
                 {
 
-                    foreach (string file in System.IO.Directory.GetFiles(MessageLog.aex(), pattern, System.IO.SearchOption.TopDirectoryOnly))
+                    foreach (string file in System.IO.Directory.GetFiles(MessageLog.SearchFolder(), pattern, System.IO.SearchOption.TopDirectoryOnly))
                     {
                         System.Threading.Thread.Sleep(200);
 
@@ -726,19 +726,19 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
                             return;
                         }
 
-                        if (MessageLog.gr().Length > 0)
+                        if (MessageLog.NamePart().Length > 0)
                         {
                             name = System.IO.Path.GetFileNameWithoutExtension(file);
-                            if (name.ToUpper().Contains(MessageLog.gr().ToUpper()))
+                            if (name.ToUpper().Contains(MessageLog.NamePart().ToUpper()))
                             {
                                 // Add it to the results
-                                AppSettings.aee().Add(file);
+                                AppSettings.FoundPaths().Add(file);
                             }
                         }
                         else
                         {
                             // Add it to the results
-                            AppSettings.aee().Add(file);
+                            AppSettings.FoundPaths().Add(file);
                         }
                     }
 
@@ -748,15 +748,15 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
                 }
             }
 
-            if (MessageLog.gp() == true)
+            if (MessageLog.IncludeSubfolders() == true)
             {
-                if (MessageLog.go())
+                if (MessageLog.SearchDirectories())
                 {
-                    AppSettings.aee().Add(MessageLog.aex());
+                    AppSettings.FoundPaths().Add(MessageLog.SearchFolder());
 
                     try
                     {
-                        foreach (string directory in System.IO.Directory.GetDirectories(MessageLog.aex(), pattern, System.IO.SearchOption.AllDirectories))
+                        foreach (string directory in System.IO.Directory.GetDirectories(MessageLog.SearchFolder(), pattern, System.IO.SearchOption.AllDirectories))
                         {
                             System.Threading.Thread.Sleep(200);
 
@@ -766,7 +766,7 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
                                 return;
                             }
 
-                            if (MessageLog.gr().Length > 0)
+                            if (MessageLog.NamePart().Length > 0)
                             {
                                 name = System.IO.Path.GetFileNameWithoutExtension(directory);
 
@@ -776,10 +776,10 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
                                 // Only search for directories
                                 if ((attributes & System.IO.FileAttributes.Directory) == System.IO.FileAttributes.Directory)
                                 {
-                                    if (name.ToUpper().Contains(MessageLog.gr().ToUpper()))
+                                    if (name.ToUpper().Contains(MessageLog.NamePart().ToUpper()))
                                     {
                                         // Add it to the results
-                                        AppSettings.aee().Add(directory);
+                                        AppSettings.FoundPaths().Add(directory);
                                     }
                                 }
                             }
@@ -792,7 +792,7 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
                                 if ((directoryAttributes & System.IO.FileAttributes.Directory) == System.IO.FileAttributes.Directory)
                                 {
                                     // Add it to the results
-                                    AppSettings.aee().Add(directory);
+                                    AppSettings.FoundPaths().Add(directory);
                                 }
                             }
                         }
@@ -803,12 +803,12 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
                 }
 
 
-                if (!MessageLog.go())
+                if (!MessageLog.SearchDirectories())
                 {
                     // Search for any files
                     try
                     {
-                        foreach (string nestedFile in System.IO.Directory.GetFiles(MessageLog.aex(), pattern, System.IO.SearchOption.AllDirectories))
+                        foreach (string nestedFile in System.IO.Directory.GetFiles(MessageLog.SearchFolder(), pattern, System.IO.SearchOption.AllDirectories))
                         {
                             System.Threading.Thread.Sleep(200);
 
@@ -818,19 +818,19 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
                                 return;
                             }
 
-                            if (MessageLog.gr().Length > 0)
+                            if (MessageLog.NamePart().Length > 0)
                             {
                                 name = System.IO.Path.GetFileNameWithoutExtension(nestedFile);
-                                if (name.ToUpper().Contains(MessageLog.gr().ToUpper()))
+                                if (name.ToUpper().Contains(MessageLog.NamePart().ToUpper()))
                                 {
                                     // Add it to the results
-                                    AppSettings.aee().Add(nestedFile);
+                                    AppSettings.FoundPaths().Add(nestedFile);
                                 }
                             }
                             else
                             {
                                 // Add it to the results
-                                AppSettings.aee().Add(nestedFile);
+                                AppSettings.FoundPaths().Add(nestedFile);
                             }
                         }
 
@@ -842,8 +842,8 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
             }
         }
 
-        MessageLog.go(false);
-        MessageLog.gp(false);
+        MessageLog.SearchDirectories(false);
+        MessageLog.IncludeSubfolders(false);
 
         // STOP - Stop background search if the worker is asked to cancel
 
@@ -854,8 +854,8 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
         IncludeSubfoldersCheck.IsChecked = false;
         ScanProgressBar.IsIndeterminate = false;
         ScanProgressBar.Visibility = System.Windows.Visibility.Hidden;
-        MessageLog.go(string.Empty);
-        MessageLog.go(false);
+        MessageLog.TypedExtension(string.Empty);
+        MessageLog.SearchDirectories(false);
 
         ScanPauseButton.Visibility = System.Windows.Visibility.Collapsed;
         CancelButton.Visibility = System.Windows.Visibility.Visible;
