@@ -517,7 +517,7 @@ internal sealed class DataTableHelpers
 		return result;
 	}
 
-	public static int GetIdByName(string name, System.Data.DataTable table)
+	public static int GetLaunchCount(string name, System.Data.DataTable table)
 	{
 		int result = 0;
 		if (name.Contains(StringTable.mn(1410805605)))
@@ -529,10 +529,10 @@ internal sealed class DataTableHelpers
 		dataView.Sort = StringTable.mn(1410803918);
 		if (dataView.Count == 1)
 		{
-			string idText = dataView[0][StringTable.mn(1410805538)].ToString();
+			string countText = dataView[0][StringTable.mn(1410805538)].ToString();
 			try
 			{
-				result = System.Convert.ToInt32(idText);
+				result = System.Convert.ToInt32(countText);
 			}
 			catch (System.Exception)
 			{
@@ -542,7 +542,7 @@ internal sealed class DataTableHelpers
 		return result;
 	}
 
-	public static System.Data.DataTable LoadUsers()
+	public static System.Data.DataTable LoadCatalogue()
 	{
 		System.Data.DataSet dataSet = new System.Data.DataSet();
 		try
@@ -559,7 +559,7 @@ internal sealed class DataTableHelpers
 		return dataSet.Tables[0];
 	}
 
-	public static System.Data.DataTable LoadProducts()
+	public static System.Data.DataTable LoadOptions()
 	{
 		System.Data.DataSet dataSet = new System.Data.DataSet();
 		try

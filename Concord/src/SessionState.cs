@@ -40,12 +40,12 @@ internal sealed class SessionState
 	}
 
 	// The result lists hold dropped items or items found by the folder search.
-	public static bool DecideOnAdvMain()
+	public static bool ResultsFromDrop()
 	{
 		return AppSettings.DropImport();
 	}
 
-	public static bool DecideOnAdvSub()
+	public static bool ResultsFromSearch()
 	{
 		return AppSettings.SearchImport();
 	}

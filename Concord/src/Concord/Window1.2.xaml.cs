@@ -703,13 +703,13 @@ namespace Concord {
         
         /// <summary>
         /// Each handler in this series fills one system-information list. The old collection is
-        /// cleared and then replaced with a fresh one from g, and the list is bound to the new
+        /// cleared and then replaced with a fresh one from SystemInfoLists, and the list is bound to the new
         /// collection. The placeholder button is swapped for the list border only when at least one
         /// item came back. An empty result leaves the button visible.
         /// </summary>
         private void PopulateList01(object sender, System.Windows.RoutedEventArgs e) {
             LabelsEleven.Clear();
-            LabelsEleven = g.ci();
+            LabelsEleven = SystemInfoLists.ci();
             ThirdTabListOne.ItemsSource = LabelsEleven;
             ThirdTabListOne.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListOne.Items.Count > 0)
@@ -721,7 +721,7 @@ namespace Concord {
         
         private void PopulateList02(object sender, System.Windows.RoutedEventArgs e) {
             LabelsThree.Clear();
-            LabelsThree = g.ca();
+            LabelsThree = SystemInfoLists.ca();
             ThirdTabListTwo.ItemsSource = LabelsThree;
             ThirdTabListTwo.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListTwo.Items.Count > 0)
@@ -733,7 +733,7 @@ namespace Concord {
         
         private void PopulateList03(object sender, System.Windows.RoutedEventArgs e) {
             LabelsFive.Clear();
-            LabelsFive = g.cc();
+            LabelsFive = SystemInfoLists.cc();
             ThirdTabListThree.ItemsSource = LabelsFive;
             ThirdTabListThree.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListThree.Items.Count > 0)
@@ -745,7 +745,7 @@ namespace Concord {
         
         private void PopulateList04(object sender, System.Windows.RoutedEventArgs e) {
             LabelsFour.Clear();
-            LabelsFour = g.cb();
+            LabelsFour = SystemInfoLists.cb();
             ThirdTabListFour.ItemsSource = LabelsFour;
             ThirdTabListFour.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListFour.Items.Count > 0)
@@ -757,7 +757,7 @@ namespace Concord {
         
         private void PopulateList05(object sender, System.Windows.RoutedEventArgs e) {
             LabelsSix.Clear();
-            LabelsSix = g.cd();
+            LabelsSix = SystemInfoLists.cd();
             ThirdTabListFive.ItemsSource = LabelsSix;
             ThirdTabListFive.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListFive.Items.Count > 0)
@@ -769,7 +769,7 @@ namespace Concord {
         
         private void PopulateList06(object sender, System.Windows.RoutedEventArgs e) {
             LabelsThirteen.Clear();
-            LabelsThirteen = g.cj();
+            LabelsThirteen = SystemInfoLists.cj();
             ThirdTabListSix.ItemsSource = LabelsThirteen;
             ThirdTabListSix.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListSix.Items.Count > 0)
@@ -781,7 +781,7 @@ namespace Concord {
         
         private void PopulateList07(object sender, System.Windows.RoutedEventArgs e) {
             LabelsTwelve.Clear();
-            LabelsTwelve = g.ck();
+            LabelsTwelve = SystemInfoLists.ck();
             ThirdTabListSeven.ItemsSource = LabelsTwelve;
             ThirdTabListSeven.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListSeven.Items.Count > 0)
@@ -798,10 +798,10 @@ namespace Concord {
         /// </summary>
         private void PopulatePrefixedList(object sender, System.Windows.RoutedEventArgs e) {
             LabelsTwo.Clear();
-            string dirVal = string.Empty;
-            LabelsTwo = g.bz();
-            dirVal = GetWindowsServicePack();
-            LabelsTwo.Add(StringTable.mn(1410808310) + dirVal);
+            string servicePack = string.Empty;
+            LabelsTwo = SystemInfoLists.bz();
+            servicePack = GetWindowsServicePack();
+            LabelsTwo.Add(StringTable.mn(1410808310) + servicePack);
             ThirdTabListEight.ItemsSource = LabelsTwo;
             ThirdTabListEight.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListEight.Items.Count > 0)
@@ -813,7 +813,7 @@ namespace Concord {
         
         private void PopulateList09(object sender, System.Windows.RoutedEventArgs e) {
             LabelsEight.Clear();
-            LabelsEight = g.cf();
+            LabelsEight = SystemInfoLists.cf();
             ThirdTabListNine.ItemsSource = LabelsEight;
             ThirdTabListNine.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListNine.Items.Count > 0)
@@ -825,7 +825,7 @@ namespace Concord {
         
         private void PopulateList10(object sender, System.Windows.RoutedEventArgs e) {
             LabelsTen.Clear();
-            LabelsTen = g.ch();
+            LabelsTen = SystemInfoLists.ch();
             ThirdTabListTen.ItemsSource = LabelsTen;
             ThirdTabListTen.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListTen.Items.Count > 0)
@@ -837,7 +837,7 @@ namespace Concord {
         
         private void PopulateList11(object sender, System.Windows.RoutedEventArgs e) {
             LabelsSeven.Clear();
-            LabelsSeven = g.ce();
+            LabelsSeven = SystemInfoLists.ce();
             ThirdTabListEleven.ItemsSource = LabelsSeven;
             ThirdTabListEleven.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListEleven.Items.Count > 0)
@@ -849,7 +849,7 @@ namespace Concord {
         
         private void PopulateList12(object sender, System.Windows.RoutedEventArgs e) {
             LabelsNine.Clear();
-            LabelsNine = g.cg();
+            LabelsNine = SystemInfoLists.cg();
             ThirdTabListTwelve.ItemsSource = LabelsNine;
             ThirdTabListTwelve.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListTwelve.Items.Count > 0)

@@ -35,7 +35,7 @@ namespace Concord {
 
             public string Label;
 
-            public bool aeb(System.Windows.Controls.RadioButton radio)
+            public bool MatchesGroup(System.Windows.Controls.RadioButton radio)
             {
                 return radio.GroupName == this.Label;
             }

@@ -56,7 +56,7 @@ namespace Concord {
         private void OnConnectClick(object sender, RoutedEventArgs e) {
             LoadSettings();
             if (FileTable.Rows.Count == 0) {
-                FileTable = DataTableHelpers.LoadProducts() ?? FileTable;
+                FileTable = DataTableHelpers.LoadOptions() ?? FileTable;
             }
             if (FileTable.Rows.Count > 0) {
                 FourthTabCheckBoxOne.IsChecked = IsOptionOn(1410805553);

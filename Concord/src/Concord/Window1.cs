@@ -374,7 +374,7 @@ namespace Concord {
         private System.Windows.Controls.RadioButton FindRadioInGroup(System.Windows.Controls.UIElementCollection children, string groupName) {
             Window1.BorderTag filter = new Window1.BorderTag();
             filter.Label = groupName;
-            return System.Linq.Enumerable.FirstOrDefault<System.Windows.Controls.RadioButton>(System.Linq.Enumerable.OfType<System.Windows.Controls.RadioButton>(children), new System.Func<System.Windows.Controls.RadioButton, bool>(filter.aeb));
+            return System.Linq.Enumerable.FirstOrDefault<System.Windows.Controls.RadioButton>(System.Linq.Enumerable.OfType<System.Windows.Controls.RadioButton>(children), new System.Func<System.Windows.Controls.RadioButton, bool>(filter.MatchesGroup));
         }
         /// <summary>
         /// Appends one catalogue row built from ItemCache and AppSettings, then rewrites the whole

@@ -136,7 +136,7 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
         ImportTable.Clear();
         try
         {
-            ImportTable = DataTableHelpers.LoadUsers();
+            ImportTable = DataTableHelpers.LoadCatalogue();
         }
         catch (System.Exception)
         {

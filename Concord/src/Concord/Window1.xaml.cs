@@ -96,36 +96,36 @@ namespace Concord
       System.Windows.Controls.ListBox listBox = (System.Windows.Controls.ListBox) sender;
       object dataItem = HitTestListItem(listBox, e.GetPosition((IInputElement) listBox));
       string searchedTerm = string.Empty;
-      int num;
+      int launchCount;
       if (dataItem != null)
       {
         searchedTerm = (dataItem as DataRowView).Row[StringTable.Get(1410803942)].ToString();
-        string str2 = (dataItem as DataRowView).Row[StringTable.Get(1410805203)].ToString();
+        string entryPath = (dataItem as DataRowView).Row[StringTable.Get(1410805203)].ToString();
         // The current counter is looked up by the unmodified name, before that name is rewritten
         // for the filter below.
-        num = DataTableHelpers.GetIdByName(str2, ImportTable);
+        launchCount = DataTableHelpers.GetLaunchCount(entryPath, ImportTable);
         // The name is rewritten with one table string before it goes into the Select filter, and
         // rewritten back before launch. The filter and the launched path each get their own form
         // of the name.
-        if (str2.Contains(StringTable.Get(1410805605)))
-          str2 = str2.Replace(StringTable.Get(1410805605), StringTable.Get(1410807553));
+        if (entryPath.Contains(StringTable.Get(1410805605)))
+          entryPath = entryPath.Replace(StringTable.Get(1410805605), StringTable.Get(1410807553));
         // Only the first matching row is updated. The rest of this code assumes one row per name.
-        DataRow[] dataRowArray = ImportTable.Select(StringTable.Get(1410807608) + str2 + StringTable.Get(1410805605));
+        DataRow[] dataRowArray = ImportTable.Select(StringTable.Get(1410807608) + entryPath + StringTable.Get(1410805605));
         // The stored value is the looked-up number plus one; for example, 3 becomes 4.
-        dataRowArray[0][StringTable.Get(1410805538)] = (object) (num + 1);
+        dataRowArray[0][StringTable.Get(1410805538)] = (object) (launchCount + 1);
         // AcceptChanges runs before WriteXml, so the file holds the current values with no pending
         // row states.
         ImportTable.AcceptChanges();
         ImportTable.WriteXml(StringTable.Get(1410805153));
         // Directory and file name are taken from the rewritten form, so the directory needs its
         // own reverse rewrite below.
-        string FilePath = FileHelpers.GetDirectory(str2);
-        string FileName = FileHelpers.GetFileName(str2);
-        if (str2.Contains(StringTable.Get(1410807553)))
-          str2 = str2.Replace(StringTable.Get(1410807553), StringTable.Get(1410805605));
+        string FilePath = FileHelpers.GetDirectory(entryPath);
+        string FileName = FileHelpers.GetFileName(entryPath);
+        if (entryPath.Contains(StringTable.Get(1410807553)))
+          entryPath = entryPath.Replace(StringTable.Get(1410807553), StringTable.Get(1410805605));
         if (FilePath.Contains(StringTable.Get(1410807553)))
           FilePath = FilePath.Replace(StringTable.Get(1410807553), StringTable.Get(1410805605));
-        this.LaunchProcess(FilePath, str2, FileName);
+        this.LaunchProcess(FilePath, entryPath, FileName);
         // The search is rerun so the list shows the updated counter.
         this.RunSearch(searchedTerm);
       }
@@ -237,20 +237,20 @@ namespace Concord
 
     /// <summary>
     /// Enables the three tabs matched by name and turns their text black. The counter follows the
-    /// foreach position so Items[num] is the same tab as tabItem. Both this and DisableTabs finish
+    /// foreach position so Items[tabIndex] is the same tab as tabItem. Both this and DisableTabs finish
     /// by selecting the tab at index 1.
     /// </summary>
     private void EnableTabs()
     {
-      int num = 0;
+      int tabIndex = 0;
       foreach (TabItem tabItem in (IEnumerable) MainTabControl.Items)
       {
         if (tabItem.Name == StringTable.Get(1410806198) || tabItem.Name == StringTable.Get(1410808899) || tabItem.Name == StringTable.Get(1410808951))
         {
-          ((TabItem) MainTabControl.Items[num]).IsEnabled = true;
-          ((TabItem) MainTabControl.Items[num]).Foreground = (System.Windows.Media.Brush) Brushes.Black;
+          ((TabItem) MainTabControl.Items[tabIndex]).IsEnabled = true;
+          ((TabItem) MainTabControl.Items[tabIndex]).Foreground = (System.Windows.Media.Brush) Brushes.Black;
         }
-        ++num;
+        ++tabIndex;
       }
       MainTabControl.SelectedIndex = 1;
     }
@@ -260,15 +260,15 @@ namespace Concord
     /// </summary>
     private void DisableTabs()
     {
-      int num = 0;
+      int tabIndex = 0;
       foreach (TabItem tabItem in (IEnumerable) MainTabControl.Items)
       {
         if (tabItem.Name == StringTable.Get(1410806198) || tabItem.Name == StringTable.Get(1410808899) || tabItem.Name == StringTable.Get(1410808951))
         {
-          ((TabItem) MainTabControl.Items[num]).IsEnabled = false;
-          ((TabItem) MainTabControl.Items[num]).Foreground = (System.Windows.Media.Brush) Brushes.Gray;
+          ((TabItem) MainTabControl.Items[tabIndex]).IsEnabled = false;
+          ((TabItem) MainTabControl.Items[tabIndex]).Foreground = (System.Windows.Media.Brush) Brushes.Gray;
         }
-        ++num;
+        ++tabIndex;
       }
       MainTabControl.SelectedIndex = 1;
     }
@@ -424,14 +424,14 @@ namespace Concord
 
     private void OnDeleteClicked(object sender, RoutedEventArgs e)
     {
-      DeleteSelectedRow2();
+      DeleteSelectedEntry();
     }
 
     /// <summary>
     /// Deletes the session's selected entry by matching its rewritten id against the name column.
     /// The first matching row is used; when none matches, no row is deleted.
     /// </summary>
-    private void DeleteSelectedRow2()
+    private void DeleteSelectedEntry()
     {
       string SearchID = SessionState.GetSelectedId();
       if (SearchID.Contains(StringTable.Get(1410807553)))
@@ -499,7 +499,7 @@ namespace Concord
         DimmerBorder.Opacity = 0.5;
         return;
       }
-      DeleteSelectedRow2();
+      DeleteSelectedEntry();
     }
 
     private void FocusInput(object sender, MouseEventArgs e) => NameFilterBox.Focus();
@@ -533,7 +533,7 @@ namespace Concord
       HitTestListItemAlt(listBox, e.GetPosition((IInputElement) listBox));
       foreach (DataRowView selectedItem in ScanResultsList.SelectedItems)
       {
-        if (SessionState.DecideOnAdvMain() || SessionState.DecideOnAdvSub())
+        if (SessionState.ResultsFromDrop() || SessionState.ResultsFromSearch())
         {
           try
           {

@@ -48,7 +48,7 @@ public class WindowLogicTests : IDisposable
     {
         Catalogue(0, 1).WriteXml(S(1410805153));
 
-        DataTable read = DataTableHelpers.LoadUsers();
+        DataTable read = DataTableHelpers.LoadCatalogue();
 
         Assert.Equal(2, read.Rows.Count);
         Assert.Equal(@"C:\Apps\e1.exe", read.Rows[1][S(1410805203)]);
@@ -59,7 +59,7 @@ public class WindowLogicTests : IDisposable
     public void SearchWithoutCatalogueFileFails()
     {
         // RunSearch catches this and keeps its emptied table.
-        Assert.Throws<IndexOutOfRangeException>(() => DataTableHelpers.LoadUsers());
+        Assert.Throws<IndexOutOfRangeException>(() => DataTableHelpers.LoadCatalogue());
     }
 
     [Fact]
@@ -71,7 +71,7 @@ public class WindowLogicTests : IDisposable
         options.Rows.Add(S(1410805572), 1);
         options.WriteXml(S(1410805464));
 
-        DataTable read = DataTableHelpers.LoadProducts();
+        DataTable read = DataTableHelpers.LoadOptions();
 
         Assert.Equal("1", read.Rows[0][S(1410805716)]);
     }
@@ -81,7 +81,7 @@ public class WindowLogicTests : IDisposable
     {
         Catalogue(9, 10, 2).WriteXml(S(1410805153));
 
-        Assert.Equal(11, DataTableHelpers.GetNextId(DataTableHelpers.LoadUsers()));
+        Assert.Equal(11, DataTableHelpers.GetNextId(DataTableHelpers.LoadCatalogue()));
         Assert.Equal(0, DataTableHelpers.GetNextId(Catalogue()));
     }
 

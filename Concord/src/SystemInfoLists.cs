@@ -4,7 +4,7 @@ using System.Collections.Generic;
 /// <summary>
 /// The system-information lists of the window's third tab, one list of "name: value" lines each.
 /// </summary>
-internal sealed class g
+internal sealed class SystemInfoLists
 {
 	// Operating system.
 	public static List<string> bz()
