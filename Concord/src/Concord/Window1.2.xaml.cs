@@ -957,7 +957,7 @@ namespace Concord {
             System.Collections.Generic.List<System.Data.DataRow> toRemove = new System.Collections.Generic.List<System.Data.DataRow>();
             // Rows are only collected in this loop and removed after it, because removing rows
             // from a DataRowCollection while enumerating it throws InvalidOperationException.
-            foreach (System.Data.DataRow dr in ImportTable.Rows)
+            foreach (System.Data.DataRow dr in CatalogueTable.Rows)
             {
                 fp = string.Empty;
                 title = dr[StringTable.mn(1410803909)].ToString();
@@ -977,12 +977,12 @@ namespace Concord {
             }
             foreach (System.Data.DataRow dr in toRemove)
             {
-                ImportTable.Rows.Remove(dr);
+                CatalogueTable.Rows.Remove(dr);
             }
             // DataTable.WriteXml needs a table name, so the name is set before writing. The whole
             // remaining table overwrites the saved file.
-            ImportTable.TableName = StringTable.mn(1410804562);
-            ImportTable.WriteXml(StringTable.mn(1410805153));
+            CatalogueTable.TableName = StringTable.mn(1410804562);
+            CatalogueTable.WriteXml(StringTable.mn(1410805153));
             // The search is refreshed before the summary opens, so the list no longer shows the
             // removed entries.
             this.RunSearch(AppSettings.CurrentCategory());

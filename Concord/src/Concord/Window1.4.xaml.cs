@@ -12,11 +12,11 @@ namespace Concord {
     public sealed partial class Window1 : Window {
 
         // Catalogue of entries and the options row.
-        private DataTable ImportTable = new DataTable();
-        private DataTable FileTable = new DataTable();
-        // Pending items of a drop (HistoryView) or of a folder search (PendingView).
-        private DataView HistoryView = new DataView();
-        private DataView PendingView = new DataView();
+        private DataTable CatalogueTable = new DataTable();
+        private DataTable OptionsTable = new DataTable();
+        // Pending items of a drop (DroppedItemsView) or of a folder search (FoundItemsView).
+        private DataView DroppedItemsView = new DataView();
+        private DataView FoundItemsView = new DataView();
         private System.ComponentModel.BackgroundWorker FileWorker = new System.ComponentModel.BackgroundWorker();
         // Set when the user cancels the folder search.
         private bool IsBusy;
@@ -55,10 +55,10 @@ namespace Concord {
         /// </summary>
         private void OnConnectClick(object sender, RoutedEventArgs e) {
             LoadSettings();
-            if (FileTable.Rows.Count == 0) {
-                FileTable = DataTableHelpers.LoadOptions() ?? FileTable;
+            if (OptionsTable.Rows.Count == 0) {
+                OptionsTable = DataTableHelpers.LoadOptions() ?? OptionsTable;
             }
-            if (FileTable.Rows.Count > 0) {
+            if (OptionsTable.Rows.Count > 0) {
                 FourthTabCheckBoxOne.IsChecked = IsOptionOn(1410805553);
                 FourthTabCheckBoxTwo.IsChecked = IsOptionOn(1410805538);
                 CompactViewRadio.IsChecked = IsOptionOn(1410805716);
@@ -71,10 +71,10 @@ namespace Concord {
                 FourthTabCheckBoxThree.IsChecked = IsOptionOn(1410803807);
                 IncludeSubfoldersCheckBox.IsChecked = FourthTabCheckBoxThree.IsChecked;
                 FourthTabCheckBoxFour.IsChecked = IsOptionOn(1410803793);
-                FilterComboBox.Text = FileTable.Rows[0][StringTable.mn(1410805504)].ToString();
-                FirstSlider.Value = System.Convert.ToDouble(FileTable.Rows[0][StringTable.mn(1410803776)], System.Globalization.CultureInfo.InvariantCulture);
-                SecondSlider.Value = System.Convert.ToDouble(FileTable.Rows[0][StringTable.mn(1410803822)], System.Globalization.CultureInfo.InvariantCulture);
-                ThirdSlider.Value = System.Convert.ToDouble(FileTable.Rows[0][StringTable.mn(1410803741)], System.Globalization.CultureInfo.InvariantCulture);
+                FilterComboBox.Text = OptionsTable.Rows[0][StringTable.mn(1410805504)].ToString();
+                FirstSlider.Value = System.Convert.ToDouble(OptionsTable.Rows[0][StringTable.mn(1410803776)], System.Globalization.CultureInfo.InvariantCulture);
+                SecondSlider.Value = System.Convert.ToDouble(OptionsTable.Rows[0][StringTable.mn(1410803822)], System.Globalization.CultureInfo.InvariantCulture);
+                ThirdSlider.Value = System.Convert.ToDouble(OptionsTable.Rows[0][StringTable.mn(1410803741)], System.Globalization.CultureInfo.InvariantCulture);
             }
             System.Windows.Media.Animation.DoubleAnimation fade = new System.Windows.Media.Animation.DoubleAnimation(0, 1, new Duration(System.TimeSpan.FromMilliseconds(400)));
             System.Windows.Media.Animation.Storyboard.SetTarget(fade, FourthTabPopupBorder);
@@ -86,11 +86,11 @@ namespace Concord {
 
         // Options are stored as 0 for checked and 1 for unchecked.
         private bool IsOptionOn(int column) {
-            return FileTable.Rows[0][StringTable.mn(column)].ToString() == "0";
+            return OptionsTable.Rows[0][StringTable.mn(column)].ToString() == "0";
         }
 
-        private void CheckArchiveState() {
-            FileTable = new DataTable();
+        private void RecreateDefaultSettings() {
+            OptionsTable = new DataTable();
             CreateDefaultSettings();
         }
 
@@ -109,19 +109,19 @@ namespace Concord {
         /// splits them by mode into its two lists.
         /// </summary>
         private void ApplyFilter(string text) {
-            DataView view = new DataView(ImportTable);
-            if (!string.IsNullOrEmpty(text) && ImportTable.Columns.Contains(StringTable.mn(1410803942))) {
+            DataView view = new DataView(CatalogueTable);
+            if (!string.IsNullOrEmpty(text) && CatalogueTable.Columns.Contains(StringTable.mn(1410803942))) {
                 string literal = text.Replace("'", "''").Replace("[", "[[]").Replace("%", "[%]").Replace("*", "[*]");
                 view.RowFilter = "[" + StringTable.mn(1410803942) + "] = '" + text.Replace("'", "''") + "' OR [" + StringTable.mn(1410803909) + "] LIKE '%" + literal + "%'";
             }
-            if (ImportTable.Columns.Contains(StringTable.mn(1410803909))) {
+            if (CatalogueTable.Columns.Contains(StringTable.mn(1410803909))) {
                 view.Sort = "[" + StringTable.mn(1410803909) + "]";
             }
             ResultsList.ItemsSource = view;
-            if (MainTabControl.Visibility == Visibility.Visible && ImportTable.Columns.Contains(StringTable.mn(1410803859))) {
+            if (MainTabControl.Visibility == Visibility.Visible && CatalogueTable.Columns.Contains(StringTable.mn(1410803859))) {
                 string filter = view.RowFilter.Length > 0 ? "(" + view.RowFilter + ") AND " : string.Empty;
-                DriveList.ItemsSource = new DataView(ImportTable, filter + "Convert([" + StringTable.mn(1410803859) + "], 'System.Int32') = 0", view.Sort, DataViewRowState.CurrentRows);
-                FileListTwo.ItemsSource = new DataView(ImportTable, filter + "Convert([" + StringTable.mn(1410803859) + "], 'System.Int32') <> 0", view.Sort, DataViewRowState.CurrentRows);
+                DriveList.ItemsSource = new DataView(CatalogueTable, filter + "Convert([" + StringTable.mn(1410803859) + "], 'System.Int32') = 0", view.Sort, DataViewRowState.CurrentRows);
+                FileListTwo.ItemsSource = new DataView(CatalogueTable, filter + "Convert([" + StringTable.mn(1410803859) + "], 'System.Int32') <> 0", view.Sort, DataViewRowState.CurrentRows);
             }
         }
 
@@ -252,16 +252,16 @@ namespace Concord {
                 if (isDirectory) {
                     directoryCount = directoryCount + 1;
                 }
-                if (DataTableHelpers.RowExists(path, ImportTable)) {
-                    knownFiles.Rows.Add(path, LookupFieldValue(path, ImportTable), version, path, FileHelpers.GetFileName(path), Concord.Window1.LookupColumnValue(path, ImportTable));
+                if (DataTableHelpers.RowExists(path, CatalogueTable)) {
+                    knownFiles.Rows.Add(path, LookupFieldValue(path, CatalogueTable), version, path, FileHelpers.GetFileName(path), Concord.Window1.LookupColumnValue(path, CatalogueTable));
                 } else {
                     newFiles.Rows.Add(path, System.IO.Path.GetFileNameWithoutExtension(path), version, path, FileHelpers.GetFileName(path), string.Empty);
                 }
             }
             BindResultsGrid(knownFiles);
-            PendingView = new DataView(newFiles);
-            PendingView.Sort = StringTable.mn(1410807644);
-            ExpanderListOne.ItemsSource = PendingView;
+            FoundItemsView = new DataView(newFiles);
+            FoundItemsView.Sort = StringTable.mn(1410807644);
+            ExpanderListOne.ItemsSource = FoundItemsView;
             ShowCountSummary(AppSettings.FoundPaths().Count - directoryCount, directoryCount);
         }
 
@@ -527,8 +527,8 @@ namespace Concord {
             if (label != null) {
                 label.Content = value.ToString("0.00");
             }
-            if (FileTable.Rows.Count > 0 && FileTable.Columns.Contains(StringTable.mn(column))) {
-                FileTable.Rows[0][StringTable.mn(column)] = (float)value;
+            if (OptionsTable.Rows.Count > 0 && OptionsTable.Columns.Contains(StringTable.mn(column))) {
+                OptionsTable.Rows[0][StringTable.mn(column)] = (float)value;
             }
         }
 
@@ -579,8 +579,8 @@ namespace Concord {
         private void OnApplyFilterClick(object sender, RoutedEventArgs e) {
             string category = FourthTabComboBox.Text;
             int count = 0;
-            foreach (DataRow row in ImportTable.Rows) {
-                if (ImportTable.Columns.Contains(StringTable.mn(1410803942)) && row[StringTable.mn(1410803942)].ToString() == category) {
+            foreach (DataRow row in CatalogueTable.Rows) {
+                if (CatalogueTable.Columns.Contains(StringTable.mn(1410803942)) && row[StringTable.mn(1410803942)].ToString() == category) {
                     count = count + 1;
                 }
             }

@@ -37,7 +37,7 @@ namespace Concord {
             return value;
         }
         /// <summary>
-        /// Sorts dropped items into known and new tables against ImportTable, then binds both grids
+        /// Sorts dropped items into known and new tables against CatalogueTable, then binds both grids
         /// and updates the counts. Text drops and file drops are handled as separate branches, and
         /// each branch is gated by its own AppSettings flag.
         /// </summary>
@@ -83,7 +83,7 @@ namespace Concord {
                 if (droppedText.ToUpper().Contains(StringTable.mn(1410805950)) || droppedText.ToUpper().Contains(StringTable.mn(1410805940))) {
                     path = droppedText;
                     PageRanges.TextDropped(true);
-                    isKnown = DataTableHelpers.RowExists(path, ImportTable);
+                    isKnown = DataTableHelpers.RowExists(path, CatalogueTable);
                     if (isKnown == true) {
                         knownCount = knownCount + 1;
                     }
@@ -95,8 +95,8 @@ namespace Concord {
                     version = StringTable.mn(1410805169);
                     fileName = path;
                     if (isKnown == true) {
-                        displayName = LookupFieldValue(path, ImportTable);
-                        category = Concord.Window1.LookupColumnValue(path, ImportTable);
+                        displayName = LookupFieldValue(path, CatalogueTable);
+                        category = Concord.Window1.LookupColumnValue(path, CatalogueTable);
                         knownFiles.Rows.Add(path, displayName, version, path, fileName, category);
                     } else {
                         displayName = path;
@@ -132,15 +132,15 @@ namespace Concord {
                             if (upperExtension == StringTable.mn(1410805148)) {
                                 PageRanges.ProgramDropped(true);
                                 fileName = FileHelpers.GetFileName(path);
-                                isKnown = DataTableHelpers.RowExists(path, ImportTable);
+                                isKnown = DataTableHelpers.RowExists(path, CatalogueTable);
                                 // The description result is discarded. Only the call itself
                                 // happens here.
                                 FileHelpers.GetFileDescription(path);
                                 version = FileHelpers.GetFileVersion(path);
                                 fileName = FileHelpers.GetFileName(path);
                                 if (isKnown == true) {
-                                    displayName = LookupFieldValue(path, ImportTable);
-                                    category = Concord.Window1.LookupColumnValue(path, ImportTable);
+                                    displayName = LookupFieldValue(path, CatalogueTable);
+                                    category = Concord.Window1.LookupColumnValue(path, CatalogueTable);
                                     knownFiles.Rows.Add(path, displayName, version, path, fileName, category);
                                 } else {
                                     displayName = System.IO.Path.GetFileNameWithoutExtension(path);
@@ -162,15 +162,15 @@ namespace Concord {
                                 int length = linkPath.Length;
                                 string linkName = linkPath.Substring(lastSeparator + 1, length - (lastSeparator + 1));
                                 ItemCache.LinkName(linkName);
-                                isKnown = DataTableHelpers.RowExists(path, ImportTable);
+                                isKnown = DataTableHelpers.RowExists(path, CatalogueTable);
                                 FileHelpers.GetFileDescription(path);
                                 version = FileHelpers.GetFileVersion(path);
                                 fileName = linkName;
                                 // The null check comes after shortcut has already been
                                 // dereferenced above, so it never changes the outcome here.
                                 if (isKnown == true && shortcut != null) {
-                                    displayName = LookupFieldValue(path, ImportTable);
-                                    category = Concord.Window1.LookupColumnValue(path, ImportTable);
+                                    displayName = LookupFieldValue(path, CatalogueTable);
+                                    category = Concord.Window1.LookupColumnValue(path, CatalogueTable);
                                     knownFiles.Rows.Add(path, displayName, version, path, fileName, category);
                                 }
                                 if (isKnown == false && shortcut != null) {
@@ -180,7 +180,7 @@ namespace Concord {
                             } else {
                                 // Any other file type is matched by its own path, and it gets the
                                 // same fixed version placeholder as text drops.
-                                isKnown = DataTableHelpers.RowExists(path, ImportTable);
+                                isKnown = DataTableHelpers.RowExists(path, CatalogueTable);
                                 version = StringTable.mn(1410805169);
                                 fileName = FileHelpers.GetFileName(path);
                                 if (isKnown == true) {
@@ -190,8 +190,8 @@ namespace Concord {
                                     if (path.ToUpper().Contains(StringTable.mn(1410806092))) {
                                         displayName = path;
                                     } else {
-                                        displayName = LookupFieldValue(path, ImportTable);
-                                        category = Concord.Window1.LookupColumnValue(path, ImportTable);
+                                        displayName = LookupFieldValue(path, CatalogueTable);
+                                        category = Concord.Window1.LookupColumnValue(path, CatalogueTable);
                                     }
                                     knownFiles.Rows.Add(path, displayName, version, path, fileName, category);
                                 } else {
@@ -229,18 +229,18 @@ namespace Concord {
         }
         private void BindPreviewGrid(System.Data.DataTable table) {
             this.ExpanderListOne.ItemsSource = null;
-            // HistoryView is kept as a field because DeleteSelectedRow rebuilds it after each
+            // DroppedItemsView is kept as a field because DeleteSelectedRow rebuilds it after each
             // saved item.
-            this.HistoryView = new System.Data.DataView(table);
-            this.HistoryView.RowFilter = string.Empty;
-            this.HistoryView.Sort = StringTable.mn(1410807644);
-            this.ExpanderListOne.ItemsSource = this.HistoryView;
+            this.DroppedItemsView = new System.Data.DataView(table);
+            this.DroppedItemsView.RowFilter = string.Empty;
+            this.DroppedItemsView.Sort = StringTable.mn(1410807644);
+            this.ExpanderListOne.ItemsSource = this.DroppedItemsView;
             // The horizontal scrollbar is hidden for a single item and shown for more than one.
             // With zero items the previous visibility is left as it was.
-            if (this.HistoryView.Count == 1) {
+            if (this.DroppedItemsView.Count == 1) {
                 this.ExpanderListOne.SetValue(System.Windows.Controls.ScrollViewer.HorizontalScrollBarVisibilityProperty, System.Windows.Controls.ScrollBarVisibility.Hidden);
             }
-            if (this.HistoryView.Count > 1) {
+            if (this.DroppedItemsView.Count > 1) {
                 this.ExpanderListOne.SetValue(System.Windows.Controls.ScrollViewer.HorizontalScrollBarVisibilityProperty, System.Windows.Controls.ScrollBarVisibility.Visible);
             }
         }
@@ -382,11 +382,11 @@ namespace Concord {
         /// </summary>
         private void SaveRecord() {
             ItemCache.EntryPath();
-            int nextId = DataTableHelpers.GetNextId(this.ImportTable);
-            System.Data.DataRow row = this.ImportTable.NewRow();
+            int nextId = DataTableHelpers.GetNextId(this.CatalogueTable);
+            System.Data.DataRow row = this.CatalogueTable.NewRow();
             // An empty table has no columns yet, so the schema is built before the same fields are
             // filled. Both branches must write the same set of columns.
-            if (this.ImportTable.Columns.Count > 0) {
+            if (this.CatalogueTable.Columns.Count > 0) {
                 row[StringTable.mn(1410803918)] = nextId;
                 row[StringTable.mn(1410803909)] = ItemCache.EntryName();
                 row[StringTable.mn(1410803958)] = ItemCache.EntryGroup();
@@ -396,7 +396,7 @@ namespace Concord {
                 row[StringTable.mn(1410805184)] = ItemCache.EntryDescription();
                 row[StringTable.mn(1410803859)] = ItemCache.EntryMode();
                 row[StringTable.mn(1410805538)] = ItemCache.LaunchCount();
-                this.ImportTable.Rows.Add(row);
+                this.CatalogueTable.Rows.Add(row);
             } else {
                 this.BuildResultSchema();
                 row[StringTable.mn(1410803918)] = nextId;
@@ -408,11 +408,11 @@ namespace Concord {
                 row[StringTable.mn(1410805184)] = ItemCache.EntryDescription();
                 row[StringTable.mn(1410803859)] = ItemCache.EntryMode();
                 row[StringTable.mn(1410805538)] = ItemCache.LaunchCount();
-                this.ImportTable.Rows.Add(row);
+                this.CatalogueTable.Rows.Add(row);
             }
             // The table must have a name before WriteXml can serialise it.
-            this.ImportTable.TableName = StringTable.mn(1410804562);
-            this.ImportTable.WriteXml(StringTable.mn(1410805153));
+            this.CatalogueTable.TableName = StringTable.mn(1410804562);
+            this.CatalogueTable.WriteXml(StringTable.mn(1410805153));
             this.ExpanderScrollViewer.ScrollToTop();
         }
         /// <summary>
@@ -426,21 +426,21 @@ namespace Concord {
             int selectedIndex = this.ExpanderListOne.SelectedIndex;
             try {
                 if (AppSettings.DropImport() == false) {
-                    table = this.PendingView.ToTable();
+                    table = this.FoundItemsView.ToTable();
                     if (table.Rows.Count > 0) {
                         table.Rows[selectedIndex].Delete();
                         table.AcceptChanges();
                     }
                     view = new System.Data.DataView(table);
-                    this.PendingView = view;
+                    this.FoundItemsView = view;
                 } else {
-                    table = this.HistoryView.ToTable();
+                    table = this.DroppedItemsView.ToTable();
                     if (table.Rows.Count > 0) {
                         table.Rows[selectedIndex].Delete();
                         table.AcceptChanges();
                     }
                     view = new System.Data.DataView(table);
-                    this.HistoryView = view;
+                    this.DroppedItemsView = view;
                 }
                 // Once the list is empty, the flag set at the start of the drop is cleared.
                 if (view.Count == 0) {

@@ -4,17 +4,17 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
 {
     private void BuildResultSchema()
     {
-        // START - Create columns in data table ImportTable
-        ImportTable.Columns.Add((string)StringTable.mn(1410803918), typeof(int));
-        ImportTable.Columns.Add((string)StringTable.mn(1410803909), typeof(string));
-        ImportTable.Columns.Add((string)StringTable.mn(1410803958), typeof(string));
-        ImportTable.Columns.Add((string)StringTable.mn(1410803942), typeof(string));
-        ImportTable.Columns.Add((string)StringTable.mn(1410805203), typeof(string));
-        ImportTable.Columns.Add((string)StringTable.mn(1410805137), typeof(string));
-        ImportTable.Columns.Add((string)StringTable.mn(1410805184), typeof(string));
-        ImportTable.Columns.Add((string)StringTable.mn(1410803859), typeof(int));
-        ImportTable.Columns.Add((string)StringTable.mn(1410805538), typeof(int));
-        // STOP - Create columns in data table ImportTable
+        // START - Create columns in data table CatalogueTable
+        CatalogueTable.Columns.Add((string)StringTable.mn(1410803918), typeof(int));
+        CatalogueTable.Columns.Add((string)StringTable.mn(1410803909), typeof(string));
+        CatalogueTable.Columns.Add((string)StringTable.mn(1410803958), typeof(string));
+        CatalogueTable.Columns.Add((string)StringTable.mn(1410803942), typeof(string));
+        CatalogueTable.Columns.Add((string)StringTable.mn(1410805203), typeof(string));
+        CatalogueTable.Columns.Add((string)StringTable.mn(1410805137), typeof(string));
+        CatalogueTable.Columns.Add((string)StringTable.mn(1410805184), typeof(string));
+        CatalogueTable.Columns.Add((string)StringTable.mn(1410803859), typeof(int));
+        CatalogueTable.Columns.Add((string)StringTable.mn(1410805538), typeof(int));
+        // STOP - Create columns in data table CatalogueTable
     }
 
     private void LoadSettings()
@@ -24,40 +24,40 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
             bool isValid = IsXmlWellFormed((string)StringTable.mn(1410805464));
             if (!isValid)
             {
-                CheckArchiveState();
+                RecreateDefaultSettings();
             }
         }
         else
         {
-            CheckArchiveState();
+            RecreateDefaultSettings();
         }
     }
 
     private void CreateDefaultSettings()
     {
-        // START - Create columns in data table FileTable
-        FileTable.Columns.Add((string)StringTable.mn(1410805533), typeof(string));
-        FileTable.Columns.Add((string)StringTable.mn(1410805520), typeof(string));
-        FileTable.Columns.Add((string)StringTable.mn(1410805504), typeof(string));
-        FileTable.Columns.Add((string)StringTable.mn(1410805553), typeof(int));
-        FileTable.Columns.Add((string)StringTable.mn(1410805538), typeof(int));
-        FileTable.Columns.Add((string)StringTable.mn(1410805716), typeof(int));
-        FileTable.Columns.Add((string)StringTable.mn(1410805700), typeof(int));
-        FileTable.Columns.Add((string)StringTable.mn(1410805744), typeof(int));
-        FileTable.Columns.Add((string)StringTable.mn(1410805662), typeof(int));
-        FileTable.Columns.Add((string)StringTable.mn(1410803845), typeof(int));
-        FileTable.Columns.Add((string)StringTable.mn(1410805695), typeof(int));
-        FileTable.Columns.Add((string)StringTable.mn(1410803895), typeof(int));
-        FileTable.Columns.Add((string)StringTable.mn(1410803776), typeof(float));
-        FileTable.Columns.Add((string)StringTable.mn(1410803822), typeof(float));
-        FileTable.Columns.Add((string)StringTable.mn(1410803741), typeof(float));
-        FileTable.Columns.Add((string)StringTable.mn(1410803807), typeof(int));
-        FileTable.Columns.Add((string)StringTable.mn(1410803793), typeof(int));
-        FileTable.TableName = (string)StringTable.mn(1410803879);
-        // STOP - Create columns in data table FileTable
+        // START - Create columns in data table OptionsTable
+        OptionsTable.Columns.Add((string)StringTable.mn(1410805533), typeof(string));
+        OptionsTable.Columns.Add((string)StringTable.mn(1410805520), typeof(string));
+        OptionsTable.Columns.Add((string)StringTable.mn(1410805504), typeof(string));
+        OptionsTable.Columns.Add((string)StringTable.mn(1410805553), typeof(int));
+        OptionsTable.Columns.Add((string)StringTable.mn(1410805538), typeof(int));
+        OptionsTable.Columns.Add((string)StringTable.mn(1410805716), typeof(int));
+        OptionsTable.Columns.Add((string)StringTable.mn(1410805700), typeof(int));
+        OptionsTable.Columns.Add((string)StringTable.mn(1410805744), typeof(int));
+        OptionsTable.Columns.Add((string)StringTable.mn(1410805662), typeof(int));
+        OptionsTable.Columns.Add((string)StringTable.mn(1410803845), typeof(int));
+        OptionsTable.Columns.Add((string)StringTable.mn(1410805695), typeof(int));
+        OptionsTable.Columns.Add((string)StringTable.mn(1410803895), typeof(int));
+        OptionsTable.Columns.Add((string)StringTable.mn(1410803776), typeof(float));
+        OptionsTable.Columns.Add((string)StringTable.mn(1410803822), typeof(float));
+        OptionsTable.Columns.Add((string)StringTable.mn(1410803741), typeof(float));
+        OptionsTable.Columns.Add((string)StringTable.mn(1410803807), typeof(int));
+        OptionsTable.Columns.Add((string)StringTable.mn(1410803793), typeof(int));
+        OptionsTable.TableName = (string)StringTable.mn(1410803879);
+        // STOP - Create columns in data table OptionsTable
 
-        // START - Add default options to data table FileTable
-        System.Data.DataRow row = FileTable.NewRow();
+        // START - Add default options to data table OptionsTable
+        System.Data.DataRow row = OptionsTable.NewRow();
         row[StringTable.mn(1410805533)] = (object)StringTable.mn(1410805572);
         row[StringTable.mn(1410805520)] = (object)StringTable.mn(1410803033);
         row[StringTable.mn(1410805504)] = (object)StringTable.mn(1410802942);
@@ -75,10 +75,10 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
         row[StringTable.mn(1410803741)] = (object)1;
         row[StringTable.mn(1410803807)] = (object)1;
         row[StringTable.mn(1410803793)] = (object)1;
-        FileTable.Rows.Add(row);
-        // STOP - Add default options to data table FileTable
+        OptionsTable.Rows.Add(row);
+        // STOP - Add default options to data table OptionsTable
 
-        FileTable.WriteXml((string)StringTable.mn(1410805464));
+        OptionsTable.WriteXml((string)StringTable.mn(1410805464));
     }
 
     private void ShowStatusMessage(bool firstMode, bool secondMode)
@@ -133,34 +133,34 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
         string server = string.Empty;
         server = AppState.Server();
         ItemCache.ClearEntry();
-        ImportTable.Clear();
+        CatalogueTable.Clear();
         try
         {
-            ImportTable = DataTableHelpers.LoadCatalogue();
+            CatalogueTable = DataTableHelpers.LoadCatalogue();
         }
         catch (System.Exception)
         {
         }
 
-        // Keep only 5 rows in the ImportTable table
+        // Keep only 5 rows in the CatalogueTable table
         if (!IsLoaded)
         {
-            System.Data.DataTable topRows = ImportTable.Clone();
-            if (ImportTable.Rows.Count >= 5)
+            System.Data.DataTable topRows = CatalogueTable.Clone();
+            if (CatalogueTable.Rows.Count >= 5)
             {
                 for (int index = 0; index < 5; index++)
                 {
                     System.Data.DataRow row = topRows.NewRow();
-                    row.ItemArray = ImportTable.Rows[index].ItemArray;
+                    row.ItemArray = CatalogueTable.Rows[index].ItemArray;
                     topRows.Rows.Add(row);
                 }
-                ImportTable.Clear();
+                CatalogueTable.Clear();
 
-                ImportTable = topRows;
+                CatalogueTable = topRows;
             }
         }
 
-        if (ImportTable.Rows.Count > 0)
+        if (CatalogueTable.Rows.Count > 0)
         {
             if (AppSettings.ServerFilter())
             {
@@ -356,18 +356,18 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
 
     private void OnWindowClosing(object sender, System.Windows.RoutedEventArgs e)
     {
-        // START - Write all the changes of tables ImportTable and FileTable to XML files
+        // START - Write all the changes of tables CatalogueTable and OptionsTable to XML files
         if (System.IO.File.Exists((string)StringTable.mn(1410805252)))
         {
-            ImportTable.TableName = (string)StringTable.mn(1410804562);
-            ImportTable.WriteXml((string)StringTable.mn(1410805252));
+            CatalogueTable.TableName = (string)StringTable.mn(1410804562);
+            CatalogueTable.WriteXml((string)StringTable.mn(1410805252));
         }
         if (System.IO.File.Exists((string)StringTable.mn(1410805486)))
         {
-            FileTable.TableName = (string)StringTable.mn(1410803879);
-            FileTable.WriteXml((string)StringTable.mn(1410805486));
+            OptionsTable.TableName = (string)StringTable.mn(1410803879);
+            OptionsTable.WriteXml((string)StringTable.mn(1410805486));
         }
-        // STOP - Write all the changes of tables ImportTable and FileTable to XML files
+        // STOP - Write all the changes of tables CatalogueTable and OptionsTable to XML files
 
         Close();
     }

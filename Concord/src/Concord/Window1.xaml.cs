@@ -103,20 +103,20 @@ namespace Concord
         string entryPath = (dataItem as DataRowView).Row[StringTable.Get(1410805203)].ToString();
         // The current counter is looked up by the unmodified name, before that name is rewritten
         // for the filter below.
-        launchCount = DataTableHelpers.GetLaunchCount(entryPath, ImportTable);
+        launchCount = DataTableHelpers.GetLaunchCount(entryPath, CatalogueTable);
         // The name is rewritten with one table string before it goes into the Select filter, and
         // rewritten back before launch. The filter and the launched path each get their own form
         // of the name.
         if (entryPath.Contains(StringTable.Get(1410805605)))
           entryPath = entryPath.Replace(StringTable.Get(1410805605), StringTable.Get(1410807553));
         // Only the first matching row is updated. The rest of this code assumes one row per name.
-        DataRow[] dataRowArray = ImportTable.Select(StringTable.Get(1410807608) + entryPath + StringTable.Get(1410805605));
+        DataRow[] dataRowArray = CatalogueTable.Select(StringTable.Get(1410807608) + entryPath + StringTable.Get(1410805605));
         // The stored value is the looked-up number plus one; for example, 3 becomes 4.
         dataRowArray[0][StringTable.Get(1410805538)] = (object) (launchCount + 1);
         // AcceptChanges runs before WriteXml, so the file holds the current values with no pending
         // row states.
-        ImportTable.AcceptChanges();
-        ImportTable.WriteXml(StringTable.Get(1410805153));
+        CatalogueTable.AcceptChanges();
+        CatalogueTable.WriteXml(StringTable.Get(1410805153));
         // Directory and file name are taken from the rewritten form, so the directory needs its
         // own reverse rewrite below.
         string FilePath = FileHelpers.GetDirectory(entryPath);
@@ -315,12 +315,12 @@ namespace Concord
       {
         RenameOkButton.Visibility = Visibility.Collapsed;
         RenameLabel.Visibility = Visibility.Visible;
-        DataRow[] dataRowArray = ImportTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
+        DataRow[] dataRowArray = CatalogueTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
         // The new name and the old-name field are both written into the row before it is saved.
         dataRowArray[0][StringTable.Get(1410803909)] = (object) newName;
         dataRowArray[0][StringTable.Get(1410805184)] = (object) oldName;
-        ImportTable.AcceptChanges();
-        ImportTable.WriteXml(StringTable.Get(1410805153));
+        CatalogueTable.AcceptChanges();
+        CatalogueTable.WriteXml(StringTable.Get(1410805153));
         RenameOkButton.Foreground = (System.Windows.Media.Brush) Brushes.Gray;
         // The search is rerun with the term stored in session, so the list shows the new name.
         RunSearch(searchTerm);
@@ -343,13 +343,13 @@ namespace Concord
       HideDropTargets();
       string SeletedSite = MainTabButtonOne.Content.ToString();
       string binaryContent = ConfigHost.StringToBinary(SeletedSite);
-      DataRow[] dataRowArray = ImportTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
+      DataRow[] dataRowArray = CatalogueTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
       dataRowArray[0][StringTable.Get(1410803909)] = (object) selectedName;
       dataRowArray[0][StringTable.Get(1410803958)] = (object) binaryContent;
       dataRowArray[0][StringTable.Get(1410803942)] = (object) SeletedSite;
       dataRowArray[0][StringTable.Get(1410803859)] = (object) 0;
-      ImportTable.AcceptChanges();
-      ImportTable.WriteXml(StringTable.Get(1410805153));
+      CatalogueTable.AcceptChanges();
+      CatalogueTable.WriteXml(StringTable.Get(1410805153));
       // Category colours are reset first, then the target group is coloured and searched.
       ResetCategoryColors();
       SetGroupBackgrounds(SeletedSite);
@@ -363,13 +363,13 @@ namespace Concord
       HideDropTargets();
       string SeletedSite = MainTabButtonTwo.Content.ToString();
       string binaryContent = ConfigHost.StringToBinary(SeletedSite);
-      DataRow[] dataRowArray = ImportTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
+      DataRow[] dataRowArray = CatalogueTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
       dataRowArray[0][StringTable.Get(1410803909)] = (object) selectedName;
       dataRowArray[0][StringTable.Get(1410803958)] = (object) binaryContent;
       dataRowArray[0][StringTable.Get(1410803942)] = (object) SeletedSite;
       dataRowArray[0][StringTable.Get(1410803859)] = (object) 0;
-      ImportTable.AcceptChanges();
-      ImportTable.WriteXml(StringTable.Get(1410805153));
+      CatalogueTable.AcceptChanges();
+      CatalogueTable.WriteXml(StringTable.Get(1410805153));
       ResetCategoryColors();
       SetGroupBackgrounds(SeletedSite);
       RunSearch(SeletedSite);
@@ -382,13 +382,13 @@ namespace Concord
       HideDropTargets();
       string SeletedSite = MainTabButtonThree.Content.ToString();
       string binaryContent = ConfigHost.StringToBinary(SeletedSite);
-      DataRow[] dataRowArray = ImportTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
+      DataRow[] dataRowArray = CatalogueTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
       dataRowArray[0][StringTable.Get(1410803909)] = (object) selectedName;
       dataRowArray[0][StringTable.Get(1410803958)] = (object) binaryContent;
       dataRowArray[0][StringTable.Get(1410803942)] = (object) SeletedSite;
       dataRowArray[0][StringTable.Get(1410803859)] = (object) 0;
-      ImportTable.AcceptChanges();
-      ImportTable.WriteXml(StringTable.Get(1410805153));
+      CatalogueTable.AcceptChanges();
+      CatalogueTable.WriteXml(StringTable.Get(1410805153));
       ResetCategoryColors();
       SetGroupBackgrounds(SeletedSite);
       RunSearch(SeletedSite);
@@ -438,9 +438,9 @@ namespace Concord
         SearchID = SearchID.Replace(StringTable.Get(1410807553), StringTable.Get(1410805605));
       string searchTerm = SessionState.GetSearchTerm();
       int index = -1;
-      for (int row = 0; row < ImportTable.Rows.Count; ++row)
+      for (int row = 0; row < CatalogueTable.Rows.Count; ++row)
       {
-        if (ImportTable.Rows[row][StringTable.Get(1410805203)].ToString() == SearchID)
+        if (CatalogueTable.Rows[row][StringTable.Get(1410805203)].ToString() == SearchID)
         {
           index = row;
           break;
@@ -449,9 +449,9 @@ namespace Concord
       // Delete followed by AcceptChanges removes the row outright before the table is written to
       // XML.
       if (index >= 0)
-        ImportTable.Rows[index].Delete();
-      ImportTable.AcceptChanges();
-      ImportTable.WriteXml(StringTable.Get(1410805153));
+        CatalogueTable.Rows[index].Delete();
+      CatalogueTable.AcceptChanges();
+      CatalogueTable.WriteXml(StringTable.Get(1410805153));
       RenameNewNameTextBox.Text = string.Empty;
       DeletePopup.IsOpen = false;
       IconImageOne.IsEnabled = true;
@@ -654,7 +654,7 @@ namespace Concord
         num10 = 1;
       }
       // Only the first row matching the fixed row id is written.
-      DataRow[] dataRowArray = FileTable.Select(StringTable.Get(1410805622) + rowId + StringTable.Get(1410805605));
+      DataRow[] dataRowArray = OptionsTable.Select(StringTable.Get(1410805622) + rowId + StringTable.Get(1410805605));
       dataRowArray[0][StringTable.Get(1410805533)] = (object) rowId;
       dataRowArray[0][StringTable.Get(1410805520)] = (object) searchLocation;
       dataRowArray[0][StringTable.Get(1410805504)] = (object) text;
@@ -669,8 +669,8 @@ namespace Concord
       dataRowArray[0][StringTable.Get(1410803895)] = (object) num11;
       dataRowArray[0][StringTable.Get(1410803807)] = (object) num6;
       dataRowArray[0][StringTable.Get(1410803793)] = (object) num7;
-      FileTable.AcceptChanges();
-      FileTable.WriteXml(StringTable.Get(1410805464));
+      OptionsTable.AcceptChanges();
+      OptionsTable.WriteXml(StringTable.Get(1410805464));
       // The arguments are positional: num6 and num7 go to toFolder and checkExe, so changing their
       // order changes which popup line shows which option.
       this.ShowOptionsReport(searchLocation, FilterComboBox.Text, num1, num2, num3, num4, num5, num6, num7, num8, num9, num10, num11);
