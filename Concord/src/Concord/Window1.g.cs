@@ -5,23 +5,23 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
     private void BuildResultSchema()
     {
         // START - Create columns in data table CatalogueTable
-        CatalogueTable.Columns.Add((string)StringTable.mn(1410803918), typeof(int));
-        CatalogueTable.Columns.Add((string)StringTable.mn(1410803909), typeof(string));
-        CatalogueTable.Columns.Add((string)StringTable.mn(1410803958), typeof(string));
-        CatalogueTable.Columns.Add((string)StringTable.mn(1410803942), typeof(string));
-        CatalogueTable.Columns.Add((string)StringTable.mn(1410805203), typeof(string));
-        CatalogueTable.Columns.Add((string)StringTable.mn(1410805137), typeof(string));
-        CatalogueTable.Columns.Add((string)StringTable.mn(1410805184), typeof(string));
-        CatalogueTable.Columns.Add((string)StringTable.mn(1410803859), typeof(int));
-        CatalogueTable.Columns.Add((string)StringTable.mn(1410805538), typeof(int));
+        CatalogueTable.Columns.Add(StringTable.mn(1410803918), typeof(int));
+        CatalogueTable.Columns.Add(StringTable.mn(1410803909), typeof(string));
+        CatalogueTable.Columns.Add(StringTable.mn(1410803958), typeof(string));
+        CatalogueTable.Columns.Add(StringTable.mn(1410803942), typeof(string));
+        CatalogueTable.Columns.Add(StringTable.mn(1410805203), typeof(string));
+        CatalogueTable.Columns.Add(StringTable.mn(1410805137), typeof(string));
+        CatalogueTable.Columns.Add(StringTable.mn(1410805184), typeof(string));
+        CatalogueTable.Columns.Add(StringTable.mn(1410803859), typeof(int));
+        CatalogueTable.Columns.Add(StringTable.mn(1410805538), typeof(int));
         // STOP - Create columns in data table CatalogueTable
     }
 
     private void LoadSettings()
     {
-        if (System.IO.File.Exists((string)StringTable.mn(1410805464)))
+        if (System.IO.File.Exists(StringTable.mn(1410805464)))
         {
-            bool isValid = IsXmlWellFormed((string)StringTable.mn(1410805464));
+            bool isValid = IsXmlWellFormed(StringTable.mn(1410805464));
             if (!isValid)
             {
                 RecreateDefaultSettings();
@@ -36,49 +36,49 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
     private void CreateDefaultSettings()
     {
         // START - Create columns in data table OptionsTable
-        OptionsTable.Columns.Add((string)StringTable.mn(1410805533), typeof(string));
-        OptionsTable.Columns.Add((string)StringTable.mn(1410805520), typeof(string));
-        OptionsTable.Columns.Add((string)StringTable.mn(1410805504), typeof(string));
-        OptionsTable.Columns.Add((string)StringTable.mn(1410805553), typeof(int));
-        OptionsTable.Columns.Add((string)StringTable.mn(1410805538), typeof(int));
-        OptionsTable.Columns.Add((string)StringTable.mn(1410805716), typeof(int));
-        OptionsTable.Columns.Add((string)StringTable.mn(1410805700), typeof(int));
-        OptionsTable.Columns.Add((string)StringTable.mn(1410805744), typeof(int));
-        OptionsTable.Columns.Add((string)StringTable.mn(1410805662), typeof(int));
-        OptionsTable.Columns.Add((string)StringTable.mn(1410803845), typeof(int));
-        OptionsTable.Columns.Add((string)StringTable.mn(1410805695), typeof(int));
-        OptionsTable.Columns.Add((string)StringTable.mn(1410803895), typeof(int));
-        OptionsTable.Columns.Add((string)StringTable.mn(1410803776), typeof(float));
-        OptionsTable.Columns.Add((string)StringTable.mn(1410803822), typeof(float));
-        OptionsTable.Columns.Add((string)StringTable.mn(1410803741), typeof(float));
-        OptionsTable.Columns.Add((string)StringTable.mn(1410803807), typeof(int));
-        OptionsTable.Columns.Add((string)StringTable.mn(1410803793), typeof(int));
-        OptionsTable.TableName = (string)StringTable.mn(1410803879);
+        OptionsTable.Columns.Add(StringTable.mn(1410805533), typeof(string));
+        OptionsTable.Columns.Add(StringTable.mn(1410805520), typeof(string));
+        OptionsTable.Columns.Add(StringTable.mn(1410805504), typeof(string));
+        OptionsTable.Columns.Add(StringTable.mn(1410805553), typeof(int));
+        OptionsTable.Columns.Add(StringTable.mn(1410805538), typeof(int));
+        OptionsTable.Columns.Add(StringTable.mn(1410805716), typeof(int));
+        OptionsTable.Columns.Add(StringTable.mn(1410805700), typeof(int));
+        OptionsTable.Columns.Add(StringTable.mn(1410805744), typeof(int));
+        OptionsTable.Columns.Add(StringTable.mn(1410805662), typeof(int));
+        OptionsTable.Columns.Add(StringTable.mn(1410803845), typeof(int));
+        OptionsTable.Columns.Add(StringTable.mn(1410805695), typeof(int));
+        OptionsTable.Columns.Add(StringTable.mn(1410803895), typeof(int));
+        OptionsTable.Columns.Add(StringTable.mn(1410803776), typeof(float));
+        OptionsTable.Columns.Add(StringTable.mn(1410803822), typeof(float));
+        OptionsTable.Columns.Add(StringTable.mn(1410803741), typeof(float));
+        OptionsTable.Columns.Add(StringTable.mn(1410803807), typeof(int));
+        OptionsTable.Columns.Add(StringTable.mn(1410803793), typeof(int));
+        OptionsTable.TableName = StringTable.mn(1410803879);
         // STOP - Create columns in data table OptionsTable
 
         // START - Add default options to data table OptionsTable
         System.Data.DataRow row = OptionsTable.NewRow();
-        row[StringTable.mn(1410805533)] = (object)StringTable.mn(1410805572);
-        row[StringTable.mn(1410805520)] = (object)StringTable.mn(1410803033);
-        row[StringTable.mn(1410805504)] = (object)StringTable.mn(1410802942);
-        row[StringTable.mn(1410805553)] = (object)0;
-        row[StringTable.mn(1410805538)] = (object)0;
-        row[StringTable.mn(1410805716)] = (object)1;
-        row[StringTable.mn(1410805700)] = (object)0;
-        row[StringTable.mn(1410805744)] = (object)1;
-        row[StringTable.mn(1410805662)] = (object)0;
-        row[StringTable.mn(1410803845)] = (object)0;
-        row[StringTable.mn(1410805695)] = (object)1;
-        row[StringTable.mn(1410803895)] = (object)1;
-        row[StringTable.mn(1410803776)] = (object)1;
-        row[StringTable.mn(1410803822)] = (object)1;
-        row[StringTable.mn(1410803741)] = (object)1;
-        row[StringTable.mn(1410803807)] = (object)1;
-        row[StringTable.mn(1410803793)] = (object)1;
+        row[StringTable.mn(1410805533)] = StringTable.mn(1410805572);
+        row[StringTable.mn(1410805520)] = StringTable.mn(1410803033);
+        row[StringTable.mn(1410805504)] = StringTable.mn(1410802942);
+        row[StringTable.mn(1410805553)] = 0;
+        row[StringTable.mn(1410805538)] = 0;
+        row[StringTable.mn(1410805716)] = 1;
+        row[StringTable.mn(1410805700)] = 0;
+        row[StringTable.mn(1410805744)] = 1;
+        row[StringTable.mn(1410805662)] = 0;
+        row[StringTable.mn(1410803845)] = 0;
+        row[StringTable.mn(1410805695)] = 1;
+        row[StringTable.mn(1410803895)] = 1;
+        row[StringTable.mn(1410803776)] = 1;
+        row[StringTable.mn(1410803822)] = 1;
+        row[StringTable.mn(1410803741)] = 1;
+        row[StringTable.mn(1410803807)] = 1;
+        row[StringTable.mn(1410803793)] = 1;
         OptionsTable.Rows.Add(row);
         // STOP - Add default options to data table OptionsTable
 
-        OptionsTable.WriteXml((string)StringTable.mn(1410805464));
+        OptionsTable.WriteXml(StringTable.mn(1410805464));
     }
 
     private void ShowStatusMessage(bool firstMode, bool secondMode)
@@ -88,22 +88,22 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
 
         if (firstMode && !secondMode)
         {
-            ContextTitleText.Inlines.Add((System.Windows.Documents.Inline)new System.Windows.Documents.Run((string)StringTable.mn(1410804056)));
-            ContextTitleText.Inlines.Add((System.Windows.Documents.Inline)new System.Windows.Documents.Bold((System.Windows.Documents.Inline)new System.Windows.Documents.Run((string)StringTable.mn(1410804075))));
+            ContextTitleText.Inlines.Add(new System.Windows.Documents.Run(StringTable.mn(1410804056)));
+            ContextTitleText.Inlines.Add(new System.Windows.Documents.Bold(new System.Windows.Documents.Run(StringTable.mn(1410804075))));
             ContextSubtitleText.TextWrapping = System.Windows.TextWrapping.Wrap;
-            ContextSubtitleText.Text = (string)StringTable.mn(1410803993);
-            ContextInfoText.Text = (string)StringTable.mn(1410804170);
+            ContextSubtitleText.Text = StringTable.mn(1410803993);
+            ContextInfoText.Text = StringTable.mn(1410804170);
         }
 
         if (!firstMode)
         {
             if (secondMode)
             {
-                ContextTitleText.Inlines.Add((System.Windows.Documents.Inline)new System.Windows.Documents.Run((string)StringTable.mn(1410804056)));
-                ContextTitleText.Inlines.Add((System.Windows.Documents.Inline)new System.Windows.Documents.Bold((System.Windows.Documents.Inline)new System.Windows.Documents.Run((string)StringTable.mn(1410804117))));
+                ContextTitleText.Inlines.Add(new System.Windows.Documents.Run(StringTable.mn(1410804056)));
+                ContextTitleText.Inlines.Add(new System.Windows.Documents.Bold(new System.Windows.Documents.Run(StringTable.mn(1410804117))));
                 ContextSubtitleText.TextWrapping = System.Windows.TextWrapping.Wrap;
-                ContextSubtitleText.Text = (string)StringTable.mn(1410804098);
-                ContextInfoText.Text = (string)StringTable.mn(1410804338);
+                ContextSubtitleText.Text = StringTable.mn(1410804098);
+                ContextInfoText.Text = StringTable.mn(1410804338);
             }
         }
 
@@ -112,14 +112,14 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
             if (secondMode)
             {
                 ContextTitleText.TextWrapping = System.Windows.TextWrapping.Wrap;
-                ContextTitleText.Inlines.Add((System.Windows.Documents.Inline)new System.Windows.Documents.Run((string)StringTable.mn(1410804283)));
-                ContextTitleText.Inlines.Add((System.Windows.Documents.Inline)new System.Windows.Documents.Bold((System.Windows.Documents.Inline)new System.Windows.Documents.Run((string)StringTable.mn(1410804075))));
-                ContextTitleText.Inlines.Add((System.Windows.Documents.Inline)new System.Windows.Documents.Run((string)StringTable.mn(1410804261)));
-                ContextTitleText.Inlines.Add((System.Windows.Documents.Inline)new System.Windows.Documents.Bold((System.Windows.Documents.Inline)new System.Windows.Documents.Run((string)StringTable.mn(1410804117))));
+                ContextTitleText.Inlines.Add(new System.Windows.Documents.Run(StringTable.mn(1410804283)));
+                ContextTitleText.Inlines.Add(new System.Windows.Documents.Bold(new System.Windows.Documents.Run(StringTable.mn(1410804075))));
+                ContextTitleText.Inlines.Add(new System.Windows.Documents.Run(StringTable.mn(1410804261)));
+                ContextTitleText.Inlines.Add(new System.Windows.Documents.Bold(new System.Windows.Documents.Run(StringTable.mn(1410804117))));
                 ContextSubtitleText.TextWrapping = System.Windows.TextWrapping.Wrap;
-                ContextSubtitleText.Text = (string)StringTable.mn(1410804441);
+                ContextSubtitleText.Text = StringTable.mn(1410804441);
                 ContextInfoText.TextWrapping = System.Windows.TextWrapping.Wrap;
-                ContextInfoText.Text = (string)StringTable.mn(1410804375);
+                ContextInfoText.Text = StringTable.mn(1410804375);
             }
         }
 
@@ -357,15 +357,15 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
     private void OnWindowClosing(object sender, System.Windows.RoutedEventArgs e)
     {
         // START - Write all the changes of tables CatalogueTable and OptionsTable to XML files
-        if (System.IO.File.Exists((string)StringTable.mn(1410805252)))
+        if (System.IO.File.Exists(StringTable.mn(1410805252)))
         {
-            CatalogueTable.TableName = (string)StringTable.mn(1410804562);
-            CatalogueTable.WriteXml((string)StringTable.mn(1410805252));
+            CatalogueTable.TableName = StringTable.mn(1410804562);
+            CatalogueTable.WriteXml(StringTable.mn(1410805252));
         }
-        if (System.IO.File.Exists((string)StringTable.mn(1410805486)))
+        if (System.IO.File.Exists(StringTable.mn(1410805486)))
         {
-            OptionsTable.TableName = (string)StringTable.mn(1410803879);
-            OptionsTable.WriteXml((string)StringTable.mn(1410805486));
+            OptionsTable.TableName = StringTable.mn(1410803879);
+            OptionsTable.WriteXml(StringTable.mn(1410805486));
         }
         // STOP - Write all the changes of tables CatalogueTable and OptionsTable to XML files
 
@@ -401,15 +401,15 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
         if (compactView.GetValueOrDefault() == true && compactView.HasValue)
         {
             ResultsList.Height = 368;
-            ResultsList.SetValue(System.Windows.Controls.ScrollViewer.VerticalScrollBarVisibilityProperty, (object)System.Windows.Controls.ScrollBarVisibility.Hidden);
-            ResultsList.SetValue(System.Windows.Controls.ScrollViewer.HorizontalScrollBarVisibilityProperty, (object)System.Windows.Controls.ScrollBarVisibility.Hidden);
+            ResultsList.SetValue(System.Windows.Controls.ScrollViewer.VerticalScrollBarVisibilityProperty, System.Windows.Controls.ScrollBarVisibility.Hidden);
+            ResultsList.SetValue(System.Windows.Controls.ScrollViewer.HorizontalScrollBarVisibilityProperty, System.Windows.Controls.ScrollBarVisibility.Hidden);
             ResultsList.ItemsSource = null;
         }
         else
         {
             ResultsList.Height = 380;
-            ResultsList.SetValue(System.Windows.Controls.ScrollViewer.VerticalScrollBarVisibilityProperty, (object)System.Windows.Controls.ScrollBarVisibility.Visible);
-            ResultsList.SetValue(System.Windows.Controls.ScrollViewer.HorizontalScrollBarVisibilityProperty, (object)System.Windows.Controls.ScrollBarVisibility.Hidden);
+            ResultsList.SetValue(System.Windows.Controls.ScrollViewer.VerticalScrollBarVisibilityProperty, System.Windows.Controls.ScrollBarVisibility.Visible);
+            ResultsList.SetValue(System.Windows.Controls.ScrollViewer.HorizontalScrollBarVisibilityProperty, System.Windows.Controls.ScrollBarVisibility.Hidden);
             DriveList.ItemsSource = null;
             FileListTwo.ItemsSource = null;
             ResultsList.ItemsSource = null;
@@ -567,7 +567,7 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
 
         if (osVersionInfo.szCSDVersion == string.Empty)
         {
-            return (string)StringTable.mn(1410804551);
+            return StringTable.mn(1410804551);
         }
         else
         {
@@ -578,27 +578,27 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
     private void ValidateSearchInput(object sender, System.Windows.RoutedEventArgs e)
     {
         bool isValid = false;
-        isValid = (ErrorText.Text != (string)StringTable.mn(1410804583));
+        isValid = (ErrorText.Text != StringTable.mn(1410804583));
 
         if (!isValid)
         {
-            ErrorText.Foreground = (System.Windows.Media.Brush)System.Windows.Media.Brushes.Red;
+            ErrorText.Foreground = System.Windows.Media.Brushes.Red;
             ErrorText.Visibility = System.Windows.Visibility.Visible;
-            ErrorText.Text = (string)StringTable.mn(1410804492);
+            ErrorText.Text = StringTable.mn(1410804492);
             NextButton.IsEnabled = false;
-            NextButton.Foreground = (System.Windows.Media.Brush)System.Windows.Media.Brushes.Gray;
+            NextButton.Foreground = System.Windows.Media.Brushes.Gray;
         }
 
         if (isValid)
         {
             CancelButton.Visibility = System.Windows.Visibility.Collapsed;
             NextButton.IsEnabled = true;
-            NextButton.Foreground = (System.Windows.Media.Brush)System.Windows.Media.Brushes.Black;
+            NextButton.Foreground = System.Windows.Media.Brushes.Black;
             ScanPauseButton.IsEnabled = true;
-            ScanPauseButton.Foreground = (System.Windows.Media.Brush)System.Windows.Media.Brushes.Black;
+            ScanPauseButton.Foreground = System.Windows.Media.Brushes.Black;
             ScanLabelOne.Visibility = System.Windows.Visibility.Visible;
-            ScanLabelOne.Foreground = (System.Windows.Media.Brush)System.Windows.Media.Brushes.Black;
-            ScanLabelOne.Content = (string)StringTable.mn(1410804525);
+            ScanLabelOne.Foreground = System.Windows.Media.Brushes.Black;
+            ScanLabelOne.Content = StringTable.mn(1410804525);
             StartSearch();
         }
     }
@@ -607,7 +607,7 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
     private void StartSearch()
     {
         NextButton.IsEnabled = false;
-        NextButton.Foreground = (System.Windows.Media.Brush)System.Windows.Media.Brushes.Gray;
+        NextButton.Foreground = System.Windows.Media.Brushes.Gray;
         AppSettings.DropImport(false);
         AppSettings.SearchImport(true);
 
@@ -630,7 +630,7 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
         // Set a file extension
         System.Windows.Controls.ComboBoxItem selectedItem = LocationCombo.SelectedItem as System.Windows.Controls.ComboBoxItem;
         System.Windows.Controls.StackPanel panel = selectedItem.Content as System.Windows.Controls.StackPanel;
-        System.Windows.Controls.TextBlock label = (object)panel.Children[1] as System.Windows.Controls.TextBlock;
+        System.Windows.Controls.TextBlock label = panel.Children[1] as System.Windows.Controls.TextBlock;
         MessageLog.ExtensionPatterns(FileHelpers.GetCodeDescription(label.Text));
 
         // STOP - Check what to search and set additional conditions for search
@@ -639,7 +639,7 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
         if (!System.IO.Directory.Exists(MessageLog.SearchFolder()))
         {
             NextButton.IsEnabled = true;
-            NextButton.Foreground = (System.Windows.Media.Brush)System.Windows.Media.Brushes.Black;
+            NextButton.Foreground = System.Windows.Media.Brushes.Black;
             ScanProgressBar.IsIndeterminate = false;
             ScanProgressBar.Visibility = System.Windows.Visibility.Hidden;
             ScanPauseButton.Visibility = System.Windows.Visibility.Collapsed;
@@ -656,7 +656,7 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
         {
             MessageLog.IncludeSubfolders(false);
         }
-        if (label.Text == (string)StringTable.mn(1410804677))
+        if (label.Text == StringTable.mn(1410804677))
         {
             MessageLog.IncludeSubfolders(true);
         }
@@ -694,7 +694,7 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
             {
                 if (MessageLog.TypedExtension() != string.Empty)
                 {
-                    patterns.Add((string)StringTable.mn(1410804728) + trimmed);
+                    patterns.Add(StringTable.mn(1410804728) + trimmed);
                 }
                 else
                 {
@@ -897,77 +897,77 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
         ScanLabelOne.Content = string.Empty;
         DetailLabelOne.Content = string.Empty;
         DetailLabelTwo.Content = string.Empty;
-        ScanLabelOne.Foreground = (System.Windows.Media.Brush)System.Windows.Media.Brushes.Black;
-        DetailLabelOne.Foreground = (System.Windows.Media.Brush)System.Windows.Media.Brushes.Black;
-        DetailLabelTwo.Foreground = (System.Windows.Media.Brush)System.Windows.Media.Brushes.Black;
+        ScanLabelOne.Foreground = System.Windows.Media.Brushes.Black;
+        DetailLabelOne.Foreground = System.Windows.Media.Brushes.Black;
+        DetailLabelTwo.Foreground = System.Windows.Media.Brushes.Black;
         // STOP - Reset labels and buttons
 
         // No items found
         if (fileCount == 0 && directoryCount == 0)
         {
-            ScanLabelOne.Content = (string)StringTable.mn(1410804719);
+            ScanLabelOne.Content = StringTable.mn(1410804719);
             DetailLabelOne.Content = string.Empty;
-            DetailLabelTwo.Content = (string)StringTable.mn(1410804668);
+            DetailLabelTwo.Content = StringTable.mn(1410804668);
         }
 
         // Only one file found
         if (fileCount == 1 && directoryCount == 0)
         {
-            ScanLabelOne.Content = (string)StringTable.mn(1410806848);
-            DetailLabelOne.Content = (string)StringTable.mn(1410806892);
-            DetailLabelTwo.Content = (string)StringTable.mn(1410806788);
+            ScanLabelOne.Content = StringTable.mn(1410806848);
+            DetailLabelOne.Content = StringTable.mn(1410806892);
+            DetailLabelTwo.Content = StringTable.mn(1410806788);
         }
 
         // Only one file and directory found
         if (fileCount == 1 && directoryCount == 1)
         {
-            ScanLabelOne.Content = (string)StringTable.mn(1410806848);
-            DetailLabelOne.Content = (string)StringTable.mn(1410806988);
-            DetailLabelTwo.Content = (string)StringTable.mn(1410804668);
+            ScanLabelOne.Content = StringTable.mn(1410806848);
+            DetailLabelOne.Content = StringTable.mn(1410806988);
+            DetailLabelTwo.Content = StringTable.mn(1410804668);
         }
 
         // Multiple files, no directories found
         if (fileCount > 1 && directoryCount == 0)
         {
-            ScanLabelOne.Content = fileCount + (string)StringTable.mn(1410806940);
-            DetailLabelOne.Content = (string)StringTable.mn(1410806920);
-            DetailLabelTwo.Content = (string)StringTable.mn(1410807130);
+            ScanLabelOne.Content = fileCount + StringTable.mn(1410806940);
+            DetailLabelOne.Content = StringTable.mn(1410806920);
+            DetailLabelTwo.Content = StringTable.mn(1410807130);
         }
 
         // Multiple files and directories found
         if (fileCount > 1 && directoryCount > 0)
         {
-            ScanLabelOne.Content = fileCount + (string)StringTable.mn(1410806940);
+            ScanLabelOne.Content = fileCount + StringTable.mn(1410806940);
 
             // One more file than directory found
             if (fileCount - directoryCount == 1)
             {
-                DetailLabelOne.Content = (string)StringTable.mn(1410807137);
-                DetailLabelTwo.Content = (string)StringTable.mn(1410807103);
+                DetailLabelOne.Content = StringTable.mn(1410807137);
+                DetailLabelTwo.Content = StringTable.mn(1410807103);
             }
 
             if (fileCount - directoryCount > 1)
             {
                 if (directoryCount == 1)
                 {
-                    DetailLabelOne.Content = directoryCount + (string)StringTable.mn(1410807233);
+                    DetailLabelOne.Content = directoryCount + StringTable.mn(1410807233);
                 }
 
                 if (directoryCount > 1)
                 {
-                    DetailLabelOne.Content = directoryCount + (string)StringTable.mn(1410807264);
+                    DetailLabelOne.Content = directoryCount + StringTable.mn(1410807264);
                 }
 
-                DetailLabelTwo.Content = (string)StringTable.mn(1410807229);
+                DetailLabelTwo.Content = StringTable.mn(1410807229);
 
             }
         }
 
         if (fileCount > 0 && fileCount == directoryCount)
         {
-            ScanLabelOne.Content = fileCount + (string)StringTable.mn(1410806940);
-            DetailLabelOne.Content = (string)StringTable.mn(1410807422);
-            DetailLabelTwo.Content = (string)StringTable.mn(1410804668);
+            ScanLabelOne.Content = fileCount + StringTable.mn(1410806940);
+            DetailLabelOne.Content = StringTable.mn(1410807422);
+            DetailLabelTwo.Content = StringTable.mn(1410804668);
         }
 
 

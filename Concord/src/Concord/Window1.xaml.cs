@@ -43,7 +43,7 @@ namespace Concord
       DetailLabelOne.Visibility = Visibility.Collapsed;
       DetailLabelTwo.Visibility = Visibility.Collapsed;
       // Clearing ItemsSource drops the previous results before the list is shown again.
-      ScanResultsList.ItemsSource = (IEnumerable)null;
+      ScanResultsList.ItemsSource = null;
       BottomBorder.Visibility = Visibility.Visible;
       ScanResultsList.Visibility = Visibility.Visible;
       OptionRadioOne.IsChecked = new bool?(false);
@@ -71,12 +71,12 @@ namespace Concord
       ExpanderTextBoxTwo.Text = string.Empty;
       ExpanderTextBoxThree.Text = string.Empty;
       ExpanderButtonTwo.IsEnabled = false;
-      ExpanderButtonTwo.Foreground = (System.Windows.Media.Brush) Brushes.Gray;
+      ExpanderButtonTwo.Foreground = Brushes.Gray;
       // Both expander text boxes lose any invalid marking, since their text was just emptied.
-      this.MarkValid((Control) ExpanderTextBoxTwo);
-      this.MarkValid((Control) ExpanderTextBoxThree);
-      ExpanderLabelThree.Foreground = (System.Windows.Media.Brush) Brushes.Black;
-      ExpanderLabelThree.Content = (object) StringTable.Get(1410806075);
+      this.MarkValid(ExpanderTextBoxTwo);
+      this.MarkValid(ExpanderTextBoxThree);
+      ExpanderLabelThree.Foreground = Brushes.Black;
+      ExpanderLabelThree.Content = StringTable.Get(1410806075);
       ExpanderTextOne.FontWeight = FontWeights.Normal;
       ExpanderTextTwo.FontWeight = FontWeights.Normal;
       ExpanderTextOne.Text = StringTable.Get(1410806642);
@@ -94,7 +94,7 @@ namespace Concord
       MouseButtonEventArgs e)
     {
       System.Windows.Controls.ListBox listBox = (System.Windows.Controls.ListBox) sender;
-      object dataItem = HitTestListItem(listBox, e.GetPosition((IInputElement) listBox));
+      object dataItem = HitTestListItem(listBox, e.GetPosition(listBox));
       string searchedTerm = string.Empty;
       int launchCount;
       if (dataItem != null)
@@ -112,7 +112,7 @@ namespace Concord
         // Only the first matching row is updated. The rest of this code assumes one row per name.
         DataRow[] dataRowArray = CatalogueTable.Select(StringTable.Get(1410807608) + entryPath + StringTable.Get(1410805605));
         // The stored value is the looked-up number plus one; for example, 3 becomes 4.
-        dataRowArray[0][StringTable.Get(1410805538)] = (object) (launchCount + 1);
+        dataRowArray[0][StringTable.Get(1410805538)] = launchCount + 1;
         // AcceptChanges runs before WriteXml, so the file holds the current values with no pending
         // row states.
         CatalogueTable.AcceptChanges();
@@ -165,8 +165,8 @@ namespace Concord
       DetailsBodyText.Text = string.Empty;
       DetailsLabel.Visibility = Visibility.Collapsed;
       DetailsCloseButton.Visibility = Visibility.Collapsed;
-      DetailsTitleText.Inlines.Add((Inline) new Run(StringTable.Get(1410806577)));
-      DetailsTitleText.Inlines.Add((Inline) new Bold((Inline) new Run(FileName)));
+      DetailsTitleText.Inlines.Add(new Run(StringTable.Get(1410806577)));
+      DetailsTitleText.Inlines.Add(new Bold(new Run(FileName)));
       // When the folder is missing, the close label and button stay collapsed and no directory is
       // stored.
       if (!System.IO.Directory.Exists(FilePath))
@@ -199,10 +199,10 @@ namespace Concord
       if (result == System.Windows.Forms.DialogResult.OK)
       {
         // The error text line is reused to show the chosen path in black, and Next becomes usable.
-        ErrorText.Foreground = (System.Windows.Media.Brush) Brushes.Black;
+        ErrorText.Foreground = Brushes.Black;
         ErrorText.Text = folderDialog.SelectedPath;
         NextButton.IsEnabled = true;
-        NextButton.Foreground = (System.Windows.Media.Brush) Brushes.Black;
+        NextButton.Foreground = Brushes.Black;
         DimmerBorder.Opacity = 1.0;
       }
       if (result == System.Windows.Forms.DialogResult.Cancel)
@@ -231,7 +231,7 @@ namespace Concord
       SecondTabBorder.Visibility = Visibility.Hidden;
       ExpanderScrollViewer.ScrollToTop();
       ExpanderBorderOne.Visibility = Visibility.Visible;
-      ExpanderTextOne.Foreground = (System.Windows.Media.Brush) Brushes.Black;
+      ExpanderTextOne.Foreground = Brushes.Black;
       ExpanderTextOne.Text = StringTable.Get(1410806642);
     }
 
@@ -243,12 +243,12 @@ namespace Concord
     private void EnableTabs()
     {
       int tabIndex = 0;
-      foreach (TabItem tabItem in (IEnumerable) MainTabControl.Items)
+      foreach (TabItem tabItem in MainTabControl.Items)
       {
         if (tabItem.Name == StringTable.Get(1410806198) || tabItem.Name == StringTable.Get(1410808899) || tabItem.Name == StringTable.Get(1410808951))
         {
           ((TabItem) MainTabControl.Items[tabIndex]).IsEnabled = true;
-          ((TabItem) MainTabControl.Items[tabIndex]).Foreground = (System.Windows.Media.Brush) Brushes.Black;
+          ((TabItem) MainTabControl.Items[tabIndex]).Foreground = Brushes.Black;
         }
         ++tabIndex;
       }
@@ -261,12 +261,12 @@ namespace Concord
     private void DisableTabs()
     {
       int tabIndex = 0;
-      foreach (TabItem tabItem in (IEnumerable) MainTabControl.Items)
+      foreach (TabItem tabItem in MainTabControl.Items)
       {
         if (tabItem.Name == StringTable.Get(1410806198) || tabItem.Name == StringTable.Get(1410808899) || tabItem.Name == StringTable.Get(1410808951))
         {
           ((TabItem) MainTabControl.Items[tabIndex]).IsEnabled = false;
-          ((TabItem) MainTabControl.Items[tabIndex]).Foreground = (System.Windows.Media.Brush) Brushes.Gray;
+          ((TabItem) MainTabControl.Items[tabIndex]).Foreground = Brushes.Gray;
         }
         ++tabIndex;
       }
@@ -280,7 +280,7 @@ namespace Concord
     private void OnOptionSelected(object sender, RoutedEventArgs e)
     {
       string content = ((System.Windows.Controls.RadioButton) sender).Content.ToString();
-      ExpanderTextOne.Foreground = (System.Windows.Media.Brush) Brushes.Black;
+      ExpanderTextOne.Foreground = Brushes.Black;
       ExpanderTextOne.Text = content;
       ExpanderTextOne.FontWeight = FontWeights.Bold;
       ExpanderOne.IsExpanded = false;
@@ -317,11 +317,11 @@ namespace Concord
         RenameLabel.Visibility = Visibility.Visible;
         DataRow[] dataRowArray = CatalogueTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
         // The new name and the old-name field are both written into the row before it is saved.
-        dataRowArray[0][StringTable.Get(1410803909)] = (object) newName;
-        dataRowArray[0][StringTable.Get(1410805184)] = (object) oldName;
+        dataRowArray[0][StringTable.Get(1410803909)] = newName;
+        dataRowArray[0][StringTable.Get(1410805184)] = oldName;
         CatalogueTable.AcceptChanges();
         CatalogueTable.WriteXml(StringTable.Get(1410805153));
-        RenameOkButton.Foreground = (System.Windows.Media.Brush) Brushes.Gray;
+        RenameOkButton.Foreground = Brushes.Gray;
         // The search is rerun with the term stored in session, so the list shows the new name.
         RunSearch(searchTerm);
         return;
@@ -344,10 +344,10 @@ namespace Concord
       string SeletedSite = MainTabButtonOne.Content.ToString();
       string binaryContent = ConfigHost.StringToBinary(SeletedSite);
       DataRow[] dataRowArray = CatalogueTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
-      dataRowArray[0][StringTable.Get(1410803909)] = (object) selectedName;
-      dataRowArray[0][StringTable.Get(1410803958)] = (object) binaryContent;
-      dataRowArray[0][StringTable.Get(1410803942)] = (object) SeletedSite;
-      dataRowArray[0][StringTable.Get(1410803859)] = (object) 0;
+      dataRowArray[0][StringTable.Get(1410803909)] = selectedName;
+      dataRowArray[0][StringTable.Get(1410803958)] = binaryContent;
+      dataRowArray[0][StringTable.Get(1410803942)] = SeletedSite;
+      dataRowArray[0][StringTable.Get(1410803859)] = 0;
       CatalogueTable.AcceptChanges();
       CatalogueTable.WriteXml(StringTable.Get(1410805153));
       // Category colours are reset first, then the target group is coloured and searched.
@@ -364,10 +364,10 @@ namespace Concord
       string SeletedSite = MainTabButtonTwo.Content.ToString();
       string binaryContent = ConfigHost.StringToBinary(SeletedSite);
       DataRow[] dataRowArray = CatalogueTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
-      dataRowArray[0][StringTable.Get(1410803909)] = (object) selectedName;
-      dataRowArray[0][StringTable.Get(1410803958)] = (object) binaryContent;
-      dataRowArray[0][StringTable.Get(1410803942)] = (object) SeletedSite;
-      dataRowArray[0][StringTable.Get(1410803859)] = (object) 0;
+      dataRowArray[0][StringTable.Get(1410803909)] = selectedName;
+      dataRowArray[0][StringTable.Get(1410803958)] = binaryContent;
+      dataRowArray[0][StringTable.Get(1410803942)] = SeletedSite;
+      dataRowArray[0][StringTable.Get(1410803859)] = 0;
       CatalogueTable.AcceptChanges();
       CatalogueTable.WriteXml(StringTable.Get(1410805153));
       ResetCategoryColors();
@@ -383,10 +383,10 @@ namespace Concord
       string SeletedSite = MainTabButtonThree.Content.ToString();
       string binaryContent = ConfigHost.StringToBinary(SeletedSite);
       DataRow[] dataRowArray = CatalogueTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
-      dataRowArray[0][StringTable.Get(1410803909)] = (object) selectedName;
-      dataRowArray[0][StringTable.Get(1410803958)] = (object) binaryContent;
-      dataRowArray[0][StringTable.Get(1410803942)] = (object) SeletedSite;
-      dataRowArray[0][StringTable.Get(1410803859)] = (object) 0;
+      dataRowArray[0][StringTable.Get(1410803909)] = selectedName;
+      dataRowArray[0][StringTable.Get(1410803958)] = binaryContent;
+      dataRowArray[0][StringTable.Get(1410803942)] = SeletedSite;
+      dataRowArray[0][StringTable.Get(1410803859)] = 0;
       CatalogueTable.AcceptChanges();
       CatalogueTable.WriteXml(StringTable.Get(1410805153));
       ResetCategoryColors();
@@ -482,7 +482,7 @@ namespace Concord
       // Emptied before the bold name is appended, so names from earlier drops do not pile up.
       DeleteMessageText.Text = string.Empty;
       DeleteMessageText.TextWrapping = TextWrapping.NoWrap;
-      DeleteMessageText.Inlines.Add((Inline) new Bold((Inline) new Run(selectedName)));
+      DeleteMessageText.Inlines.Add(new Bold(new Run(selectedName)));
       bool? isChecked = FourthTabCheckBoxFour.IsChecked;
       if (isChecked.GetValueOrDefault() && isChecked.HasValue)
       {
@@ -530,7 +530,7 @@ namespace Concord
     {
       string theSearchString = string.Empty;
       System.Windows.Controls.ListBox listBox = (System.Windows.Controls.ListBox) sender;
-      HitTestListItemAlt(listBox, e.GetPosition((IInputElement) listBox));
+      HitTestListItemAlt(listBox, e.GetPosition(listBox));
       foreach (DataRowView selectedItem in ScanResultsList.SelectedItems)
       {
         if (SessionState.ResultsFromDrop() || SessionState.ResultsFromSearch())
@@ -587,7 +587,7 @@ namespace Concord
       // the location text.
       System.Windows.Controls.ComboBoxItem selectedItem = SortComboBox.SelectedItem as System.Windows.Controls.ComboBoxItem;
       StackPanel itemPanel = selectedItem.Content as StackPanel;
-      TextBlock itemText = (object) itemPanel.Children[1] as TextBlock;
+      TextBlock itemText = itemPanel.Children[1] as TextBlock;
       searchLocation = itemText.Text;
       string text = FilterComboBox.Text;
       bool? isChecked1 = FourthTabCheckBoxOne.IsChecked;
@@ -655,26 +655,26 @@ namespace Concord
       }
       // Only the first row matching the fixed row id is written.
       DataRow[] dataRowArray = OptionsTable.Select(StringTable.Get(1410805622) + rowId + StringTable.Get(1410805605));
-      dataRowArray[0][StringTable.Get(1410805533)] = (object) rowId;
-      dataRowArray[0][StringTable.Get(1410805520)] = (object) searchLocation;
-      dataRowArray[0][StringTable.Get(1410805504)] = (object) text;
-      dataRowArray[0][StringTable.Get(1410805553)] = (object) num1;
-      dataRowArray[0][StringTable.Get(1410805538)] = (object) num2;
-      dataRowArray[0][StringTable.Get(1410805716)] = (object) num3;
-      dataRowArray[0][StringTable.Get(1410805700)] = (object) num4;
-      dataRowArray[0][StringTable.Get(1410805744)] = (object) num5;
-      dataRowArray[0][StringTable.Get(1410805662)] = (object) num8;
-      dataRowArray[0][StringTable.Get(1410803845)] = (object) num9;
-      dataRowArray[0][StringTable.Get(1410805695)] = (object) num10;
-      dataRowArray[0][StringTable.Get(1410803895)] = (object) num11;
-      dataRowArray[0][StringTable.Get(1410803807)] = (object) num6;
-      dataRowArray[0][StringTable.Get(1410803793)] = (object) num7;
+      dataRowArray[0][StringTable.Get(1410805533)] = rowId;
+      dataRowArray[0][StringTable.Get(1410805520)] = searchLocation;
+      dataRowArray[0][StringTable.Get(1410805504)] = text;
+      dataRowArray[0][StringTable.Get(1410805553)] = num1;
+      dataRowArray[0][StringTable.Get(1410805538)] = num2;
+      dataRowArray[0][StringTable.Get(1410805716)] = num3;
+      dataRowArray[0][StringTable.Get(1410805700)] = num4;
+      dataRowArray[0][StringTable.Get(1410805744)] = num5;
+      dataRowArray[0][StringTable.Get(1410805662)] = num8;
+      dataRowArray[0][StringTable.Get(1410803845)] = num9;
+      dataRowArray[0][StringTable.Get(1410805695)] = num10;
+      dataRowArray[0][StringTable.Get(1410803895)] = num11;
+      dataRowArray[0][StringTable.Get(1410803807)] = num6;
+      dataRowArray[0][StringTable.Get(1410803793)] = num7;
       OptionsTable.AcceptChanges();
       OptionsTable.WriteXml(StringTable.Get(1410805464));
       // The arguments are positional: num6 and num7 go to toFolder and checkExe, so changing their
       // order changes which popup line shows which option.
       this.ShowOptionsReport(searchLocation, FilterComboBox.Text, num1, num2, num3, num4, num5, num6, num7, num8, num9, num10, num11);
-      FadeStoryboard.Begin((FrameworkElement) this);
+      FadeStoryboard.Begin(this);
     }
 
     /// <summary>
@@ -725,134 +725,134 @@ namespace Concord
       FourthTabPopupTextThirteen.Text = string.Empty;
       FourthTabPopupTextFourteen.Text = string.Empty;
       FourthTabPopupTextOne.TextWrapping = TextWrapping.NoWrap;
-      FourthTabPopupTextOne.Inlines.Add((Inline) new Bold((Inline) new Run(StringTable.Get(1410803879))));
-      FourthTabPopupTextTwo.Inlines.Add((Inline) new Run(StringTable.Get(1410807806)));
-      FourthTabPopupTextTwo.Inlines.Add((Inline) new Bold((Inline) new Run(DirPath)));
-      FourthTabPopupTextThree.Inlines.Add((Inline) new Run(StringTable.Get(1410807787)));
-      FourthTabPopupTextThree.Inlines.Add((Inline) new Bold((Inline) new Run(FileNameText)));
+      FourthTabPopupTextOne.Inlines.Add(new Bold(new Run(StringTable.Get(1410803879))));
+      FourthTabPopupTextTwo.Inlines.Add(new Run(StringTable.Get(1410807806)));
+      FourthTabPopupTextTwo.Inlines.Add(new Bold(new Run(DirPath)));
+      FourthTabPopupTextThree.Inlines.Add(new Run(StringTable.Get(1410807787)));
+      FourthTabPopupTextThree.Inlines.Add(new Bold(new Run(FileNameText)));
       Run run1 = new Run(StringTable.Get(1410808866));
       Run run2 = new Run(currentOpt1);
       if (currentOpt1 == StringTable.Get(1410809027))
       {
-        run2.Foreground = (System.Windows.Media.Brush) Brushes.Green;
+        run2.Foreground = Brushes.Green;
         run2.FontWeight = FontWeights.Bold;
       }
       else
-        run2.Foreground = (System.Windows.Media.Brush) Brushes.Red;
-      FourthTabPopupTextFour.Inlines.Add((Inline) run1);
-      FourthTabPopupTextFour.Inlines.Add((Inline) run2);
+        run2.Foreground = Brushes.Red;
+      FourthTabPopupTextFour.Inlines.Add(run1);
+      FourthTabPopupTextFour.Inlines.Add(run2);
       Run run3 = new Run(StringTable.Get(1410809082));
       Run run4 = new Run(currentOpt2);
       if (currentOpt2 == StringTable.Get(1410809027))
       {
-        run4.Foreground = (System.Windows.Media.Brush) Brushes.Green;
+        run4.Foreground = Brushes.Green;
         run4.FontWeight = FontWeights.Bold;
       }
       else
-        run4.Foreground = (System.Windows.Media.Brush) Brushes.Red;
-      FourthTabPopupTextFive.Inlines.Add((Inline) run3);
-      FourthTabPopupTextFive.Inlines.Add((Inline) run4);
+        run4.Foreground = Brushes.Red;
+      FourthTabPopupTextFive.Inlines.Add(run3);
+      FourthTabPopupTextFive.Inlines.Add(run4);
       Run run5 = new Run(StringTable.Get(1410808983));
       Run run6 = new Run(currentOpt3);
       if (currentOpt3 == StringTable.Get(1410809027))
       {
-        run6.Foreground = (System.Windows.Media.Brush) Brushes.Green;
+        run6.Foreground = Brushes.Green;
         run6.FontWeight = FontWeights.Bold;
       }
       else
-        run6.Foreground = (System.Windows.Media.Brush) Brushes.Red;
-      FourthTabPopupTextSix.Inlines.Add((Inline) run5);
-      FourthTabPopupTextSix.Inlines.Add((Inline) run6);
+        run6.Foreground = Brushes.Red;
+      FourthTabPopupTextSix.Inlines.Add(run5);
+      FourthTabPopupTextSix.Inlines.Add(run6);
       Run run7 = new Run(StringTable.Get(1410809016));
       Run run8 = new Run(currentOpt4);
       if (currentOpt4 == StringTable.Get(1410809027))
       {
-        run8.Foreground = (System.Windows.Media.Brush) Brushes.Green;
+        run8.Foreground = Brushes.Green;
         run8.FontWeight = FontWeights.Bold;
       }
       else
-        run8.Foreground = (System.Windows.Media.Brush) Brushes.Red;
-      FourthTabPopupTextSeven.Inlines.Add((Inline) run7);
-      FourthTabPopupTextSeven.Inlines.Add((Inline) run8);
+        run8.Foreground = Brushes.Red;
+      FourthTabPopupTextSeven.Inlines.Add(run7);
+      FourthTabPopupTextSeven.Inlines.Add(run8);
       Run run9 = new Run(StringTable.Get(1410809179));
       Run run10 = new Run(currentOpt5);
       if (currentOpt5 == StringTable.Get(1410809027))
       {
-        run10.Foreground = (System.Windows.Media.Brush) Brushes.Green;
+        run10.Foreground = Brushes.Green;
         run10.FontWeight = FontWeights.Bold;
       }
       else
-        run10.Foreground = (System.Windows.Media.Brush) Brushes.Red;
-      FourthTabPopupTextEight.Inlines.Add((Inline) run9);
-      FourthTabPopupTextEight.Inlines.Add((Inline) run10);
+        run10.Foreground = Brushes.Red;
+      FourthTabPopupTextEight.Inlines.Add(run9);
+      FourthTabPopupTextEight.Inlines.Add(run10);
       Run run11 = new Run(StringTable.Get(1410809213));
       // This line shows the eighth value, and lines ten and eleven show the sixth and seventh, so
       // the popup order differs from the parameter order.
       Run run12 = new Run(currentOpt8);
       if (currentOpt8 == StringTable.Get(1410809027))
       {
-        run12.Foreground = (System.Windows.Media.Brush) Brushes.Green;
+        run12.Foreground = Brushes.Green;
         run12.FontWeight = FontWeights.Bold;
       }
       else
-        run12.Foreground = (System.Windows.Media.Brush) Brushes.Red;
-      FourthTabPopupTextNine.Inlines.Add((Inline) run11);
-      FourthTabPopupTextNine.Inlines.Add((Inline) run12);
+        run12.Foreground = Brushes.Red;
+      FourthTabPopupTextNine.Inlines.Add(run11);
+      FourthTabPopupTextNine.Inlines.Add(run12);
       Run run13 = new Run(StringTable.Get(1410809119));
       Run run14 = new Run(currentOpt6);
       if (currentOpt6 == StringTable.Get(1410809027))
       {
-        run14.Foreground = (System.Windows.Media.Brush) Brushes.Green;
+        run14.Foreground = Brushes.Green;
         run14.FontWeight = FontWeights.Bold;
       }
       else
-        run14.Foreground = (System.Windows.Media.Brush) Brushes.Red;
-      FourthTabPopupTextTen.Inlines.Add((Inline) run13);
-      FourthTabPopupTextTen.Inlines.Add((Inline) run14);
+        run14.Foreground = Brushes.Red;
+      FourthTabPopupTextTen.Inlines.Add(run13);
+      FourthTabPopupTextTen.Inlines.Add(run14);
       Run run15 = new Run(StringTable.Get(1410809097));
       Run run16 = new Run(currentOpt7);
       if (currentOpt7 == StringTable.Get(1410809027))
       {
-        run16.Foreground = (System.Windows.Media.Brush) Brushes.Green;
+        run16.Foreground = Brushes.Green;
         run16.FontWeight = FontWeights.Bold;
       }
       else
-        run16.Foreground = (System.Windows.Media.Brush) Brushes.Red;
-      FourthTabPopupTextEleven.Inlines.Add((Inline) run15);
-      FourthTabPopupTextEleven.Inlines.Add((Inline) run16);
+        run16.Foreground = Brushes.Red;
+      FourthTabPopupTextEleven.Inlines.Add(run15);
+      FourthTabPopupTextEleven.Inlines.Add(run16);
       Run run17 = new Run(StringTable.Get(1410809138));
       Run run18 = new Run(currentOpt9);
       if (currentOpt9 == StringTable.Get(1410809027))
       {
-        run18.Foreground = (System.Windows.Media.Brush) Brushes.Green;
+        run18.Foreground = Brushes.Green;
         run18.FontWeight = FontWeights.Bold;
       }
       else
-        run18.Foreground = (System.Windows.Media.Brush) Brushes.Red;
-      FourthTabPopupTextTwelve.Inlines.Add((Inline) run17);
-      FourthTabPopupTextTwelve.Inlines.Add((Inline) run18);
+        run18.Foreground = Brushes.Red;
+      FourthTabPopupTextTwelve.Inlines.Add(run17);
+      FourthTabPopupTextTwelve.Inlines.Add(run18);
       Run run19 = new Run(StringTable.Get(1410809311));
       Run run20 = new Run(currentOpt10);
       if (currentOpt10 == StringTable.Get(1410809027))
       {
-        run20.Foreground = (System.Windows.Media.Brush) Brushes.Green;
+        run20.Foreground = Brushes.Green;
         run20.FontWeight = FontWeights.Bold;
       }
       else
-        run20.Foreground = (System.Windows.Media.Brush) Brushes.Red;
-      FourthTabPopupTextThirteen.Inlines.Add((Inline) run19);
-      FourthTabPopupTextThirteen.Inlines.Add((Inline) run20);
+        run20.Foreground = Brushes.Red;
+      FourthTabPopupTextThirteen.Inlines.Add(run19);
+      FourthTabPopupTextThirteen.Inlines.Add(run20);
       Run run21 = new Run(StringTable.Get(1410809290));
       Run run22 = new Run(currentOpt11);
       if (currentOpt11 == StringTable.Get(1410809027))
       {
-        run22.Foreground = (System.Windows.Media.Brush) Brushes.Green;
+        run22.Foreground = Brushes.Green;
         run22.FontWeight = FontWeights.Bold;
       }
       else
-        run22.Foreground = (System.Windows.Media.Brush) Brushes.Red;
-      FourthTabPopupTextFourteen.Inlines.Add((Inline) run21);
-      FourthTabPopupTextFourteen.Inlines.Add((Inline) run22);
+        run22.Foreground = Brushes.Red;
+      FourthTabPopupTextFourteen.Inlines.Add(run21);
+      FourthTabPopupTextFourteen.Inlines.Add(run22);
       // The popup opens with the window faded and the two bottom buttons hidden.
       FourthTabPopup.IsOpen = true;
       this.FadeOut();
