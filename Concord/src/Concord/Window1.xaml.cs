@@ -571,17 +571,17 @@ namespace Concord
     {
       string rowId = string.Empty;
       string searchLocation = string.Empty;
-      int num1 = 0;
-      int num2 = 0;
-      int num3 = 0;
-      int num4 = 0;
-      int num5 = 0;
-      int num6 = 0;
-      int num7 = 0;
-      int num8 = 0;
-      int num9 = 0;
-      int num10 = 0;
-      int num11 = 0;
+      int checkBoxOneValue = 0;
+      int checkBoxTwoValue = 0;
+      int compactViewValue = 0;
+      int radioTwoValue = 0;
+      int radioThreeValue = 0;
+      int checkBoxThreeValue = 0;
+      int checkBoxFourValue = 0;
+      int recurseValue = 0;
+      int radioFourValue = 0;
+      int radioFiveValue = 0;
+      int radioSixValue = 0;
       rowId = StringTable.Get(1410805572);
       // Assumes the selected sort item holds a StackPanel whose second child is the TextBlock with
       // the location text.
@@ -590,90 +590,90 @@ namespace Concord
       TextBlock itemText = itemPanel.Children[1] as TextBlock;
       searchLocation = itemText.Text;
       string text = FilterComboBox.Text;
-      bool? isChecked1 = FourthTabCheckBoxOne.IsChecked;
-      if (!isChecked1.GetValueOrDefault() ? false : isChecked1.HasValue)
-        num1 = 0;
+      bool? checkBoxOneChecked = FourthTabCheckBoxOne.IsChecked;
+      if (!checkBoxOneChecked.GetValueOrDefault() ? false : checkBoxOneChecked.HasValue)
+        checkBoxOneValue = 0;
       else
-        num1 = 1;
-      bool? isChecked2 = FourthTabCheckBoxTwo.IsChecked;
-      if (!isChecked2.GetValueOrDefault() ? false : isChecked2.HasValue)
-        num2 = 0;
+        checkBoxOneValue = 1;
+      bool? checkBoxTwoChecked = FourthTabCheckBoxTwo.IsChecked;
+      if (!checkBoxTwoChecked.GetValueOrDefault() ? false : checkBoxTwoChecked.HasValue)
+        checkBoxTwoValue = 0;
       else
-        num2 = 1;
-      bool? isChecked3 = CompactViewRadio.IsChecked;
-      if (!isChecked3.GetValueOrDefault() ? false : isChecked3.HasValue)
-        num3 = 0;
+        checkBoxTwoValue = 1;
+      bool? compactViewChecked = CompactViewRadio.IsChecked;
+      if (!compactViewChecked.GetValueOrDefault() ? false : compactViewChecked.HasValue)
+        compactViewValue = 0;
       else
-        num3 = 1;
-      bool? isChecked4 = FourthTabRadioTwo.IsChecked;
-      if (!isChecked4.GetValueOrDefault() ? false : isChecked4.HasValue)
-        num4 = 0;
+        compactViewValue = 1;
+      bool? radioTwoChecked = FourthTabRadioTwo.IsChecked;
+      if (!radioTwoChecked.GetValueOrDefault() ? false : radioTwoChecked.HasValue)
+        radioTwoValue = 0;
       else
-        num4 = 1;
-      bool? isChecked5 = FourthTabRadioThree.IsChecked;
-      if (!isChecked5.GetValueOrDefault() ? false : isChecked5.HasValue)
-        num5 = 0;
+        radioTwoValue = 1;
+      bool? radioThreeChecked = FourthTabRadioThree.IsChecked;
+      if (!radioThreeChecked.GetValueOrDefault() ? false : radioThreeChecked.HasValue)
+        radioThreeValue = 0;
       else
-        num5 = 1;
-      bool? isChecked6 = FourthTabCheckBoxThree.IsChecked;
-      if (!isChecked6.GetValueOrDefault() ? false : isChecked6.HasValue)
-        num6 = 0;
+        radioThreeValue = 1;
+      bool? checkBoxThreeChecked = FourthTabCheckBoxThree.IsChecked;
+      if (!checkBoxThreeChecked.GetValueOrDefault() ? false : checkBoxThreeChecked.HasValue)
+        checkBoxThreeValue = 0;
       else
-        num6 = 1;
-      bool? isChecked7 = FourthTabCheckBoxFour.IsChecked;
-      if (!isChecked7.GetValueOrDefault() ? false : isChecked7.HasValue)
-        num7 = 0;
+        checkBoxThreeValue = 1;
+      bool? checkBoxFourChecked = FourthTabCheckBoxFour.IsChecked;
+      if (!checkBoxFourChecked.GetValueOrDefault() ? false : checkBoxFourChecked.HasValue)
+        checkBoxFourValue = 0;
       else
-        num7 = 1;
-      bool? isChecked8 = RecurseCheckBox.IsChecked;
-      if (!isChecked8.GetValueOrDefault() ? false : isChecked8.HasValue)
-        num8 = 0;
+        checkBoxFourValue = 1;
+      bool? recurseChecked = RecurseCheckBox.IsChecked;
+      if (!recurseChecked.GetValueOrDefault() ? false : recurseChecked.HasValue)
+        recurseValue = 0;
       else
-        num8 = 1;
+        recurseValue = 1;
       // Of the last three radios, the checked one sets its own value to 0 and the other two to 1.
       // For example, radio five gives 1, 0, 1. If none is checked, all three stay 0.
-      bool? isChecked9 = FourthTabRadioFour.IsChecked;
-      if (!isChecked9.GetValueOrDefault() ? false : isChecked9.HasValue)
+      bool? radioFourChecked = FourthTabRadioFour.IsChecked;
+      if (!radioFourChecked.GetValueOrDefault() ? false : radioFourChecked.HasValue)
       {
-        num9 = 0;
-        num10 = 1;
-        num11 = 1;
+        radioFourValue = 0;
+        radioFiveValue = 1;
+        radioSixValue = 1;
       }
-      bool? isChecked10 = FourthTabRadioFive.IsChecked;
-      if (!isChecked10.GetValueOrDefault() ? false : isChecked10.HasValue)
+      bool? radioFiveChecked = FourthTabRadioFive.IsChecked;
+      if (!radioFiveChecked.GetValueOrDefault() ? false : radioFiveChecked.HasValue)
       {
-        num9 = 1;
-        num10 = 0;
-        num11 = 1;
+        radioFourValue = 1;
+        radioFiveValue = 0;
+        radioSixValue = 1;
       }
-      bool? isChecked11 = FourthTabRadioSix.IsChecked;
-      if (!isChecked11.GetValueOrDefault() ? false : isChecked11.HasValue)
+      bool? radioSixChecked = FourthTabRadioSix.IsChecked;
+      if (!radioSixChecked.GetValueOrDefault() ? false : radioSixChecked.HasValue)
       {
-        num9 = 1;
-        num11 = 0;
-        num10 = 1;
+        radioFourValue = 1;
+        radioSixValue = 0;
+        radioFiveValue = 1;
       }
       // Only the first row matching the fixed row id is written.
       DataRow[] dataRowArray = OptionsTable.Select(StringTable.Get(1410805622) + rowId + StringTable.Get(1410805605));
       dataRowArray[0][StringTable.Get(1410805533)] = rowId;
       dataRowArray[0][StringTable.Get(1410805520)] = searchLocation;
       dataRowArray[0][StringTable.Get(1410805504)] = text;
-      dataRowArray[0][StringTable.Get(1410805553)] = num1;
-      dataRowArray[0][StringTable.Get(1410805538)] = num2;
-      dataRowArray[0][StringTable.Get(1410805716)] = num3;
-      dataRowArray[0][StringTable.Get(1410805700)] = num4;
-      dataRowArray[0][StringTable.Get(1410805744)] = num5;
-      dataRowArray[0][StringTable.Get(1410805662)] = num8;
-      dataRowArray[0][StringTable.Get(1410803845)] = num9;
-      dataRowArray[0][StringTable.Get(1410805695)] = num10;
-      dataRowArray[0][StringTable.Get(1410803895)] = num11;
-      dataRowArray[0][StringTable.Get(1410803807)] = num6;
-      dataRowArray[0][StringTable.Get(1410803793)] = num7;
+      dataRowArray[0][StringTable.Get(1410805553)] = checkBoxOneValue;
+      dataRowArray[0][StringTable.Get(1410805538)] = checkBoxTwoValue;
+      dataRowArray[0][StringTable.Get(1410805716)] = compactViewValue;
+      dataRowArray[0][StringTable.Get(1410805700)] = radioTwoValue;
+      dataRowArray[0][StringTable.Get(1410805744)] = radioThreeValue;
+      dataRowArray[0][StringTable.Get(1410805662)] = recurseValue;
+      dataRowArray[0][StringTable.Get(1410803845)] = radioFourValue;
+      dataRowArray[0][StringTable.Get(1410805695)] = radioFiveValue;
+      dataRowArray[0][StringTable.Get(1410803895)] = radioSixValue;
+      dataRowArray[0][StringTable.Get(1410803807)] = checkBoxThreeValue;
+      dataRowArray[0][StringTable.Get(1410803793)] = checkBoxFourValue;
       OptionsTable.AcceptChanges();
       OptionsTable.WriteXml(StringTable.Get(1410805464));
-      // The arguments are positional: num6 and num7 go to toFolder and checkExe, so changing their
-      // order changes which popup line shows which option.
-      this.ShowOptionsReport(searchLocation, FilterComboBox.Text, num1, num2, num3, num4, num5, num6, num7, num8, num9, num10, num11);
+      // The arguments are positional: checkBoxThreeValue and checkBoxFourValue go to toFolder
+      // and checkExe, so changing their order changes which popup line shows which option.
+      this.ShowOptionsReport(searchLocation, FilterComboBox.Text, checkBoxOneValue, checkBoxTwoValue, compactViewValue, radioTwoValue, radioThreeValue, checkBoxThreeValue, checkBoxFourValue, recurseValue, radioFourValue, radioFiveValue, radioSixValue);
       FadeStoryboard.Begin(this);
     }
 
@@ -697,17 +697,17 @@ namespace Concord
       int checkPDF,
       int toHTMPath)
     {
-      string currentOpt1 = this.GetStatusText(nameSubText);
-      string currentOpt2 = this.GetStatusText(rdBtn_searchDataFileSize);
-      string currentOpt3 = this.GetStatusText(checkFileCreationDate);
-      string currentOpt4 = this.GetStatusText(checkFileModifiedDate);
-      string currentOpt5 = this.GetStatusText(checkMultiple);
-      string currentOpt6 = this.GetStatusText(toFolder);
-      string currentOpt7 = this.GetStatusText(checkExe);
-      string currentOpt8 = this.GetStatusText(checkDoc);
-      string currentOpt9 = this.GetStatusText(checkPDFToDoc);
-      string currentOpt10 = this.GetStatusText(checkPDF);
-      string currentOpt11 = this.GetStatusText(toHTMPath);
+      string nameSubTextStatus = this.GetStatusText(nameSubText);
+      string searchDataFileSizeStatus = this.GetStatusText(rdBtn_searchDataFileSize);
+      string fileCreationDateStatus = this.GetStatusText(checkFileCreationDate);
+      string fileModifiedDateStatus = this.GetStatusText(checkFileModifiedDate);
+      string multipleStatus = this.GetStatusText(checkMultiple);
+      string toFolderStatus = this.GetStatusText(toFolder);
+      string exeStatus = this.GetStatusText(checkExe);
+      string docStatus = this.GetStatusText(checkDoc);
+      string pdfToDocStatus = this.GetStatusText(checkPDFToDoc);
+      string pdfStatus = this.GetStatusText(checkPDF);
+      string htmPathStatus = this.GetStatusText(toHTMPath);
       // All fourteen lines are emptied first because Inlines are appended, and reopening the popup
       // would otherwise repeat lines.
       FourthTabPopupTextOne.Text = string.Empty;
@@ -730,129 +730,129 @@ namespace Concord
       FourthTabPopupTextTwo.Inlines.Add(new Bold(new Run(DirPath)));
       FourthTabPopupTextThree.Inlines.Add(new Run(StringTable.Get(1410807787)));
       FourthTabPopupTextThree.Inlines.Add(new Bold(new Run(FileNameText)));
-      Run run1 = new Run(StringTable.Get(1410808866));
-      Run run2 = new Run(currentOpt1);
-      if (currentOpt1 == StringTable.Get(1410809027))
+      Run lineFourCaption = new Run(StringTable.Get(1410808866));
+      Run lineFourValue = new Run(nameSubTextStatus);
+      if (nameSubTextStatus == StringTable.Get(1410809027))
       {
-        run2.Foreground = Brushes.Green;
-        run2.FontWeight = FontWeights.Bold;
+        lineFourValue.Foreground = Brushes.Green;
+        lineFourValue.FontWeight = FontWeights.Bold;
       }
       else
-        run2.Foreground = Brushes.Red;
-      FourthTabPopupTextFour.Inlines.Add(run1);
-      FourthTabPopupTextFour.Inlines.Add(run2);
-      Run run3 = new Run(StringTable.Get(1410809082));
-      Run run4 = new Run(currentOpt2);
-      if (currentOpt2 == StringTable.Get(1410809027))
+        lineFourValue.Foreground = Brushes.Red;
+      FourthTabPopupTextFour.Inlines.Add(lineFourCaption);
+      FourthTabPopupTextFour.Inlines.Add(lineFourValue);
+      Run lineFiveCaption = new Run(StringTable.Get(1410809082));
+      Run lineFiveValue = new Run(searchDataFileSizeStatus);
+      if (searchDataFileSizeStatus == StringTable.Get(1410809027))
       {
-        run4.Foreground = Brushes.Green;
-        run4.FontWeight = FontWeights.Bold;
+        lineFiveValue.Foreground = Brushes.Green;
+        lineFiveValue.FontWeight = FontWeights.Bold;
       }
       else
-        run4.Foreground = Brushes.Red;
-      FourthTabPopupTextFive.Inlines.Add(run3);
-      FourthTabPopupTextFive.Inlines.Add(run4);
-      Run run5 = new Run(StringTable.Get(1410808983));
-      Run run6 = new Run(currentOpt3);
-      if (currentOpt3 == StringTable.Get(1410809027))
+        lineFiveValue.Foreground = Brushes.Red;
+      FourthTabPopupTextFive.Inlines.Add(lineFiveCaption);
+      FourthTabPopupTextFive.Inlines.Add(lineFiveValue);
+      Run lineSixCaption = new Run(StringTable.Get(1410808983));
+      Run lineSixValue = new Run(fileCreationDateStatus);
+      if (fileCreationDateStatus == StringTable.Get(1410809027))
       {
-        run6.Foreground = Brushes.Green;
-        run6.FontWeight = FontWeights.Bold;
+        lineSixValue.Foreground = Brushes.Green;
+        lineSixValue.FontWeight = FontWeights.Bold;
       }
       else
-        run6.Foreground = Brushes.Red;
-      FourthTabPopupTextSix.Inlines.Add(run5);
-      FourthTabPopupTextSix.Inlines.Add(run6);
-      Run run7 = new Run(StringTable.Get(1410809016));
-      Run run8 = new Run(currentOpt4);
-      if (currentOpt4 == StringTable.Get(1410809027))
+        lineSixValue.Foreground = Brushes.Red;
+      FourthTabPopupTextSix.Inlines.Add(lineSixCaption);
+      FourthTabPopupTextSix.Inlines.Add(lineSixValue);
+      Run lineSevenCaption = new Run(StringTable.Get(1410809016));
+      Run lineSevenValue = new Run(fileModifiedDateStatus);
+      if (fileModifiedDateStatus == StringTable.Get(1410809027))
       {
-        run8.Foreground = Brushes.Green;
-        run8.FontWeight = FontWeights.Bold;
+        lineSevenValue.Foreground = Brushes.Green;
+        lineSevenValue.FontWeight = FontWeights.Bold;
       }
       else
-        run8.Foreground = Brushes.Red;
-      FourthTabPopupTextSeven.Inlines.Add(run7);
-      FourthTabPopupTextSeven.Inlines.Add(run8);
-      Run run9 = new Run(StringTable.Get(1410809179));
-      Run run10 = new Run(currentOpt5);
-      if (currentOpt5 == StringTable.Get(1410809027))
+        lineSevenValue.Foreground = Brushes.Red;
+      FourthTabPopupTextSeven.Inlines.Add(lineSevenCaption);
+      FourthTabPopupTextSeven.Inlines.Add(lineSevenValue);
+      Run lineEightCaption = new Run(StringTable.Get(1410809179));
+      Run lineEightValue = new Run(multipleStatus);
+      if (multipleStatus == StringTable.Get(1410809027))
       {
-        run10.Foreground = Brushes.Green;
-        run10.FontWeight = FontWeights.Bold;
+        lineEightValue.Foreground = Brushes.Green;
+        lineEightValue.FontWeight = FontWeights.Bold;
       }
       else
-        run10.Foreground = Brushes.Red;
-      FourthTabPopupTextEight.Inlines.Add(run9);
-      FourthTabPopupTextEight.Inlines.Add(run10);
-      Run run11 = new Run(StringTable.Get(1410809213));
+        lineEightValue.Foreground = Brushes.Red;
+      FourthTabPopupTextEight.Inlines.Add(lineEightCaption);
+      FourthTabPopupTextEight.Inlines.Add(lineEightValue);
+      Run lineNineCaption = new Run(StringTable.Get(1410809213));
       // This line shows the eighth value, and lines ten and eleven show the sixth and seventh, so
       // the popup order differs from the parameter order.
-      Run run12 = new Run(currentOpt8);
-      if (currentOpt8 == StringTable.Get(1410809027))
+      Run lineNineValue = new Run(docStatus);
+      if (docStatus == StringTable.Get(1410809027))
       {
-        run12.Foreground = Brushes.Green;
-        run12.FontWeight = FontWeights.Bold;
+        lineNineValue.Foreground = Brushes.Green;
+        lineNineValue.FontWeight = FontWeights.Bold;
       }
       else
-        run12.Foreground = Brushes.Red;
-      FourthTabPopupTextNine.Inlines.Add(run11);
-      FourthTabPopupTextNine.Inlines.Add(run12);
-      Run run13 = new Run(StringTable.Get(1410809119));
-      Run run14 = new Run(currentOpt6);
-      if (currentOpt6 == StringTable.Get(1410809027))
+        lineNineValue.Foreground = Brushes.Red;
+      FourthTabPopupTextNine.Inlines.Add(lineNineCaption);
+      FourthTabPopupTextNine.Inlines.Add(lineNineValue);
+      Run lineTenCaption = new Run(StringTable.Get(1410809119));
+      Run lineTenValue = new Run(toFolderStatus);
+      if (toFolderStatus == StringTable.Get(1410809027))
       {
-        run14.Foreground = Brushes.Green;
-        run14.FontWeight = FontWeights.Bold;
+        lineTenValue.Foreground = Brushes.Green;
+        lineTenValue.FontWeight = FontWeights.Bold;
       }
       else
-        run14.Foreground = Brushes.Red;
-      FourthTabPopupTextTen.Inlines.Add(run13);
-      FourthTabPopupTextTen.Inlines.Add(run14);
-      Run run15 = new Run(StringTable.Get(1410809097));
-      Run run16 = new Run(currentOpt7);
-      if (currentOpt7 == StringTable.Get(1410809027))
+        lineTenValue.Foreground = Brushes.Red;
+      FourthTabPopupTextTen.Inlines.Add(lineTenCaption);
+      FourthTabPopupTextTen.Inlines.Add(lineTenValue);
+      Run lineElevenCaption = new Run(StringTable.Get(1410809097));
+      Run lineElevenValue = new Run(exeStatus);
+      if (exeStatus == StringTable.Get(1410809027))
       {
-        run16.Foreground = Brushes.Green;
-        run16.FontWeight = FontWeights.Bold;
+        lineElevenValue.Foreground = Brushes.Green;
+        lineElevenValue.FontWeight = FontWeights.Bold;
       }
       else
-        run16.Foreground = Brushes.Red;
-      FourthTabPopupTextEleven.Inlines.Add(run15);
-      FourthTabPopupTextEleven.Inlines.Add(run16);
-      Run run17 = new Run(StringTable.Get(1410809138));
-      Run run18 = new Run(currentOpt9);
-      if (currentOpt9 == StringTable.Get(1410809027))
+        lineElevenValue.Foreground = Brushes.Red;
+      FourthTabPopupTextEleven.Inlines.Add(lineElevenCaption);
+      FourthTabPopupTextEleven.Inlines.Add(lineElevenValue);
+      Run lineTwelveCaption = new Run(StringTable.Get(1410809138));
+      Run lineTwelveValue = new Run(pdfToDocStatus);
+      if (pdfToDocStatus == StringTable.Get(1410809027))
       {
-        run18.Foreground = Brushes.Green;
-        run18.FontWeight = FontWeights.Bold;
+        lineTwelveValue.Foreground = Brushes.Green;
+        lineTwelveValue.FontWeight = FontWeights.Bold;
       }
       else
-        run18.Foreground = Brushes.Red;
-      FourthTabPopupTextTwelve.Inlines.Add(run17);
-      FourthTabPopupTextTwelve.Inlines.Add(run18);
-      Run run19 = new Run(StringTable.Get(1410809311));
-      Run run20 = new Run(currentOpt10);
-      if (currentOpt10 == StringTable.Get(1410809027))
+        lineTwelveValue.Foreground = Brushes.Red;
+      FourthTabPopupTextTwelve.Inlines.Add(lineTwelveCaption);
+      FourthTabPopupTextTwelve.Inlines.Add(lineTwelveValue);
+      Run lineThirteenCaption = new Run(StringTable.Get(1410809311));
+      Run lineThirteenValue = new Run(pdfStatus);
+      if (pdfStatus == StringTable.Get(1410809027))
       {
-        run20.Foreground = Brushes.Green;
-        run20.FontWeight = FontWeights.Bold;
+        lineThirteenValue.Foreground = Brushes.Green;
+        lineThirteenValue.FontWeight = FontWeights.Bold;
       }
       else
-        run20.Foreground = Brushes.Red;
-      FourthTabPopupTextThirteen.Inlines.Add(run19);
-      FourthTabPopupTextThirteen.Inlines.Add(run20);
-      Run run21 = new Run(StringTable.Get(1410809290));
-      Run run22 = new Run(currentOpt11);
-      if (currentOpt11 == StringTable.Get(1410809027))
+        lineThirteenValue.Foreground = Brushes.Red;
+      FourthTabPopupTextThirteen.Inlines.Add(lineThirteenCaption);
+      FourthTabPopupTextThirteen.Inlines.Add(lineThirteenValue);
+      Run lineFourteenCaption = new Run(StringTable.Get(1410809290));
+      Run lineFourteenValue = new Run(htmPathStatus);
+      if (htmPathStatus == StringTable.Get(1410809027))
       {
-        run22.Foreground = Brushes.Green;
-        run22.FontWeight = FontWeights.Bold;
+        lineFourteenValue.Foreground = Brushes.Green;
+        lineFourteenValue.FontWeight = FontWeights.Bold;
       }
       else
-        run22.Foreground = Brushes.Red;
-      FourthTabPopupTextFourteen.Inlines.Add(run21);
-      FourthTabPopupTextFourteen.Inlines.Add(run22);
+        lineFourteenValue.Foreground = Brushes.Red;
+      FourthTabPopupTextFourteen.Inlines.Add(lineFourteenCaption);
+      FourthTabPopupTextFourteen.Inlines.Add(lineFourteenValue);
       // The popup opens with the window faded and the two bottom buttons hidden.
       FourthTabPopup.IsOpen = true;
       this.FadeOut();
