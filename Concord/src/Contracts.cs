@@ -285,15 +285,15 @@ internal sealed class ResourceTables
 
 	internal static System.Collections.Generic.Dictionary<string, int> NameIndexOne;
 
-	internal static System.Collections.Generic.Dictionary<string, int> NameIndexTwo;
+	internal static System.Collections.Generic.Dictionary<string, int> ShowCategoryIndex;
 
 	internal static System.Collections.Generic.Dictionary<string, int> NameIndexThree;
 
-	internal static System.Collections.Generic.Dictionary<string, int> NameIndexFour;
+	internal static System.Collections.Generic.Dictionary<string, int> ButtonLabelIndex;
 
-	internal static System.Collections.Generic.Dictionary<string, int> NameIndexFive;
+	internal static System.Collections.Generic.Dictionary<string, int> GroupBackgroundIndex;
 
-	internal static System.Collections.Generic.Dictionary<string, int> NameIndexSix;
+	internal static System.Collections.Generic.Dictionary<string, int> GroupColorIndex;
 
 	internal static System.Collections.Generic.Dictionary<string, int> NameIndexSeven;
 

@@ -44,8 +44,9 @@ namespace Concord {
                 ItemCache.SelectLinkName(row[4].ToString());
             }
             // The title shown in box two depends on three mode flags, and the blocks run in this
-            // order. A later block overwrites an earlier one. When ShortcutDropped is true and both ProgramDropped and TextDropped
-            // are false, the text set here is replaced by the bare file name below.
+            // order. A later block overwrites an earlier one. When ShortcutDropped is true and both
+            // ProgramDropped and TextDropped are false, the text set here is replaced by the bare
+            // file name below.
             if (PageRanges.ProgramDropped() || PageRanges.ShortcutDropped())
             {
                 ExpanderTextBoxTwo.Text = ItemCache.EntryName();
@@ -190,8 +191,8 @@ namespace Concord {
             if ((s = tview) != null) {
                 // The lookup table is built once, on first use, and is shared through
                 // ResourceTables. Its index order must stay aligned with the case groups below.
-                if (ResourceTables.NameIndexFour == null) {
-                    ResourceTables.NameIndexFour = new System.Collections.Generic.Dictionary<string, int>(18) {
+                if (ResourceTables.ButtonLabelIndex == null) {
+                    ResourceTables.ButtonLabelIndex = new System.Collections.Generic.Dictionary<string, int>(18) {
                             {StringTable.mn(1410802779), 0},
                             {StringTable.mn(1410802767), 1},
                             {StringTable.mn(1410802755), 2},
@@ -212,7 +213,7 @@ namespace Concord {
                             {StringTable.mn(1410802871), 17},};
                 }
                 int index;
-                if (ResourceTables.NameIndexFour.TryGetValue(s, out index)) {
+                if (ResourceTables.ButtonLabelIndex.TryGetValue(s, out index)) {
                     switch (index) {
                         case 0:
                         case 1:
@@ -274,11 +275,11 @@ namespace Concord {
             System.Windows.Media.Brush brushwh = (System.Windows.Media.Brush)convwh.ConvertFrom(StringTable.mn(1410805829));
             string s;
             if ((s = tview) != null) {
-                // This table maps the same 18 names as NameIndexFour but in a different order.
+                // This table maps the same 18 names as ButtonLabelIndex but in a different order.
                 // Indices 0-5 hold the first-position name of each group, 6-11 the second, and
                 // 12-17 the third. The case ranges below rely on that layout.
-                if (ResourceTables.NameIndexFive == null) {
-                    ResourceTables.NameIndexFive = new System.Collections.Generic.Dictionary<string, int>(18) {
+                if (ResourceTables.GroupBackgroundIndex == null) {
+                    ResourceTables.GroupBackgroundIndex = new System.Collections.Generic.Dictionary<string, int>(18) {
                             {StringTable.mn(1410802779), 0},
                             {StringTable.mn(1410802807), 1},
                             {StringTable.mn(1410802706), 2},
@@ -299,7 +300,7 @@ namespace Concord {
                             {StringTable.mn(1410802871), 17},};
                 }
                 int index;
-                if (ResourceTables.NameIndexFive.TryGetValue(s, out index)) {
+                if (ResourceTables.GroupBackgroundIndex.TryGetValue(s, out index)) {
                     switch (index) {
                         case 0:
                         case 1:
@@ -364,8 +365,8 @@ namespace Concord {
         /// </summary>
         private void OnFileDropped(object sender, System.Windows.DragEventArgs e) {
             AppSettings.DropImport(true);
-            // The view switches to the second tab only when DropImport is true, SearchImport is false and the pin
-            // checkbox is unchecked.
+            // The view switches to the second tab only when DropImport is true, SearchImport is
+            // false and the pin checkbox is unchecked.
             if (AppSettings.DropImport() == true && AppSettings.SearchImport() == false)
             {
                 if (PinCheckBox.IsChecked == false)
@@ -386,7 +387,8 @@ namespace Concord {
         /// <summary>
         /// Clearing the input works differently depending on the pin checkbox. When it is pinned,
         /// the filter is cleared with an empty string and the result tabs are disabled. When it is
-        /// not pinned, the category last stored through AppSettings.CurrentCategory is shown and filtered again.
+        /// not pinned, the category last stored through AppSettings.CurrentCategory is shown and
+        /// filtered again.
         /// </summary>
         private void ClearInputAndReset(object sender, System.Windows.RoutedEventArgs e) {
             SearchBox.Text = string.Empty;
@@ -569,17 +571,17 @@ namespace Concord {
         
         /// <summary>
         /// Paints the button, filters by the category's name, and stores that name through
-        /// AppSettings.CurrentCategory so that ClearInputAndReset and later searches restore it. A null name or
-        /// an unknown name falls back to filtering by the first category, without painting the
-        /// button and without storing anything.
+        /// AppSettings.CurrentCategory so that ClearInputAndReset and later searches restore it.
+        /// A null name or an unknown name falls back to filtering by the first category, without
+        /// painting the button and without storing anything.
         /// </summary>
         private void ApplyGroupColor(System.Windows.Controls.Button button, string group, System.Windows.Media.Brush brush) {
             string s;
             if ((s = group) != null) {
-                // Same name-to-index order as NameIndexFour. Each case filters by, and stores, the
+                // Same name-to-index order as ButtonLabelIndex. Each case filters by, and stores, the
                 // name at its own index.
-                if (ResourceTables.NameIndexSix == null) {
-                    ResourceTables.NameIndexSix = new System.Collections.Generic.Dictionary<string, int>(18) {
+                if (ResourceTables.GroupColorIndex == null) {
+                    ResourceTables.GroupColorIndex = new System.Collections.Generic.Dictionary<string, int>(18) {
                             {StringTable.mn(1410802779), 0},
                             {StringTable.mn(1410802767), 1},
                             {StringTable.mn(1410802755), 2},
@@ -600,7 +602,7 @@ namespace Concord {
                             {StringTable.mn(1410802871), 17},};
                 }
                 int i;
-                if (ResourceTables.NameIndexSix.TryGetValue(s, out i)) {
+                if (ResourceTables.GroupColorIndex.TryGetValue(s, out i)) {
                     switch (i) {
                         case 0:
                             button.Background = brush;
@@ -703,9 +705,9 @@ namespace Concord {
         
         /// <summary>
         /// Each handler in this series fills one system-information list. The old collection is
-        /// cleared and then replaced with a fresh one from SystemInfoLists, and the list is bound to the new
-        /// collection. The placeholder button is swapped for the list border only when at least one
-        /// item came back. An empty result leaves the button visible.
+        /// cleared and then replaced with a fresh one from SystemInfoLists, and the list is bound
+        /// to the new collection. The placeholder button is swapped for the list border only when
+        /// at least one item came back. An empty result leaves the button visible.
         /// </summary>
         private void PopulateList01(object sender, System.Windows.RoutedEventArgs e) {
             LabelsEleven.Clear();

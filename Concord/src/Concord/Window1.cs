@@ -200,9 +200,9 @@ namespace Concord {
                                 }
                             }
                         }
-                        // isKnown is not reset at the top of each pass. If ReadDroppedFiles() is false, the
-                        // item is counted using the previous item's result, or false for the first
-                        // item.
+                        // isKnown is not reset at the top of each pass. If ReadDroppedFiles() is false,
+                        // the item is counted using the previous item's result, or false for the
+                        // first item.
                         if (isKnown == true) {
                             knownCount = knownCount + 1;
                         }

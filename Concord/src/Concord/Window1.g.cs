@@ -429,7 +429,7 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
         int index = -1;
         if (name != null)
         {
-            if (ResourceTables.NameIndexTwo == null)
+            if (ResourceTables.ShowCategoryIndex == null)
             {
                 System.Collections.Generic.Dictionary<string, int> names = new System.Collections.Generic.Dictionary<string, int>(18);
                 names.Add(StringTable.mn(1410802779), 0);
@@ -450,10 +450,10 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
                 names.Add(StringTable.mn(1410802833), 15);
                 names.Add(StringTable.mn(1410802822), 16);
                 names.Add(StringTable.mn(1410802871), 17);
-                ResourceTables.NameIndexTwo = names;
+                ResourceTables.ShowCategoryIndex = names;
             }
 
-            if (!ResourceTables.NameIndexTwo.TryGetValue(name, out index))
+            if (!ResourceTables.ShowCategoryIndex.TryGetValue(name, out index))
             {
                 index = -1;
             }
