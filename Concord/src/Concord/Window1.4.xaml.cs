@@ -131,9 +131,9 @@ namespace Concord {
 
         /// <summary>
         /// Display name of the catalogue row whose path is the key; the sibling of
-        /// LookupColumnValue, which reads the category.
+        /// LookupEntryCategory, which reads the category.
         /// </summary>
-        private static string LookupFieldValue(string key, DataTable table) {
+        private static string LookupEntryName(string key, DataTable table) {
             string value = string.Empty;
             DataView view = new DataView(table);
             if (key.Contains(StringTable.mn(1410805605))) {
@@ -194,7 +194,7 @@ namespace Concord {
         }
 
         // The same, and the entry becomes the selection.
-        private object HitTestListItemAlt(ListBox listBox, Point point) {
+        private object SelectListItemAt(ListBox listBox, Point point) {
             object item = HitTestListItem(listBox, point);
             if (item != null) {
                 listBox.SelectedItem = item;
@@ -253,7 +253,7 @@ namespace Concord {
                     directoryCount = directoryCount + 1;
                 }
                 if (DataTableHelpers.RowExists(path, CatalogueTable)) {
-                    knownFiles.Rows.Add(path, LookupFieldValue(path, CatalogueTable), version, path, FileHelpers.GetFileName(path), Concord.Window1.LookupColumnValue(path, CatalogueTable));
+                    knownFiles.Rows.Add(path, LookupEntryName(path, CatalogueTable), version, path, FileHelpers.GetFileName(path), Concord.Window1.LookupEntryCategory(path, CatalogueTable));
                 } else {
                     newFiles.Rows.Add(path, System.IO.Path.GetFileNameWithoutExtension(path), version, path, FileHelpers.GetFileName(path), string.Empty);
                 }
@@ -325,7 +325,7 @@ namespace Concord {
                 OnTitleBarMouseDown(sender, e);
                 return;
             }
-            DataRowView item = HitTestListItemAlt(listBox, e.GetPosition(listBox)) as DataRowView;
+            DataRowView item = SelectListItemAt(listBox, e.GetPosition(listBox)) as DataRowView;
             if (item == null) {
                 return;
             }

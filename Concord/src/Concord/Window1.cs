@@ -19,7 +19,7 @@ namespace Concord {
         /// is pasted straight into a DataView RowFilter expression, so its quoting has to be
         /// neutralised first.
         /// </summary>
-        private static string LookupColumnValue(string key, System.Data.DataTable table) {
+        private static string LookupEntryCategory(string key, System.Data.DataTable table) {
             string value = string.Empty;
             System.Data.DataView view = new System.Data.DataView(table);
             // A key containing the filter's closing token would end the literal early and break
@@ -95,8 +95,8 @@ namespace Concord {
                     version = StringTable.mn(1410805169);
                     fileName = path;
                     if (isKnown == true) {
-                        displayName = LookupFieldValue(path, CatalogueTable);
-                        category = Concord.Window1.LookupColumnValue(path, CatalogueTable);
+                        displayName = LookupEntryName(path, CatalogueTable);
+                        category = Concord.Window1.LookupEntryCategory(path, CatalogueTable);
                         knownFiles.Rows.Add(path, displayName, version, path, fileName, category);
                     } else {
                         displayName = path;
@@ -139,8 +139,8 @@ namespace Concord {
                                 version = FileHelpers.GetFileVersion(path);
                                 fileName = FileHelpers.GetFileName(path);
                                 if (isKnown == true) {
-                                    displayName = LookupFieldValue(path, CatalogueTable);
-                                    category = Concord.Window1.LookupColumnValue(path, CatalogueTable);
+                                    displayName = LookupEntryName(path, CatalogueTable);
+                                    category = Concord.Window1.LookupEntryCategory(path, CatalogueTable);
                                     knownFiles.Rows.Add(path, displayName, version, path, fileName, category);
                                 } else {
                                     displayName = System.IO.Path.GetFileNameWithoutExtension(path);
@@ -169,8 +169,8 @@ namespace Concord {
                                 // The null check comes after shortcut has already been
                                 // dereferenced above, so it never changes the outcome here.
                                 if (isKnown == true && shortcut != null) {
-                                    displayName = LookupFieldValue(path, CatalogueTable);
-                                    category = Concord.Window1.LookupColumnValue(path, CatalogueTable);
+                                    displayName = LookupEntryName(path, CatalogueTable);
+                                    category = Concord.Window1.LookupEntryCategory(path, CatalogueTable);
                                     knownFiles.Rows.Add(path, displayName, version, path, fileName, category);
                                 }
                                 if (isKnown == false && shortcut != null) {
@@ -190,8 +190,8 @@ namespace Concord {
                                     if (path.ToUpper().Contains(StringTable.mn(1410806092))) {
                                         displayName = path;
                                     } else {
-                                        displayName = LookupFieldValue(path, CatalogueTable);
-                                        category = Concord.Window1.LookupColumnValue(path, CatalogueTable);
+                                        displayName = LookupEntryName(path, CatalogueTable);
+                                        category = Concord.Window1.LookupEntryCategory(path, CatalogueTable);
                                     }
                                     knownFiles.Rows.Add(path, displayName, version, path, fileName, category);
                                 } else {

@@ -530,7 +530,7 @@ namespace Concord
     {
       string theSearchString = string.Empty;
       System.Windows.Controls.ListBox listBox = (System.Windows.Controls.ListBox) sender;
-      HitTestListItemAlt(listBox, e.GetPosition(listBox));
+      SelectListItemAt(listBox, e.GetPosition(listBox));
       foreach (DataRowView selectedItem in ScanResultsList.SelectedItems)
       {
         if (SessionState.ResultsFromDrop() || SessionState.ResultsFromSearch())
