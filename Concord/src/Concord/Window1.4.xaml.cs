@@ -19,7 +19,7 @@ namespace Concord {
         private DataView FoundItemsView = new DataView();
         private System.ComponentModel.BackgroundWorker FileWorker = new System.ComponentModel.BackgroundWorker();
         // Set when the user cancels the folder search.
-        private bool IsBusy;
+        private bool SearchCancelled;
         // The licence flag: without a licence the list keeps its first five rows.
         private new bool IsLoaded;
         private LicenceManager SearchState;

@@ -684,7 +684,7 @@ namespace Concord {
             // CancelAsync only requests cancellation. The worker must check CancellationPending
             // itself, and the UI is reset here without waiting for it to stop.
             this.FileWorker.CancelAsync();
-            this.IsBusy = true;
+            this.SearchCancelled = true;
             this.ScanPauseButton.IsEnabled = false;
             this.NextButton.IsEnabled = false;
             this.NextButton.Foreground = System.Windows.Media.Brushes.Gray;

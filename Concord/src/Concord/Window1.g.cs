@@ -861,10 +861,10 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
         CancelButton.Visibility = System.Windows.Visibility.Visible;
         FileWorker.CancelAsync();
 
-        if (IsBusy)
+        if (SearchCancelled)
         {
             ScanProgressBar.Visibility = System.Windows.Visibility.Collapsed;
-            IsBusy = false;
+            SearchCancelled = false;
         }
         else
         {

@@ -341,19 +341,19 @@ namespace Concord
       // Drop targets are hidden before the table is changed, so they are gone even if the update
       // below throws.
       HideDropTargets();
-      string SeletedSite = MainTabButtonOne.Content.ToString();
-      string binaryContent = ConfigHost.StringToBinary(SeletedSite);
+      string targetCategory = MainTabButtonOne.Content.ToString();
+      string binaryContent = ConfigHost.StringToBinary(targetCategory);
       DataRow[] dataRowArray = CatalogueTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
       dataRowArray[0][StringTable.Get(1410803909)] = selectedName;
       dataRowArray[0][StringTable.Get(1410803958)] = binaryContent;
-      dataRowArray[0][StringTable.Get(1410803942)] = SeletedSite;
+      dataRowArray[0][StringTable.Get(1410803942)] = targetCategory;
       dataRowArray[0][StringTable.Get(1410803859)] = 0;
       CatalogueTable.AcceptChanges();
       CatalogueTable.WriteXml(StringTable.Get(1410805153));
       // Category colours are reset first, then the target group is coloured and searched.
       ResetCategoryColors();
-      SetGroupBackgrounds(SeletedSite);
-      RunSearch(SeletedSite);
+      SetGroupBackgrounds(targetCategory);
+      RunSearch(targetCategory);
     }
 
     private void AddSecondItemOnDrop(object sender, DragEventArgs e)
@@ -361,18 +361,18 @@ namespace Concord
       string selectedId = SessionState.GetSelectedId();
       string selectedName = SessionState.GetSelectedName();
       HideDropTargets();
-      string SeletedSite = MainTabButtonTwo.Content.ToString();
-      string binaryContent = ConfigHost.StringToBinary(SeletedSite);
+      string targetCategory = MainTabButtonTwo.Content.ToString();
+      string binaryContent = ConfigHost.StringToBinary(targetCategory);
       DataRow[] dataRowArray = CatalogueTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
       dataRowArray[0][StringTable.Get(1410803909)] = selectedName;
       dataRowArray[0][StringTable.Get(1410803958)] = binaryContent;
-      dataRowArray[0][StringTable.Get(1410803942)] = SeletedSite;
+      dataRowArray[0][StringTable.Get(1410803942)] = targetCategory;
       dataRowArray[0][StringTable.Get(1410803859)] = 0;
       CatalogueTable.AcceptChanges();
       CatalogueTable.WriteXml(StringTable.Get(1410805153));
       ResetCategoryColors();
-      SetGroupBackgrounds(SeletedSite);
-      RunSearch(SeletedSite);
+      SetGroupBackgrounds(targetCategory);
+      RunSearch(targetCategory);
     }
 
     private void AddThirdItemOnDrop(object sender, DragEventArgs e)
@@ -380,18 +380,18 @@ namespace Concord
       string selectedId = SessionState.GetSelectedId();
       string selectedName = SessionState.GetSelectedName();
       HideDropTargets();
-      string SeletedSite = MainTabButtonThree.Content.ToString();
-      string binaryContent = ConfigHost.StringToBinary(SeletedSite);
+      string targetCategory = MainTabButtonThree.Content.ToString();
+      string binaryContent = ConfigHost.StringToBinary(targetCategory);
       DataRow[] dataRowArray = CatalogueTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
       dataRowArray[0][StringTable.Get(1410803909)] = selectedName;
       dataRowArray[0][StringTable.Get(1410803958)] = binaryContent;
-      dataRowArray[0][StringTable.Get(1410803942)] = SeletedSite;
+      dataRowArray[0][StringTable.Get(1410803942)] = targetCategory;
       dataRowArray[0][StringTable.Get(1410803859)] = 0;
       CatalogueTable.AcceptChanges();
       CatalogueTable.WriteXml(StringTable.Get(1410805153));
       ResetCategoryColors();
-      SetGroupBackgrounds(SeletedSite);
-      RunSearch(SeletedSite);
+      SetGroupBackgrounds(targetCategory);
+      RunSearch(targetCategory);
     }
 
     private void HideDropTargets()
