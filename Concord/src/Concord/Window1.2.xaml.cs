@@ -950,29 +950,29 @@ namespace Concord {
         /// containing a marker, 2 rows are reported and 8 are written back.
         /// </summary>
         private void ExportMissingFilesReport(object sender, System.Windows.RoutedEventArgs e) {
-            System.Data.DataTable dt = new System.Data.DataTable();
-            dt.Columns.Add(StringTable.mn(1410807463), typeof(string));
-            dt.Columns.Add(StringTable.mn(1410807644), typeof(string));
+            System.Data.DataTable missingEntries = new System.Data.DataTable();
+            missingEntries.Columns.Add(StringTable.mn(1410807463), typeof(string));
+            missingEntries.Columns.Add(StringTable.mn(1410807644), typeof(string));
             string title = string.Empty;
-            string fp = string.Empty;
-            int cnt = 0;
+            string entryPath = string.Empty;
+            int removedCount = 0;
             System.Collections.Generic.List<System.Data.DataRow> toRemove = new System.Collections.Generic.List<System.Data.DataRow>();
             // Rows are only collected in this loop and removed after it, because removing rows
             // from a DataRowCollection while enumerating it throws InvalidOperationException.
             foreach (System.Data.DataRow dr in CatalogueTable.Rows)
             {
-                fp = string.Empty;
+                entryPath = string.Empty;
                 title = dr[StringTable.mn(1410803909)].ToString();
-                fp = dr[StringTable.mn(1410805203)].ToString();
-                if (!System.IO.File.Exists(fp))
+                entryPath = dr[StringTable.mn(1410805203)].ToString();
+                if (!System.IO.File.Exists(entryPath))
                 {
-                    if (!fp.Contains(StringTable.mn(1410808473)))
+                    if (!entryPath.Contains(StringTable.mn(1410808473)))
                     {
-                        if (!fp.Contains(StringTable.mn(1410808463)))
+                        if (!entryPath.Contains(StringTable.mn(1410808463)))
                         {
-                            dt.Rows.Add(fp, title);
+                            missingEntries.Rows.Add(entryPath, title);
                             toRemove.Add(dr);
-                            cnt += 1;
+                            removedCount += 1;
                         }
                     }
                 }
@@ -988,7 +988,7 @@ namespace Concord {
             // The search is refreshed before the summary opens, so the list no longer shows the
             // removed entries.
             this.RunSearch(AppSettings.CurrentCategory());
-            this.ShowResultsSummary(cnt, dt);
+            this.ShowResultsSummary(removedCount, missingEntries);
         }
         
         /// <summary>
