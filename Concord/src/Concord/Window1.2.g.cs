@@ -655,8 +655,7 @@ namespace Concord {
         [System.Diagnostics.DebuggerNonUserCodeAttribute()]
         [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Never)]
         void System.Windows.Markup.IComponentConnector.Connect(int connectionId, object target) {
-            int _u_ = connectionId;
-            switch (_u_)
+            switch (connectionId)
             {
             case 1:
             ((Concord.Window1)(target)).MouseLeftButtonDown += new System.Windows.Input.MouseButtonEventHandler(this.OnTitleBarMouseDown);

@@ -679,10 +679,8 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
             extensions = MessageLog.TypedExtension();
         }
 
-        string extensionList = extensions;
-
         // Split multiple extensions, e.g. *zip,*exe to *zip; *exe
-        string[] parts = extensionList.Split(new char[] { ',' });
+        string[] parts = extensions.Split(new char[] { ',' });
 
         // Collect patterns in collection
         System.Collections.Generic.List<string> patterns = new System.Collections.Generic.List<string>();
