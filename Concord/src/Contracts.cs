@@ -1,4 +1,4 @@
-// The library's interfaces and enums, moved here from Concord/Window1.3.xaml.cs so that the library builds apart from the window.
+// The licence library's interfaces and enums, and the window's category look-up tables.
 
 [System.Runtime.InteropServices.ComVisible(false)]
 public interface IIdentifierProvider
