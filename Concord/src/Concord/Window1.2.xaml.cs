@@ -710,9 +710,9 @@ namespace Concord {
         /// at least one item came back. An empty result leaves the button visible.
         /// </summary>
         private void PopulateList01(object sender, System.Windows.RoutedEventArgs e) {
-            LabelsEleven.Clear();
-            LabelsEleven = SystemInfoLists.ci();
-            ThirdTabListOne.ItemsSource = LabelsEleven;
+            ListOneItems.Clear();
+            ListOneItems = SystemInfoLists.ci();
+            ThirdTabListOne.ItemsSource = ListOneItems;
             ThirdTabListOne.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListOne.Items.Count > 0)
             {
@@ -722,9 +722,9 @@ namespace Concord {
         }
         
         private void PopulateList02(object sender, System.Windows.RoutedEventArgs e) {
-            LabelsThree.Clear();
-            LabelsThree = SystemInfoLists.ca();
-            ThirdTabListTwo.ItemsSource = LabelsThree;
+            ListTwoItems.Clear();
+            ListTwoItems = SystemInfoLists.ca();
+            ThirdTabListTwo.ItemsSource = ListTwoItems;
             ThirdTabListTwo.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListTwo.Items.Count > 0)
             {
@@ -734,9 +734,9 @@ namespace Concord {
         }
         
         private void PopulateList03(object sender, System.Windows.RoutedEventArgs e) {
-            LabelsFive.Clear();
-            LabelsFive = SystemInfoLists.cc();
-            ThirdTabListThree.ItemsSource = LabelsFive;
+            ListThreeItems.Clear();
+            ListThreeItems = SystemInfoLists.cc();
+            ThirdTabListThree.ItemsSource = ListThreeItems;
             ThirdTabListThree.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListThree.Items.Count > 0)
             {
@@ -746,9 +746,9 @@ namespace Concord {
         }
         
         private void PopulateList04(object sender, System.Windows.RoutedEventArgs e) {
-            LabelsFour.Clear();
-            LabelsFour = SystemInfoLists.cb();
-            ThirdTabListFour.ItemsSource = LabelsFour;
+            ListFourItems.Clear();
+            ListFourItems = SystemInfoLists.cb();
+            ThirdTabListFour.ItemsSource = ListFourItems;
             ThirdTabListFour.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListFour.Items.Count > 0)
             {
@@ -758,9 +758,9 @@ namespace Concord {
         }
         
         private void PopulateList05(object sender, System.Windows.RoutedEventArgs e) {
-            LabelsSix.Clear();
-            LabelsSix = SystemInfoLists.cd();
-            ThirdTabListFive.ItemsSource = LabelsSix;
+            ListFiveItems.Clear();
+            ListFiveItems = SystemInfoLists.cd();
+            ThirdTabListFive.ItemsSource = ListFiveItems;
             ThirdTabListFive.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListFive.Items.Count > 0)
             {
@@ -770,9 +770,9 @@ namespace Concord {
         }
         
         private void PopulateList06(object sender, System.Windows.RoutedEventArgs e) {
-            LabelsThirteen.Clear();
-            LabelsThirteen = SystemInfoLists.cj();
-            ThirdTabListSix.ItemsSource = LabelsThirteen;
+            ListSixItems.Clear();
+            ListSixItems = SystemInfoLists.cj();
+            ThirdTabListSix.ItemsSource = ListSixItems;
             ThirdTabListSix.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListSix.Items.Count > 0)
             {
@@ -782,9 +782,9 @@ namespace Concord {
         }
         
         private void PopulateList07(object sender, System.Windows.RoutedEventArgs e) {
-            LabelsTwelve.Clear();
-            LabelsTwelve = SystemInfoLists.ck();
-            ThirdTabListSeven.ItemsSource = LabelsTwelve;
+            ListSevenItems.Clear();
+            ListSevenItems = SystemInfoLists.ck();
+            ThirdTabListSeven.ItemsSource = ListSevenItems;
             ThirdTabListSeven.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListSeven.Items.Count > 0)
             {
@@ -799,12 +799,12 @@ namespace Concord {
         /// placeholder button is always replaced.
         /// </summary>
         private void PopulatePrefixedList(object sender, System.Windows.RoutedEventArgs e) {
-            LabelsTwo.Clear();
+            ListEightItems.Clear();
             string servicePack = string.Empty;
-            LabelsTwo = SystemInfoLists.bz();
+            ListEightItems = SystemInfoLists.bz();
             servicePack = GetWindowsServicePack();
-            LabelsTwo.Add(StringTable.mn(1410808310) + servicePack);
-            ThirdTabListEight.ItemsSource = LabelsTwo;
+            ListEightItems.Add(StringTable.mn(1410808310) + servicePack);
+            ThirdTabListEight.ItemsSource = ListEightItems;
             ThirdTabListEight.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListEight.Items.Count > 0)
             {
@@ -814,9 +814,9 @@ namespace Concord {
         }
         
         private void PopulateList09(object sender, System.Windows.RoutedEventArgs e) {
-            LabelsEight.Clear();
-            LabelsEight = SystemInfoLists.cf();
-            ThirdTabListNine.ItemsSource = LabelsEight;
+            ListNineItems.Clear();
+            ListNineItems = SystemInfoLists.cf();
+            ThirdTabListNine.ItemsSource = ListNineItems;
             ThirdTabListNine.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListNine.Items.Count > 0)
             {
@@ -826,9 +826,9 @@ namespace Concord {
         }
         
         private void PopulateList10(object sender, System.Windows.RoutedEventArgs e) {
-            LabelsTen.Clear();
-            LabelsTen = SystemInfoLists.ch();
-            ThirdTabListTen.ItemsSource = LabelsTen;
+            ListTenItems.Clear();
+            ListTenItems = SystemInfoLists.ch();
+            ThirdTabListTen.ItemsSource = ListTenItems;
             ThirdTabListTen.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListTen.Items.Count > 0)
             {
@@ -838,9 +838,9 @@ namespace Concord {
         }
         
         private void PopulateList11(object sender, System.Windows.RoutedEventArgs e) {
-            LabelsSeven.Clear();
-            LabelsSeven = SystemInfoLists.ce();
-            ThirdTabListEleven.ItemsSource = LabelsSeven;
+            ListElevenItems.Clear();
+            ListElevenItems = SystemInfoLists.ce();
+            ThirdTabListEleven.ItemsSource = ListElevenItems;
             ThirdTabListEleven.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListEleven.Items.Count > 0)
             {
@@ -850,9 +850,9 @@ namespace Concord {
         }
         
         private void PopulateList12(object sender, System.Windows.RoutedEventArgs e) {
-            LabelsNine.Clear();
-            LabelsNine = SystemInfoLists.cg();
-            ThirdTabListTwelve.ItemsSource = LabelsNine;
+            ListTwelveItems.Clear();
+            ListTwelveItems = SystemInfoLists.cg();
+            ThirdTabListTwelve.ItemsSource = ListTwelveItems;
             ThirdTabListTwelve.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListTwelve.Items.Count > 0)
             {

@@ -26,18 +26,18 @@ namespace Concord {
         private LicenceResult SortState;
         private ServiceResult FilterState;
         private System.Windows.Media.Animation.Storyboard FadeStoryboard = new System.Windows.Media.Animation.Storyboard();
-        private System.Collections.Generic.List<string> LabelsTwo = new System.Collections.Generic.List<string>();
-        private System.Collections.Generic.List<string> LabelsThree = new System.Collections.Generic.List<string>();
-        private System.Collections.Generic.List<string> LabelsFour = new System.Collections.Generic.List<string>();
-        private System.Collections.Generic.List<string> LabelsFive = new System.Collections.Generic.List<string>();
-        private System.Collections.Generic.List<string> LabelsSix = new System.Collections.Generic.List<string>();
-        private System.Collections.Generic.List<string> LabelsSeven = new System.Collections.Generic.List<string>();
-        private System.Collections.Generic.List<string> LabelsEight = new System.Collections.Generic.List<string>();
-        private System.Collections.Generic.List<string> LabelsNine = new System.Collections.Generic.List<string>();
-        private System.Collections.Generic.List<string> LabelsTen = new System.Collections.Generic.List<string>();
-        private System.Collections.Generic.List<string> LabelsEleven = new System.Collections.Generic.List<string>();
-        private System.Collections.Generic.List<string> LabelsTwelve = new System.Collections.Generic.List<string>();
-        private System.Collections.Generic.List<string> LabelsThirteen = new System.Collections.Generic.List<string>();
+        private System.Collections.Generic.List<string> ListEightItems = new System.Collections.Generic.List<string>();
+        private System.Collections.Generic.List<string> ListTwoItems = new System.Collections.Generic.List<string>();
+        private System.Collections.Generic.List<string> ListFourItems = new System.Collections.Generic.List<string>();
+        private System.Collections.Generic.List<string> ListThreeItems = new System.Collections.Generic.List<string>();
+        private System.Collections.Generic.List<string> ListFiveItems = new System.Collections.Generic.List<string>();
+        private System.Collections.Generic.List<string> ListElevenItems = new System.Collections.Generic.List<string>();
+        private System.Collections.Generic.List<string> ListNineItems = new System.Collections.Generic.List<string>();
+        private System.Collections.Generic.List<string> ListTwelveItems = new System.Collections.Generic.List<string>();
+        private System.Collections.Generic.List<string> ListTenItems = new System.Collections.Generic.List<string>();
+        private System.Collections.Generic.List<string> ListOneItems = new System.Collections.Generic.List<string>();
+        private System.Collections.Generic.List<string> ListSevenItems = new System.Collections.Generic.List<string>();
+        private System.Collections.Generic.List<string> ListSixItems = new System.Collections.Generic.List<string>();
 
         public Window1() {
             InitializeComponent();
