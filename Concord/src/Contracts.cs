@@ -1,4 +1,4 @@
-// The library's interfaces and enums, moved here from Concord/Window1.3.xaml.cs so that the library builds apart from the window.
+// The licence library's interfaces and enums, and the window's category look-up tables.
 
 [System.Runtime.InteropServices.ComVisible(false)]
 public interface IIdentifierProvider
@@ -285,15 +285,15 @@ internal sealed class ResourceTables
 
 	internal static System.Collections.Generic.Dictionary<string, int> NameIndexOne;
 
-	internal static System.Collections.Generic.Dictionary<string, int> NameIndexTwo;
+	internal static System.Collections.Generic.Dictionary<string, int> ShowCategoryIndex;
 
 	internal static System.Collections.Generic.Dictionary<string, int> NameIndexThree;
 
-	internal static System.Collections.Generic.Dictionary<string, int> NameIndexFour;
+	internal static System.Collections.Generic.Dictionary<string, int> ButtonLabelIndex;
 
-	internal static System.Collections.Generic.Dictionary<string, int> NameIndexFive;
+	internal static System.Collections.Generic.Dictionary<string, int> GroupBackgroundIndex;
 
-	internal static System.Collections.Generic.Dictionary<string, int> NameIndexSix;
+	internal static System.Collections.Generic.Dictionary<string, int> GroupColorIndex;
 
 	internal static System.Collections.Generic.Dictionary<string, int> NameIndexSeven;
 

@@ -17,9 +17,9 @@ namespace Concord {
             ExpanderTextBoxThree.Text = string.Empty;
             ExpanderTextBoxOne.Text = string.Empty;
             ExpanderTextBoxFour.Text = string.Empty;
-            ItemCache.fu(string.Empty);
-            ItemCache.fw(string.Empty);
-            ItemCache.fx(string.Empty);
+            ItemCache.EntryName(string.Empty);
+            ItemCache.EntryVersion(string.Empty);
+            ItemCache.EntryPath(string.Empty);
             ExpanderTwo.IsExpanded = false;
             ExpanderThree.IsExpanded = false;
             ExpanderTextBoxOne.FontWeight = System.Windows.FontWeights.Normal;
@@ -37,22 +37,23 @@ namespace Concord {
             // rows are selected, the last one wins.
             foreach (System.Data.DataRowView row in ExpanderListOne.SelectedItems)
             {
-                ItemCache.fy(row[0].ToString());
-                ItemCache.fu(row[1].ToString());
-                ItemCache.fw(row[2].ToString());
-                ItemCache.fx(row[3].ToString());
-                ItemCache.fv(row[4].ToString());
+                ItemCache.SelectedTarget(row[0].ToString());
+                ItemCache.EntryName(row[1].ToString());
+                ItemCache.EntryVersion(row[2].ToString());
+                ItemCache.EntryPath(row[3].ToString());
+                ItemCache.SelectLinkName(row[4].ToString());
             }
             // The title shown in box two depends on three mode flags, and the blocks run in this
-            // order. A later block overwrites an earlier one. When hp is true and both ho and hq
-            // are false, the text set here is replaced by the bare file name below.
-            if (PageRanges.ho() || PageRanges.hp())
+            // order. A later block overwrites an earlier one. When ShortcutDropped is true and both
+            // ProgramDropped and TextDropped are false, the text set here is replaced by the bare
+            // file name below.
+            if (PageRanges.ProgramDropped() || PageRanges.ShortcutDropped())
             {
-                ExpanderTextBoxTwo.Text = ItemCache.fu();
+                ExpanderTextBoxTwo.Text = ItemCache.EntryName();
             }
-            if (PageRanges.hq())
+            if (PageRanges.TextDropped())
             {
-                string title = ItemCache.fx();
+                string title = ItemCache.EntryPath();
                 // Substring(11, Length - 11) drops the first 11 characters and needs at least 11
                 // of them, otherwise it throws ArgumentOutOfRangeException. For example, a
                 // 20-character title becomes 9 characters.
@@ -69,29 +70,29 @@ namespace Concord {
                 }
                 ExpanderTextBoxTwo.Text = title;
             }
-            else if (!PageRanges.ho() && !PageRanges.hq())
+            else if (!PageRanges.ProgramDropped() && !PageRanges.TextDropped())
             {
-                string path = ItemCache.fx();
+                string path = ItemCache.EntryPath();
                 string title = string.Empty;
                 title = System.IO.Path.GetFileNameWithoutExtension(path);
                 ExpanderTextBoxTwo.Text = title;
             }
             // Boxes three and one show the raw cached values. Only box two gets a derived title.
-            ExpanderTextBoxThree.Text = ItemCache.fw();
-            ExpanderTextBoxOne.Text = ItemCache.fx();
+            ExpanderTextBoxThree.Text = ItemCache.EntryVersion();
+            ExpanderTextBoxOne.Text = ItemCache.EntryPath();
             string description = string.Empty;
             // The description is looked up from the cached value set from column 1, not from the
             // path in column 3.
-            description = FileHelpers.GetFileDescription(ItemCache.fu());
+            description = FileHelpers.GetFileDescription(ItemCache.EntryName());
             ExpanderTextBoxFour.Text = description;
             string filePath = string.Empty;
             string directory = string.Empty;
-            string extension = System.IO.Path.GetExtension(ItemCache.fx());
+            string extension = System.IO.Path.GetExtension(ItemCache.EntryPath());
             FileHelpers.GetCategoryName(extension);
-            filePath = ItemCache.fx();
-            directory = FileHelpers.GetDirectory(ItemCache.fx());
+            filePath = ItemCache.EntryPath();
+            directory = FileHelpers.GetDirectory(ItemCache.EntryPath());
             string fileName = string.Empty;
-            fileName = FileHelpers.GetFileName(ItemCache.fx());
+            fileName = FileHelpers.GetFileName(ItemCache.EntryPath());
             // The two launch checkboxes mirror each other through SetSecondCheckFromFirst and
             // SetFirstCheckFromSecond, so checking either one enables opening the target on
             // selection.
@@ -190,8 +191,8 @@ namespace Concord {
             if ((s = tview) != null) {
                 // The lookup table is built once, on first use, and is shared through
                 // ResourceTables. Its index order must stay aligned with the case groups below.
-                if (ResourceTables.NameIndexFour == null) {
-                    ResourceTables.NameIndexFour = new System.Collections.Generic.Dictionary<string, int>(18) {
+                if (ResourceTables.ButtonLabelIndex == null) {
+                    ResourceTables.ButtonLabelIndex = new System.Collections.Generic.Dictionary<string, int>(18) {
                             {StringTable.mn(1410802779), 0},
                             {StringTable.mn(1410802767), 1},
                             {StringTable.mn(1410802755), 2},
@@ -212,7 +213,7 @@ namespace Concord {
                             {StringTable.mn(1410802871), 17},};
                 }
                 int index;
-                if (ResourceTables.NameIndexFour.TryGetValue(s, out index)) {
+                if (ResourceTables.ButtonLabelIndex.TryGetValue(s, out index)) {
                     switch (index) {
                         case 0:
                         case 1:
@@ -274,11 +275,11 @@ namespace Concord {
             System.Windows.Media.Brush brushwh = (System.Windows.Media.Brush)convwh.ConvertFrom(StringTable.mn(1410805829));
             string s;
             if ((s = tview) != null) {
-                // This table maps the same 18 names as NameIndexFour but in a different order.
+                // This table maps the same 18 names as ButtonLabelIndex but in a different order.
                 // Indices 0-5 hold the first-position name of each group, 6-11 the second, and
                 // 12-17 the third. The case ranges below rely on that layout.
-                if (ResourceTables.NameIndexFive == null) {
-                    ResourceTables.NameIndexFive = new System.Collections.Generic.Dictionary<string, int>(18) {
+                if (ResourceTables.GroupBackgroundIndex == null) {
+                    ResourceTables.GroupBackgroundIndex = new System.Collections.Generic.Dictionary<string, int>(18) {
                             {StringTable.mn(1410802779), 0},
                             {StringTable.mn(1410802807), 1},
                             {StringTable.mn(1410802706), 2},
@@ -299,7 +300,7 @@ namespace Concord {
                             {StringTable.mn(1410802871), 17},};
                 }
                 int index;
-                if (ResourceTables.NameIndexFive.TryGetValue(s, out index)) {
+                if (ResourceTables.GroupBackgroundIndex.TryGetValue(s, out index)) {
                     switch (index) {
                         case 0:
                         case 1:
@@ -360,13 +361,13 @@ namespace Concord {
         }
         
         /// <summary>
-        /// The dy(true) flag is set on every drop, even when the checks below do nothing further.
+        /// The DropImport flag is set on every drop, even when the checks below do nothing further.
         /// </summary>
         private void OnFileDropped(object sender, System.Windows.DragEventArgs e) {
-            AppSettings.dy(true);
-            // The view switches to the second tab only when aeo is true, aep is false and the pin
-            // checkbox is unchecked.
-            if (AppSettings.aeo() == true && AppSettings.aep() == false)
+            AppSettings.DropImport(true);
+            // The view switches to the second tab only when DropImport is true, SearchImport is
+            // false and the pin checkbox is unchecked.
+            if (AppSettings.DropImport() == true && AppSettings.SearchImport() == false)
             {
                 if (PinCheckBox.IsChecked == false)
                 {
@@ -386,7 +387,8 @@ namespace Concord {
         /// <summary>
         /// Clearing the input works differently depending on the pin checkbox. When it is pinned,
         /// the filter is cleared with an empty string and the result tabs are disabled. When it is
-        /// not pinned, the category last stored through AppSettings.dy is shown and filtered again.
+        /// not pinned, the category last stored through AppSettings.CurrentCategory is shown and
+        /// filtered again.
         /// </summary>
         private void ClearInputAndReset(object sender, System.Windows.RoutedEventArgs e) {
             SearchBox.Text = string.Empty;
@@ -402,8 +404,8 @@ namespace Concord {
             {
                 StatusLabel.Content = StringTable.mn(1410808371);
                 this.EnableResultTabs();
-                this.ShowCategoryFor(AppSettings.dy());
-                this.ApplyFilter(AppSettings.dy());
+                this.ShowCategoryFor(AppSettings.CurrentCategory());
+                this.ApplyFilter(AppSettings.CurrentCategory());
             }
         }
         
@@ -471,8 +473,8 @@ namespace Concord {
                     SeventhButton.Foreground = System.Windows.Media.Brushes.Gray;
                     SeventhButton.IsEnabled = false;
                     // The search runs again on both the success path and the failure path, using
-                    // the category stored through AppSettings.dy.
-                    this.RunSearch(AppSettings.dy());
+                    // the category stored through AppSettings.CurrentCategory.
+                    this.RunSearch(AppSettings.CurrentCategory());
                 }
             }
             // Runs when the dialog is cancelled or when the licence could not be checked or
@@ -492,7 +494,7 @@ namespace Concord {
                 EighthButtonOne.Visibility = System.Windows.Visibility.Hidden;
                 EighthButtonTwo.Visibility = System.Windows.Visibility.Hidden;
                 this.FadeOut();
-                this.RunSearch(AppSettings.dy());
+                this.RunSearch(AppSettings.CurrentCategory());
             }
         }
         
@@ -569,17 +571,17 @@ namespace Concord {
         
         /// <summary>
         /// Paints the button, filters by the category's name, and stores that name through
-        /// AppSettings.dy so that ClearInputAndReset and later searches restore it. A null name or
-        /// an unknown name falls back to filtering by the first category, without painting the
-        /// button and without storing anything.
+        /// AppSettings.CurrentCategory so that ClearInputAndReset and later searches restore it.
+        /// A null name or an unknown name falls back to filtering by the first category, without
+        /// painting the button and without storing anything.
         /// </summary>
         private void ApplyGroupColor(System.Windows.Controls.Button button, string group, System.Windows.Media.Brush brush) {
             string s;
             if ((s = group) != null) {
-                // Same name-to-index order as NameIndexFour. Each case filters by, and stores, the
+                // Same name-to-index order as ButtonLabelIndex. Each case filters by, and stores, the
                 // name at its own index.
-                if (ResourceTables.NameIndexSix == null) {
-                    ResourceTables.NameIndexSix = new System.Collections.Generic.Dictionary<string, int>(18) {
+                if (ResourceTables.GroupColorIndex == null) {
+                    ResourceTables.GroupColorIndex = new System.Collections.Generic.Dictionary<string, int>(18) {
                             {StringTable.mn(1410802779), 0},
                             {StringTable.mn(1410802767), 1},
                             {StringTable.mn(1410802755), 2},
@@ -600,97 +602,97 @@ namespace Concord {
                             {StringTable.mn(1410802871), 17},};
                 }
                 int i;
-                if (ResourceTables.NameIndexSix.TryGetValue(s, out i)) {
+                if (ResourceTables.GroupColorIndex.TryGetValue(s, out i)) {
                     switch (i) {
                         case 0:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802779));
-                            AppSettings.dy(StringTable.mn(1410802779));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802779));
                             break;
                         case 1:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802767));
-                            AppSettings.dy(StringTable.mn(1410802767));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802767));
                             break;
                         case 2:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802755));
-                            AppSettings.dy(StringTable.mn(1410802755));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802755));
                             break;
                         case 3:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802785));
-                            AppSettings.dy(StringTable.mn(1410802785));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802785));
                             break;
                         case 4:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802807));
-                            AppSettings.dy(StringTable.mn(1410802807));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802807));
                             break;
                         case 5:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802796));
-                            AppSettings.dy(StringTable.mn(1410802796));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802796));
                             break;
                         case 6:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802706));
-                            AppSettings.dy(StringTable.mn(1410802706));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802706));
                             break;
                         case 7:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802694));
-                            AppSettings.dy(StringTable.mn(1410802694));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802694));
                             break;
                         case 8:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802746));
-                            AppSettings.dy(StringTable.mn(1410802746));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802746));
                             break;
                         case 9:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802735));
-                            AppSettings.dy(StringTable.mn(1410802735));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802735));
                             break;
                         case 10:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802910));
-                            AppSettings.dy(StringTable.mn(1410802910));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802910));
                             break;
                         case 11:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802893));
-                            AppSettings.dy(StringTable.mn(1410802893));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802893));
                             break;
                         case 12:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802942));
-                            AppSettings.dy(StringTable.mn(1410802942));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802942));
                             break;
                         case 13:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802926));
-                            AppSettings.dy(StringTable.mn(1410802926));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802926));
                             break;
                         case 14:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802912));
-                            AppSettings.dy(StringTable.mn(1410802912));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802912));
                             break;
                         case 15:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802833));
-                            AppSettings.dy(StringTable.mn(1410802833));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802833));
                             break;
                         case 16:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802822));
-                            AppSettings.dy(StringTable.mn(1410802822));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802822));
                             break;
                         case 17:
                             button.Background = brush;
                             this.ApplyFilter(StringTable.mn(1410802871));
-                            AppSettings.dy(StringTable.mn(1410802871));
+                            AppSettings.CurrentCategory(StringTable.mn(1410802871));
                             break;
                     }
                 } else {
@@ -703,14 +705,14 @@ namespace Concord {
         
         /// <summary>
         /// Each handler in this series fills one system-information list. The old collection is
-        /// cleared and then replaced with a fresh one from g, and the list is bound to the new
-        /// collection. The placeholder button is swapped for the list border only when at least one
-        /// item came back. An empty result leaves the button visible.
+        /// cleared and then replaced with a fresh one from SystemInfoLists, and the list is bound
+        /// to the new collection. The placeholder button is swapped for the list border only when
+        /// at least one item came back. An empty result leaves the button visible.
         /// </summary>
         private void PopulateList01(object sender, System.Windows.RoutedEventArgs e) {
-            LabelsEleven.Clear();
-            LabelsEleven = g.ci();
-            ThirdTabListOne.ItemsSource = LabelsEleven;
+            ListOneItems.Clear();
+            ListOneItems = SystemInfoLists.ci();
+            ThirdTabListOne.ItemsSource = ListOneItems;
             ThirdTabListOne.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListOne.Items.Count > 0)
             {
@@ -720,9 +722,9 @@ namespace Concord {
         }
         
         private void PopulateList02(object sender, System.Windows.RoutedEventArgs e) {
-            LabelsThree.Clear();
-            LabelsThree = g.ca();
-            ThirdTabListTwo.ItemsSource = LabelsThree;
+            ListTwoItems.Clear();
+            ListTwoItems = SystemInfoLists.ca();
+            ThirdTabListTwo.ItemsSource = ListTwoItems;
             ThirdTabListTwo.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListTwo.Items.Count > 0)
             {
@@ -732,9 +734,9 @@ namespace Concord {
         }
         
         private void PopulateList03(object sender, System.Windows.RoutedEventArgs e) {
-            LabelsFive.Clear();
-            LabelsFive = g.cc();
-            ThirdTabListThree.ItemsSource = LabelsFive;
+            ListThreeItems.Clear();
+            ListThreeItems = SystemInfoLists.cc();
+            ThirdTabListThree.ItemsSource = ListThreeItems;
             ThirdTabListThree.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListThree.Items.Count > 0)
             {
@@ -744,9 +746,9 @@ namespace Concord {
         }
         
         private void PopulateList04(object sender, System.Windows.RoutedEventArgs e) {
-            LabelsFour.Clear();
-            LabelsFour = g.cb();
-            ThirdTabListFour.ItemsSource = LabelsFour;
+            ListFourItems.Clear();
+            ListFourItems = SystemInfoLists.cb();
+            ThirdTabListFour.ItemsSource = ListFourItems;
             ThirdTabListFour.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListFour.Items.Count > 0)
             {
@@ -756,9 +758,9 @@ namespace Concord {
         }
         
         private void PopulateList05(object sender, System.Windows.RoutedEventArgs e) {
-            LabelsSix.Clear();
-            LabelsSix = g.cd();
-            ThirdTabListFive.ItemsSource = LabelsSix;
+            ListFiveItems.Clear();
+            ListFiveItems = SystemInfoLists.cd();
+            ThirdTabListFive.ItemsSource = ListFiveItems;
             ThirdTabListFive.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListFive.Items.Count > 0)
             {
@@ -768,9 +770,9 @@ namespace Concord {
         }
         
         private void PopulateList06(object sender, System.Windows.RoutedEventArgs e) {
-            LabelsThirteen.Clear();
-            LabelsThirteen = g.cj();
-            ThirdTabListSix.ItemsSource = LabelsThirteen;
+            ListSixItems.Clear();
+            ListSixItems = SystemInfoLists.cj();
+            ThirdTabListSix.ItemsSource = ListSixItems;
             ThirdTabListSix.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListSix.Items.Count > 0)
             {
@@ -780,9 +782,9 @@ namespace Concord {
         }
         
         private void PopulateList07(object sender, System.Windows.RoutedEventArgs e) {
-            LabelsTwelve.Clear();
-            LabelsTwelve = g.ck();
-            ThirdTabListSeven.ItemsSource = LabelsTwelve;
+            ListSevenItems.Clear();
+            ListSevenItems = SystemInfoLists.ck();
+            ThirdTabListSeven.ItemsSource = ListSevenItems;
             ThirdTabListSeven.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListSeven.Items.Count > 0)
             {
@@ -797,12 +799,12 @@ namespace Concord {
         /// placeholder button is always replaced.
         /// </summary>
         private void PopulatePrefixedList(object sender, System.Windows.RoutedEventArgs e) {
-            LabelsTwo.Clear();
-            string dirVal = string.Empty;
-            LabelsTwo = g.bz();
-            dirVal = GetWindowsServicePack();
-            LabelsTwo.Add(StringTable.mn(1410808310) + dirVal);
-            ThirdTabListEight.ItemsSource = LabelsTwo;
+            ListEightItems.Clear();
+            string servicePack = string.Empty;
+            ListEightItems = SystemInfoLists.bz();
+            servicePack = GetWindowsServicePack();
+            ListEightItems.Add(StringTable.mn(1410808310) + servicePack);
+            ThirdTabListEight.ItemsSource = ListEightItems;
             ThirdTabListEight.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListEight.Items.Count > 0)
             {
@@ -812,9 +814,9 @@ namespace Concord {
         }
         
         private void PopulateList09(object sender, System.Windows.RoutedEventArgs e) {
-            LabelsEight.Clear();
-            LabelsEight = g.cf();
-            ThirdTabListNine.ItemsSource = LabelsEight;
+            ListNineItems.Clear();
+            ListNineItems = SystemInfoLists.cf();
+            ThirdTabListNine.ItemsSource = ListNineItems;
             ThirdTabListNine.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListNine.Items.Count > 0)
             {
@@ -824,9 +826,9 @@ namespace Concord {
         }
         
         private void PopulateList10(object sender, System.Windows.RoutedEventArgs e) {
-            LabelsTen.Clear();
-            LabelsTen = g.ch();
-            ThirdTabListTen.ItemsSource = LabelsTen;
+            ListTenItems.Clear();
+            ListTenItems = SystemInfoLists.ch();
+            ThirdTabListTen.ItemsSource = ListTenItems;
             ThirdTabListTen.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListTen.Items.Count > 0)
             {
@@ -836,9 +838,9 @@ namespace Concord {
         }
         
         private void PopulateList11(object sender, System.Windows.RoutedEventArgs e) {
-            LabelsSeven.Clear();
-            LabelsSeven = g.ce();
-            ThirdTabListEleven.ItemsSource = LabelsSeven;
+            ListElevenItems.Clear();
+            ListElevenItems = SystemInfoLists.ce();
+            ThirdTabListEleven.ItemsSource = ListElevenItems;
             ThirdTabListEleven.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListEleven.Items.Count > 0)
             {
@@ -848,9 +850,9 @@ namespace Concord {
         }
         
         private void PopulateList12(object sender, System.Windows.RoutedEventArgs e) {
-            LabelsNine.Clear();
-            LabelsNine = g.cg();
-            ThirdTabListTwelve.ItemsSource = LabelsNine;
+            ListTwelveItems.Clear();
+            ListTwelveItems = SystemInfoLists.cg();
+            ThirdTabListTwelve.ItemsSource = ListTwelveItems;
             ThirdTabListTwelve.Visibility = System.Windows.Visibility.Visible;
             if (ThirdTabListTwelve.Items.Count > 0)
             {
@@ -948,45 +950,45 @@ namespace Concord {
         /// containing a marker, 2 rows are reported and 8 are written back.
         /// </summary>
         private void ExportMissingFilesReport(object sender, System.Windows.RoutedEventArgs e) {
-            System.Data.DataTable dt = new System.Data.DataTable();
-            dt.Columns.Add(StringTable.mn(1410807463), typeof(string));
-            dt.Columns.Add(StringTable.mn(1410807644), typeof(string));
+            System.Data.DataTable missingEntries = new System.Data.DataTable();
+            missingEntries.Columns.Add(StringTable.mn(1410807463), typeof(string));
+            missingEntries.Columns.Add(StringTable.mn(1410807644), typeof(string));
             string title = string.Empty;
-            string fp = string.Empty;
-            int cnt = 0;
+            string entryPath = string.Empty;
+            int removedCount = 0;
             System.Collections.Generic.List<System.Data.DataRow> toRemove = new System.Collections.Generic.List<System.Data.DataRow>();
             // Rows are only collected in this loop and removed after it, because removing rows
             // from a DataRowCollection while enumerating it throws InvalidOperationException.
-            foreach (System.Data.DataRow dr in ImportTable.Rows)
+            foreach (System.Data.DataRow dr in CatalogueTable.Rows)
             {
-                fp = string.Empty;
+                entryPath = string.Empty;
                 title = dr[StringTable.mn(1410803909)].ToString();
-                fp = dr[StringTable.mn(1410805203)].ToString();
-                if (!System.IO.File.Exists(fp))
+                entryPath = dr[StringTable.mn(1410805203)].ToString();
+                if (!System.IO.File.Exists(entryPath))
                 {
-                    if (!fp.Contains(StringTable.mn(1410808473)))
+                    if (!entryPath.Contains(StringTable.mn(1410808473)))
                     {
-                        if (!fp.Contains(StringTable.mn(1410808463)))
+                        if (!entryPath.Contains(StringTable.mn(1410808463)))
                         {
-                            dt.Rows.Add(fp, title);
+                            missingEntries.Rows.Add(entryPath, title);
                             toRemove.Add(dr);
-                            cnt += 1;
+                            removedCount += 1;
                         }
                     }
                 }
             }
             foreach (System.Data.DataRow dr in toRemove)
             {
-                ImportTable.Rows.Remove(dr);
+                CatalogueTable.Rows.Remove(dr);
             }
             // DataTable.WriteXml needs a table name, so the name is set before writing. The whole
             // remaining table overwrites the saved file.
-            ImportTable.TableName = StringTable.mn(1410804562);
-            ImportTable.WriteXml(StringTable.mn(1410805153));
+            CatalogueTable.TableName = StringTable.mn(1410804562);
+            CatalogueTable.WriteXml(StringTable.mn(1410805153));
             // The search is refreshed before the summary opens, so the list no longer shows the
             // removed entries.
-            this.RunSearch(AppSettings.dy());
-            this.ShowResultsSummary(cnt, dt);
+            this.RunSearch(AppSettings.CurrentCategory());
+            this.ShowResultsSummary(removedCount, missingEntries);
         }
         
         /// <summary>

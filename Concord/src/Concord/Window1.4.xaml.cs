@@ -12,32 +12,32 @@ namespace Concord {
     public sealed partial class Window1 : Window {
 
         // Catalogue of entries and the options row.
-        private DataTable ImportTable = new DataTable();
-        private DataTable FileTable = new DataTable();
-        // Pending items of a drop (HistoryView) or of a folder search (PendingView).
-        private DataView HistoryView = new DataView();
-        private DataView PendingView = new DataView();
+        private DataTable CatalogueTable = new DataTable();
+        private DataTable OptionsTable = new DataTable();
+        // Pending items of a drop (DroppedItemsView) or of a folder search (FoundItemsView).
+        private DataView DroppedItemsView = new DataView();
+        private DataView FoundItemsView = new DataView();
         private System.ComponentModel.BackgroundWorker FileWorker = new System.ComponentModel.BackgroundWorker();
         // Set when the user cancels the folder search.
-        private bool IsBusy;
+        private bool SearchCancelled;
         // The licence flag: without a licence the list keeps its first five rows.
         private new bool IsLoaded;
         private LicenceManager SearchState;
         private LicenceResult SortState;
         private ServiceResult FilterState;
         private System.Windows.Media.Animation.Storyboard FadeStoryboard = new System.Windows.Media.Animation.Storyboard();
-        private System.Collections.Generic.List<string> LabelsTwo = new System.Collections.Generic.List<string>();
-        private System.Collections.Generic.List<string> LabelsThree = new System.Collections.Generic.List<string>();
-        private System.Collections.Generic.List<string> LabelsFour = new System.Collections.Generic.List<string>();
-        private System.Collections.Generic.List<string> LabelsFive = new System.Collections.Generic.List<string>();
-        private System.Collections.Generic.List<string> LabelsSix = new System.Collections.Generic.List<string>();
-        private System.Collections.Generic.List<string> LabelsSeven = new System.Collections.Generic.List<string>();
-        private System.Collections.Generic.List<string> LabelsEight = new System.Collections.Generic.List<string>();
-        private System.Collections.Generic.List<string> LabelsNine = new System.Collections.Generic.List<string>();
-        private System.Collections.Generic.List<string> LabelsTen = new System.Collections.Generic.List<string>();
-        private System.Collections.Generic.List<string> LabelsEleven = new System.Collections.Generic.List<string>();
-        private System.Collections.Generic.List<string> LabelsTwelve = new System.Collections.Generic.List<string>();
-        private System.Collections.Generic.List<string> LabelsThirteen = new System.Collections.Generic.List<string>();
+        private System.Collections.Generic.List<string> ListEightItems = new System.Collections.Generic.List<string>();
+        private System.Collections.Generic.List<string> ListTwoItems = new System.Collections.Generic.List<string>();
+        private System.Collections.Generic.List<string> ListFourItems = new System.Collections.Generic.List<string>();
+        private System.Collections.Generic.List<string> ListThreeItems = new System.Collections.Generic.List<string>();
+        private System.Collections.Generic.List<string> ListFiveItems = new System.Collections.Generic.List<string>();
+        private System.Collections.Generic.List<string> ListElevenItems = new System.Collections.Generic.List<string>();
+        private System.Collections.Generic.List<string> ListNineItems = new System.Collections.Generic.List<string>();
+        private System.Collections.Generic.List<string> ListTwelveItems = new System.Collections.Generic.List<string>();
+        private System.Collections.Generic.List<string> ListTenItems = new System.Collections.Generic.List<string>();
+        private System.Collections.Generic.List<string> ListOneItems = new System.Collections.Generic.List<string>();
+        private System.Collections.Generic.List<string> ListSevenItems = new System.Collections.Generic.List<string>();
+        private System.Collections.Generic.List<string> ListSixItems = new System.Collections.Generic.List<string>();
 
         public Window1() {
             InitializeComponent();
@@ -55,10 +55,10 @@ namespace Concord {
         /// </summary>
         private void OnConnectClick(object sender, RoutedEventArgs e) {
             LoadSettings();
-            if (FileTable.Rows.Count == 0) {
-                FileTable = DataTableHelpers.LoadProducts() ?? FileTable;
+            if (OptionsTable.Rows.Count == 0) {
+                OptionsTable = DataTableHelpers.LoadOptions() ?? OptionsTable;
             }
-            if (FileTable.Rows.Count > 0) {
+            if (OptionsTable.Rows.Count > 0) {
                 FourthTabCheckBoxOne.IsChecked = IsOptionOn(1410805553);
                 FourthTabCheckBoxTwo.IsChecked = IsOptionOn(1410805538);
                 CompactViewRadio.IsChecked = IsOptionOn(1410805716);
@@ -71,10 +71,10 @@ namespace Concord {
                 FourthTabCheckBoxThree.IsChecked = IsOptionOn(1410803807);
                 IncludeSubfoldersCheckBox.IsChecked = FourthTabCheckBoxThree.IsChecked;
                 FourthTabCheckBoxFour.IsChecked = IsOptionOn(1410803793);
-                FilterComboBox.Text = FileTable.Rows[0][StringTable.mn(1410805504)].ToString();
-                FirstSlider.Value = System.Convert.ToDouble(FileTable.Rows[0][StringTable.mn(1410803776)], System.Globalization.CultureInfo.InvariantCulture);
-                SecondSlider.Value = System.Convert.ToDouble(FileTable.Rows[0][StringTable.mn(1410803822)], System.Globalization.CultureInfo.InvariantCulture);
-                ThirdSlider.Value = System.Convert.ToDouble(FileTable.Rows[0][StringTable.mn(1410803741)], System.Globalization.CultureInfo.InvariantCulture);
+                FilterComboBox.Text = OptionsTable.Rows[0][StringTable.mn(1410805504)].ToString();
+                FirstSlider.Value = System.Convert.ToDouble(OptionsTable.Rows[0][StringTable.mn(1410803776)], System.Globalization.CultureInfo.InvariantCulture);
+                SecondSlider.Value = System.Convert.ToDouble(OptionsTable.Rows[0][StringTable.mn(1410803822)], System.Globalization.CultureInfo.InvariantCulture);
+                ThirdSlider.Value = System.Convert.ToDouble(OptionsTable.Rows[0][StringTable.mn(1410803741)], System.Globalization.CultureInfo.InvariantCulture);
             }
             System.Windows.Media.Animation.DoubleAnimation fade = new System.Windows.Media.Animation.DoubleAnimation(0, 1, new Duration(System.TimeSpan.FromMilliseconds(400)));
             System.Windows.Media.Animation.Storyboard.SetTarget(fade, FourthTabPopupBorder);
@@ -86,11 +86,11 @@ namespace Concord {
 
         // Options are stored as 0 for checked and 1 for unchecked.
         private bool IsOptionOn(int column) {
-            return FileTable.Rows[0][StringTable.mn(column)].ToString() == "0";
+            return OptionsTable.Rows[0][StringTable.mn(column)].ToString() == "0";
         }
 
-        private void CheckArchiveState() {
-            FileTable = new DataTable();
+        private void RecreateDefaultSettings() {
+            OptionsTable = new DataTable();
             CreateDefaultSettings();
         }
 
@@ -109,19 +109,19 @@ namespace Concord {
         /// splits them by mode into its two lists.
         /// </summary>
         private void ApplyFilter(string text) {
-            DataView view = new DataView(ImportTable);
-            if (!string.IsNullOrEmpty(text) && ImportTable.Columns.Contains(StringTable.mn(1410803942))) {
+            DataView view = new DataView(CatalogueTable);
+            if (!string.IsNullOrEmpty(text) && CatalogueTable.Columns.Contains(StringTable.mn(1410803942))) {
                 string literal = text.Replace("'", "''").Replace("[", "[[]").Replace("%", "[%]").Replace("*", "[*]");
                 view.RowFilter = "[" + StringTable.mn(1410803942) + "] = '" + text.Replace("'", "''") + "' OR [" + StringTable.mn(1410803909) + "] LIKE '%" + literal + "%'";
             }
-            if (ImportTable.Columns.Contains(StringTable.mn(1410803909))) {
+            if (CatalogueTable.Columns.Contains(StringTable.mn(1410803909))) {
                 view.Sort = "[" + StringTable.mn(1410803909) + "]";
             }
             ResultsList.ItemsSource = view;
-            if (MainTabControl.Visibility == Visibility.Visible && ImportTable.Columns.Contains(StringTable.mn(1410803859))) {
+            if (MainTabControl.Visibility == Visibility.Visible && CatalogueTable.Columns.Contains(StringTable.mn(1410803859))) {
                 string filter = view.RowFilter.Length > 0 ? "(" + view.RowFilter + ") AND " : string.Empty;
-                DriveList.ItemsSource = new DataView(ImportTable, filter + "Convert([" + StringTable.mn(1410803859) + "], 'System.Int32') = 0", view.Sort, DataViewRowState.CurrentRows);
-                FileListTwo.ItemsSource = new DataView(ImportTable, filter + "Convert([" + StringTable.mn(1410803859) + "], 'System.Int32') <> 0", view.Sort, DataViewRowState.CurrentRows);
+                DriveList.ItemsSource = new DataView(CatalogueTable, filter + "Convert([" + StringTable.mn(1410803859) + "], 'System.Int32') = 0", view.Sort, DataViewRowState.CurrentRows);
+                FileListTwo.ItemsSource = new DataView(CatalogueTable, filter + "Convert([" + StringTable.mn(1410803859) + "], 'System.Int32') <> 0", view.Sort, DataViewRowState.CurrentRows);
             }
         }
 
@@ -131,9 +131,9 @@ namespace Concord {
 
         /// <summary>
         /// Display name of the catalogue row whose path is the key; the sibling of
-        /// LookupColumnValue, which reads the category.
+        /// LookupEntryCategory, which reads the category.
         /// </summary>
-        private static string LookupFieldValue(string key, DataTable table) {
+        private static string LookupEntryName(string key, DataTable table) {
             string value = string.Empty;
             DataView view = new DataView(table);
             if (key.Contains(StringTable.mn(1410805605))) {
@@ -169,7 +169,7 @@ namespace Concord {
         // A group icon puts its three categories on the manage tab's buttons.
         private void SelectGroup(int firstName) {
             SetButtonLabelsByGroup(StringTable.mn(firstName));
-            HighlightCategory(AppSettings.dy());
+            HighlightCategory(AppSettings.CurrentCategory());
         }
 
         private void SelectFirstGroup() { SelectGroup(1410802779); }
@@ -194,7 +194,7 @@ namespace Concord {
         }
 
         // The same, and the entry becomes the selection.
-        private object HitTestListItemAlt(ListBox listBox, Point point) {
+        private object SelectListItemAt(ListBox listBox, Point point) {
             object item = HitTestListItem(listBox, point);
             if (item != null) {
                 listBox.SelectedItem = item;
@@ -246,23 +246,23 @@ namespace Concord {
         /// </summary>
         private void ImportFiles(DataTable knownFiles, DataTable newFiles) {
             int directoryCount = 0;
-            foreach (string path in AppSettings.aee()) {
+            foreach (string path in AppSettings.FoundPaths()) {
                 bool isDirectory = System.IO.Directory.Exists(path);
                 string version = isDirectory ? StringTable.mn(1410805169) : FileHelpers.GetFileVersion(path);
                 if (isDirectory) {
                     directoryCount = directoryCount + 1;
                 }
-                if (DataTableHelpers.RowExists(path, ImportTable)) {
-                    knownFiles.Rows.Add(path, LookupFieldValue(path, ImportTable), version, path, FileHelpers.GetFileName(path), Concord.Window1.LookupColumnValue(path, ImportTable));
+                if (DataTableHelpers.RowExists(path, CatalogueTable)) {
+                    knownFiles.Rows.Add(path, LookupEntryName(path, CatalogueTable), version, path, FileHelpers.GetFileName(path), Concord.Window1.LookupEntryCategory(path, CatalogueTable));
                 } else {
                     newFiles.Rows.Add(path, System.IO.Path.GetFileNameWithoutExtension(path), version, path, FileHelpers.GetFileName(path), string.Empty);
                 }
             }
             BindResultsGrid(knownFiles);
-            PendingView = new DataView(newFiles);
-            PendingView.Sort = StringTable.mn(1410807644);
-            ExpanderListOne.ItemsSource = PendingView;
-            ShowCountSummary(AppSettings.aee().Count - directoryCount, directoryCount);
+            FoundItemsView = new DataView(newFiles);
+            FoundItemsView.Sort = StringTable.mn(1410807644);
+            ExpanderListOne.ItemsSource = FoundItemsView;
+            ShowCountSummary(AppSettings.FoundPaths().Count - directoryCount, directoryCount);
         }
 
         private void OnTitleBarMouseDown(object sender, MouseButtonEventArgs e) {
@@ -311,7 +311,7 @@ namespace Concord {
         }
 
         private void OnRefreshListClick(object sender, MouseButtonEventArgs e) {
-            RunSearch(AppSettings.dy());
+            RunSearch(AppSettings.CurrentCategory());
         }
 
         /// <summary>
@@ -325,7 +325,7 @@ namespace Concord {
                 OnTitleBarMouseDown(sender, e);
                 return;
             }
-            DataRowView item = HitTestListItemAlt(listBox, e.GetPosition(listBox)) as DataRowView;
+            DataRowView item = SelectListItemAt(listBox, e.GetPosition(listBox)) as DataRowView;
             if (item == null) {
                 return;
             }
@@ -349,7 +349,7 @@ namespace Concord {
 
         private void OnTabSelectionChanged(object sender, SelectionChangedEventArgs e) {
             if (e.OriginalSource == MainTabControl && MainTabControl.SelectedIndex == 0) {
-                ApplyFilter(AppSettings.dy());
+                ApplyFilter(AppSettings.CurrentCategory());
             }
         }
 
@@ -389,7 +389,7 @@ namespace Concord {
             if (label == null) {
                 return;
             }
-            MessageLog.go(label.Text == StringTable.mn(1410804677));
+            MessageLog.SearchDirectories(label.Text == StringTable.mn(1410804677));
             if (label.Text == StringTable.mn(1410808154)) {
                 ScanPopup.IsOpen = true;
                 DimmerBorder.Opacity = 0.5;
@@ -402,14 +402,14 @@ namespace Concord {
         /// </summary>
         private void OnFileDragEnter(object sender, DragEventArgs e) {
             bool files = e.Data.GetDataPresent(DataFormats.FileDrop);
-            AppSettings.dw(files);
-            AppSettings.dx(files);
-            AppSettings.dv(!files && e.Data.GetDataPresent(typeof(string)));
+            AppSettings.IsFileDrop(files);
+            AppSettings.ReadDroppedFiles(files);
+            AppSettings.IsTextDrop(!files && e.Data.GetDataPresent(typeof(string)));
             e.Effects = DragDropEffects.Copy;
         }
 
         private void OnCodeTextChanged(object sender, TextChangedEventArgs e) {
-            MessageLog.go(ScanPopupTextBox.Text.Trim());
+            MessageLog.TypedExtension(ScanPopupTextBox.Text.Trim());
         }
 
         // Start searches with the typed extension; stop drops it.
@@ -421,7 +421,7 @@ namespace Concord {
 
         private void OnCancelClick(object sender, RoutedEventArgs e) {
             ScanPopupTextBox.Text = string.Empty;
-            MessageLog.go(string.Empty);
+            MessageLog.TypedExtension(string.Empty);
             LocationCombo.SelectedIndex = 0;
             ScanPopup.IsOpen = false;
             DimmerBorder.Opacity = 1;
@@ -527,8 +527,8 @@ namespace Concord {
             if (label != null) {
                 label.Content = value.ToString("0.00");
             }
-            if (FileTable.Rows.Count > 0 && FileTable.Columns.Contains(StringTable.mn(column))) {
-                FileTable.Rows[0][StringTable.mn(column)] = (float)value;
+            if (OptionsTable.Rows.Count > 0 && OptionsTable.Columns.Contains(StringTable.mn(column))) {
+                OptionsTable.Rows[0][StringTable.mn(column)] = (float)value;
             }
         }
 
@@ -579,12 +579,12 @@ namespace Concord {
         private void OnApplyFilterClick(object sender, RoutedEventArgs e) {
             string category = FourthTabComboBox.Text;
             int count = 0;
-            foreach (DataRow row in ImportTable.Rows) {
-                if (ImportTable.Columns.Contains(StringTable.mn(1410803942)) && row[StringTable.mn(1410803942)].ToString() == category) {
+            foreach (DataRow row in CatalogueTable.Rows) {
+                if (CatalogueTable.Columns.Contains(StringTable.mn(1410803942)) && row[StringTable.mn(1410803942)].ToString() == category) {
                     count = count + 1;
                 }
             }
-            AppSettings.dy(category);
+            AppSettings.CurrentCategory(category);
             ApplyFilter(category);
             FifthPopupTextOne.Text = category;
             FifthPopupTextTwo.Text = count.ToString();

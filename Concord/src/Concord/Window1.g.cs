@@ -4,81 +4,81 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
 {
     private void BuildResultSchema()
     {
-        // START - Create columns in data table ImportTable
-        ImportTable.Columns.Add((string)StringTable.mn(1410803918), typeof(int));
-        ImportTable.Columns.Add((string)StringTable.mn(1410803909), typeof(string));
-        ImportTable.Columns.Add((string)StringTable.mn(1410803958), typeof(string));
-        ImportTable.Columns.Add((string)StringTable.mn(1410803942), typeof(string));
-        ImportTable.Columns.Add((string)StringTable.mn(1410805203), typeof(string));
-        ImportTable.Columns.Add((string)StringTable.mn(1410805137), typeof(string));
-        ImportTable.Columns.Add((string)StringTable.mn(1410805184), typeof(string));
-        ImportTable.Columns.Add((string)StringTable.mn(1410803859), typeof(int));
-        ImportTable.Columns.Add((string)StringTable.mn(1410805538), typeof(int));
-        // STOP - Create columns in data table ImportTable
+        // START - Create columns in data table CatalogueTable
+        CatalogueTable.Columns.Add(StringTable.mn(1410803918), typeof(int));
+        CatalogueTable.Columns.Add(StringTable.mn(1410803909), typeof(string));
+        CatalogueTable.Columns.Add(StringTable.mn(1410803958), typeof(string));
+        CatalogueTable.Columns.Add(StringTable.mn(1410803942), typeof(string));
+        CatalogueTable.Columns.Add(StringTable.mn(1410805203), typeof(string));
+        CatalogueTable.Columns.Add(StringTable.mn(1410805137), typeof(string));
+        CatalogueTable.Columns.Add(StringTable.mn(1410805184), typeof(string));
+        CatalogueTable.Columns.Add(StringTable.mn(1410803859), typeof(int));
+        CatalogueTable.Columns.Add(StringTable.mn(1410805538), typeof(int));
+        // STOP - Create columns in data table CatalogueTable
     }
 
     private void LoadSettings()
     {
-        if (System.IO.File.Exists((string)StringTable.mn(1410805464)))
+        if (System.IO.File.Exists(StringTable.mn(1410805464)))
         {
-            bool isValid = IsXmlWellFormed((string)StringTable.mn(1410805464));
+            bool isValid = IsXmlWellFormed(StringTable.mn(1410805464));
             if (!isValid)
             {
-                CheckArchiveState();
+                RecreateDefaultSettings();
             }
         }
         else
         {
-            CheckArchiveState();
+            RecreateDefaultSettings();
         }
     }
 
     private void CreateDefaultSettings()
     {
-        // START - Create columns in data table FileTable
-        FileTable.Columns.Add((string)StringTable.mn(1410805533), typeof(string));
-        FileTable.Columns.Add((string)StringTable.mn(1410805520), typeof(string));
-        FileTable.Columns.Add((string)StringTable.mn(1410805504), typeof(string));
-        FileTable.Columns.Add((string)StringTable.mn(1410805553), typeof(int));
-        FileTable.Columns.Add((string)StringTable.mn(1410805538), typeof(int));
-        FileTable.Columns.Add((string)StringTable.mn(1410805716), typeof(int));
-        FileTable.Columns.Add((string)StringTable.mn(1410805700), typeof(int));
-        FileTable.Columns.Add((string)StringTable.mn(1410805744), typeof(int));
-        FileTable.Columns.Add((string)StringTable.mn(1410805662), typeof(int));
-        FileTable.Columns.Add((string)StringTable.mn(1410803845), typeof(int));
-        FileTable.Columns.Add((string)StringTable.mn(1410805695), typeof(int));
-        FileTable.Columns.Add((string)StringTable.mn(1410803895), typeof(int));
-        FileTable.Columns.Add((string)StringTable.mn(1410803776), typeof(float));
-        FileTable.Columns.Add((string)StringTable.mn(1410803822), typeof(float));
-        FileTable.Columns.Add((string)StringTable.mn(1410803741), typeof(float));
-        FileTable.Columns.Add((string)StringTable.mn(1410803807), typeof(int));
-        FileTable.Columns.Add((string)StringTable.mn(1410803793), typeof(int));
-        FileTable.TableName = (string)StringTable.mn(1410803879);
-        // STOP - Create columns in data table FileTable
+        // START - Create columns in data table OptionsTable
+        OptionsTable.Columns.Add(StringTable.mn(1410805533), typeof(string));
+        OptionsTable.Columns.Add(StringTable.mn(1410805520), typeof(string));
+        OptionsTable.Columns.Add(StringTable.mn(1410805504), typeof(string));
+        OptionsTable.Columns.Add(StringTable.mn(1410805553), typeof(int));
+        OptionsTable.Columns.Add(StringTable.mn(1410805538), typeof(int));
+        OptionsTable.Columns.Add(StringTable.mn(1410805716), typeof(int));
+        OptionsTable.Columns.Add(StringTable.mn(1410805700), typeof(int));
+        OptionsTable.Columns.Add(StringTable.mn(1410805744), typeof(int));
+        OptionsTable.Columns.Add(StringTable.mn(1410805662), typeof(int));
+        OptionsTable.Columns.Add(StringTable.mn(1410803845), typeof(int));
+        OptionsTable.Columns.Add(StringTable.mn(1410805695), typeof(int));
+        OptionsTable.Columns.Add(StringTable.mn(1410803895), typeof(int));
+        OptionsTable.Columns.Add(StringTable.mn(1410803776), typeof(float));
+        OptionsTable.Columns.Add(StringTable.mn(1410803822), typeof(float));
+        OptionsTable.Columns.Add(StringTable.mn(1410803741), typeof(float));
+        OptionsTable.Columns.Add(StringTable.mn(1410803807), typeof(int));
+        OptionsTable.Columns.Add(StringTable.mn(1410803793), typeof(int));
+        OptionsTable.TableName = StringTable.mn(1410803879);
+        // STOP - Create columns in data table OptionsTable
 
-        // START - Add default options to data table FileTable
-        System.Data.DataRow row = FileTable.NewRow();
-        row[StringTable.mn(1410805533)] = (object)StringTable.mn(1410805572);
-        row[StringTable.mn(1410805520)] = (object)StringTable.mn(1410803033);
-        row[StringTable.mn(1410805504)] = (object)StringTable.mn(1410802942);
-        row[StringTable.mn(1410805553)] = (object)0;
-        row[StringTable.mn(1410805538)] = (object)0;
-        row[StringTable.mn(1410805716)] = (object)1;
-        row[StringTable.mn(1410805700)] = (object)0;
-        row[StringTable.mn(1410805744)] = (object)1;
-        row[StringTable.mn(1410805662)] = (object)0;
-        row[StringTable.mn(1410803845)] = (object)0;
-        row[StringTable.mn(1410805695)] = (object)1;
-        row[StringTable.mn(1410803895)] = (object)1;
-        row[StringTable.mn(1410803776)] = (object)1;
-        row[StringTable.mn(1410803822)] = (object)1;
-        row[StringTable.mn(1410803741)] = (object)1;
-        row[StringTable.mn(1410803807)] = (object)1;
-        row[StringTable.mn(1410803793)] = (object)1;
-        FileTable.Rows.Add(row);
-        // STOP - Add default options to data table FileTable
+        // START - Add default options to data table OptionsTable
+        System.Data.DataRow row = OptionsTable.NewRow();
+        row[StringTable.mn(1410805533)] = StringTable.mn(1410805572);
+        row[StringTable.mn(1410805520)] = StringTable.mn(1410803033);
+        row[StringTable.mn(1410805504)] = StringTable.mn(1410802942);
+        row[StringTable.mn(1410805553)] = 0;
+        row[StringTable.mn(1410805538)] = 0;
+        row[StringTable.mn(1410805716)] = 1;
+        row[StringTable.mn(1410805700)] = 0;
+        row[StringTable.mn(1410805744)] = 1;
+        row[StringTable.mn(1410805662)] = 0;
+        row[StringTable.mn(1410803845)] = 0;
+        row[StringTable.mn(1410805695)] = 1;
+        row[StringTable.mn(1410803895)] = 1;
+        row[StringTable.mn(1410803776)] = 1;
+        row[StringTable.mn(1410803822)] = 1;
+        row[StringTable.mn(1410803741)] = 1;
+        row[StringTable.mn(1410803807)] = 1;
+        row[StringTable.mn(1410803793)] = 1;
+        OptionsTable.Rows.Add(row);
+        // STOP - Add default options to data table OptionsTable
 
-        FileTable.WriteXml((string)StringTable.mn(1410805464));
+        OptionsTable.WriteXml(StringTable.mn(1410805464));
     }
 
     private void ShowStatusMessage(bool firstMode, bool secondMode)
@@ -88,22 +88,22 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
 
         if (firstMode && !secondMode)
         {
-            ContextTitleText.Inlines.Add((System.Windows.Documents.Inline)new System.Windows.Documents.Run((string)StringTable.mn(1410804056)));
-            ContextTitleText.Inlines.Add((System.Windows.Documents.Inline)new System.Windows.Documents.Bold((System.Windows.Documents.Inline)new System.Windows.Documents.Run((string)StringTable.mn(1410804075))));
+            ContextTitleText.Inlines.Add(new System.Windows.Documents.Run(StringTable.mn(1410804056)));
+            ContextTitleText.Inlines.Add(new System.Windows.Documents.Bold(new System.Windows.Documents.Run(StringTable.mn(1410804075))));
             ContextSubtitleText.TextWrapping = System.Windows.TextWrapping.Wrap;
-            ContextSubtitleText.Text = (string)StringTable.mn(1410803993);
-            ContextInfoText.Text = (string)StringTable.mn(1410804170);
+            ContextSubtitleText.Text = StringTable.mn(1410803993);
+            ContextInfoText.Text = StringTable.mn(1410804170);
         }
 
         if (!firstMode)
         {
             if (secondMode)
             {
-                ContextTitleText.Inlines.Add((System.Windows.Documents.Inline)new System.Windows.Documents.Run((string)StringTable.mn(1410804056)));
-                ContextTitleText.Inlines.Add((System.Windows.Documents.Inline)new System.Windows.Documents.Bold((System.Windows.Documents.Inline)new System.Windows.Documents.Run((string)StringTable.mn(1410804117))));
+                ContextTitleText.Inlines.Add(new System.Windows.Documents.Run(StringTable.mn(1410804056)));
+                ContextTitleText.Inlines.Add(new System.Windows.Documents.Bold(new System.Windows.Documents.Run(StringTable.mn(1410804117))));
                 ContextSubtitleText.TextWrapping = System.Windows.TextWrapping.Wrap;
-                ContextSubtitleText.Text = (string)StringTable.mn(1410804098);
-                ContextInfoText.Text = (string)StringTable.mn(1410804338);
+                ContextSubtitleText.Text = StringTable.mn(1410804098);
+                ContextInfoText.Text = StringTable.mn(1410804338);
             }
         }
 
@@ -112,14 +112,14 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
             if (secondMode)
             {
                 ContextTitleText.TextWrapping = System.Windows.TextWrapping.Wrap;
-                ContextTitleText.Inlines.Add((System.Windows.Documents.Inline)new System.Windows.Documents.Run((string)StringTable.mn(1410804283)));
-                ContextTitleText.Inlines.Add((System.Windows.Documents.Inline)new System.Windows.Documents.Bold((System.Windows.Documents.Inline)new System.Windows.Documents.Run((string)StringTable.mn(1410804075))));
-                ContextTitleText.Inlines.Add((System.Windows.Documents.Inline)new System.Windows.Documents.Run((string)StringTable.mn(1410804261)));
-                ContextTitleText.Inlines.Add((System.Windows.Documents.Inline)new System.Windows.Documents.Bold((System.Windows.Documents.Inline)new System.Windows.Documents.Run((string)StringTable.mn(1410804117))));
+                ContextTitleText.Inlines.Add(new System.Windows.Documents.Run(StringTable.mn(1410804283)));
+                ContextTitleText.Inlines.Add(new System.Windows.Documents.Bold(new System.Windows.Documents.Run(StringTable.mn(1410804075))));
+                ContextTitleText.Inlines.Add(new System.Windows.Documents.Run(StringTable.mn(1410804261)));
+                ContextTitleText.Inlines.Add(new System.Windows.Documents.Bold(new System.Windows.Documents.Run(StringTable.mn(1410804117))));
                 ContextSubtitleText.TextWrapping = System.Windows.TextWrapping.Wrap;
-                ContextSubtitleText.Text = (string)StringTable.mn(1410804441);
+                ContextSubtitleText.Text = StringTable.mn(1410804441);
                 ContextInfoText.TextWrapping = System.Windows.TextWrapping.Wrap;
-                ContextInfoText.Text = (string)StringTable.mn(1410804375);
+                ContextInfoText.Text = StringTable.mn(1410804375);
             }
         }
 
@@ -132,42 +132,42 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
         SearchBox.Focus();
         string server = string.Empty;
         server = AppState.Server();
-        ItemCache.aes();
-        ImportTable.Clear();
+        ItemCache.ClearEntry();
+        CatalogueTable.Clear();
         try
         {
-            ImportTable = DataTableHelpers.LoadUsers();
+            CatalogueTable = DataTableHelpers.LoadCatalogue();
         }
         catch (System.Exception)
         {
         }
 
-        // Keep only 5 rows in the ImportTable table
+        // Keep only 5 rows in the CatalogueTable table
         if (!IsLoaded)
         {
-            System.Data.DataTable topRows = ImportTable.Clone();
-            if (ImportTable.Rows.Count >= 5)
+            System.Data.DataTable topRows = CatalogueTable.Clone();
+            if (CatalogueTable.Rows.Count >= 5)
             {
                 for (int index = 0; index < 5; index++)
                 {
                     System.Data.DataRow row = topRows.NewRow();
-                    row.ItemArray = ImportTable.Rows[index].ItemArray;
+                    row.ItemArray = CatalogueTable.Rows[index].ItemArray;
                     topRows.Rows.Add(row);
                 }
-                ImportTable.Clear();
+                CatalogueTable.Clear();
 
-                ImportTable = topRows;
+                CatalogueTable = topRows;
             }
         }
 
-        if (ImportTable.Rows.Count > 0)
+        if (CatalogueTable.Rows.Count > 0)
         {
-            if (AppSettings.ek())
+            if (AppSettings.ServerFilter())
             {
                 ApplyFilter(server);
             }
 
-            if (!AppSettings.ek())
+            if (!AppSettings.ServerFilter())
             {
                 ApplyFilter(filter);
             }
@@ -356,18 +356,18 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
 
     private void OnWindowClosing(object sender, System.Windows.RoutedEventArgs e)
     {
-        // START - Write all the changes of tables ImportTable and FileTable to XML files
-        if (System.IO.File.Exists((string)StringTable.mn(1410805252)))
+        // START - Write all the changes of tables CatalogueTable and OptionsTable to XML files
+        if (System.IO.File.Exists(StringTable.mn(1410805252)))
         {
-            ImportTable.TableName = (string)StringTable.mn(1410804562);
-            ImportTable.WriteXml((string)StringTable.mn(1410805252));
+            CatalogueTable.TableName = StringTable.mn(1410804562);
+            CatalogueTable.WriteXml(StringTable.mn(1410805252));
         }
-        if (System.IO.File.Exists((string)StringTable.mn(1410805486)))
+        if (System.IO.File.Exists(StringTable.mn(1410805486)))
         {
-            FileTable.TableName = (string)StringTable.mn(1410803879);
-            FileTable.WriteXml((string)StringTable.mn(1410805486));
+            OptionsTable.TableName = StringTable.mn(1410803879);
+            OptionsTable.WriteXml(StringTable.mn(1410805486));
         }
-        // STOP - Write all the changes of tables ImportTable and FileTable to XML files
+        // STOP - Write all the changes of tables CatalogueTable and OptionsTable to XML files
 
         Close();
     }
@@ -401,26 +401,26 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
         if (compactView.GetValueOrDefault() == true && compactView.HasValue)
         {
             ResultsList.Height = 368;
-            ResultsList.SetValue(System.Windows.Controls.ScrollViewer.VerticalScrollBarVisibilityProperty, (object)System.Windows.Controls.ScrollBarVisibility.Hidden);
-            ResultsList.SetValue(System.Windows.Controls.ScrollViewer.HorizontalScrollBarVisibilityProperty, (object)System.Windows.Controls.ScrollBarVisibility.Hidden);
+            ResultsList.SetValue(System.Windows.Controls.ScrollViewer.VerticalScrollBarVisibilityProperty, System.Windows.Controls.ScrollBarVisibility.Hidden);
+            ResultsList.SetValue(System.Windows.Controls.ScrollViewer.HorizontalScrollBarVisibilityProperty, System.Windows.Controls.ScrollBarVisibility.Hidden);
             ResultsList.ItemsSource = null;
         }
         else
         {
             ResultsList.Height = 380;
-            ResultsList.SetValue(System.Windows.Controls.ScrollViewer.VerticalScrollBarVisibilityProperty, (object)System.Windows.Controls.ScrollBarVisibility.Visible);
-            ResultsList.SetValue(System.Windows.Controls.ScrollViewer.HorizontalScrollBarVisibilityProperty, (object)System.Windows.Controls.ScrollBarVisibility.Hidden);
+            ResultsList.SetValue(System.Windows.Controls.ScrollViewer.VerticalScrollBarVisibilityProperty, System.Windows.Controls.ScrollBarVisibility.Visible);
+            ResultsList.SetValue(System.Windows.Controls.ScrollViewer.HorizontalScrollBarVisibilityProperty, System.Windows.Controls.ScrollBarVisibility.Hidden);
             DriveList.ItemsSource = null;
             FileListTwo.ItemsSource = null;
             ResultsList.ItemsSource = null;
         }
 
         HideDropTargets();
-        RunSearch(AppSettings.dy());
+        RunSearch(AppSettings.CurrentCategory());
         bool? pinned = PinCheckBox.IsChecked;
         if (pinned.GetValueOrDefault() == false && pinned.HasValue)
         {
-            ShowCategoryFor(AppSettings.dy());
+            ShowCategoryFor(AppSettings.CurrentCategory());
         }
     }
 
@@ -429,7 +429,7 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
         int index = -1;
         if (name != null)
         {
-            if (ResourceTables.NameIndexTwo == null)
+            if (ResourceTables.ShowCategoryIndex == null)
             {
                 System.Collections.Generic.Dictionary<string, int> names = new System.Collections.Generic.Dictionary<string, int>(18);
                 names.Add(StringTable.mn(1410802779), 0);
@@ -450,10 +450,10 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
                 names.Add(StringTable.mn(1410802833), 15);
                 names.Add(StringTable.mn(1410802822), 16);
                 names.Add(StringTable.mn(1410802871), 17);
-                ResourceTables.NameIndexTwo = names;
+                ResourceTables.ShowCategoryIndex = names;
             }
 
-            if (!ResourceTables.NameIndexTwo.TryGetValue(name, out index))
+            if (!ResourceTables.ShowCategoryIndex.TryGetValue(name, out index))
             {
                 index = -1;
             }
@@ -567,7 +567,7 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
 
         if (osVersionInfo.szCSDVersion == string.Empty)
         {
-            return (string)StringTable.mn(1410804551);
+            return StringTable.mn(1410804551);
         }
         else
         {
@@ -578,27 +578,27 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
     private void ValidateSearchInput(object sender, System.Windows.RoutedEventArgs e)
     {
         bool isValid = false;
-        isValid = (ErrorText.Text != (string)StringTable.mn(1410804583));
+        isValid = (ErrorText.Text != StringTable.mn(1410804583));
 
         if (!isValid)
         {
-            ErrorText.Foreground = (System.Windows.Media.Brush)System.Windows.Media.Brushes.Red;
+            ErrorText.Foreground = System.Windows.Media.Brushes.Red;
             ErrorText.Visibility = System.Windows.Visibility.Visible;
-            ErrorText.Text = (string)StringTable.mn(1410804492);
+            ErrorText.Text = StringTable.mn(1410804492);
             NextButton.IsEnabled = false;
-            NextButton.Foreground = (System.Windows.Media.Brush)System.Windows.Media.Brushes.Gray;
+            NextButton.Foreground = System.Windows.Media.Brushes.Gray;
         }
 
         if (isValid)
         {
             CancelButton.Visibility = System.Windows.Visibility.Collapsed;
             NextButton.IsEnabled = true;
-            NextButton.Foreground = (System.Windows.Media.Brush)System.Windows.Media.Brushes.Black;
+            NextButton.Foreground = System.Windows.Media.Brushes.Black;
             ScanPauseButton.IsEnabled = true;
-            ScanPauseButton.Foreground = (System.Windows.Media.Brush)System.Windows.Media.Brushes.Black;
+            ScanPauseButton.Foreground = System.Windows.Media.Brushes.Black;
             ScanLabelOne.Visibility = System.Windows.Visibility.Visible;
-            ScanLabelOne.Foreground = (System.Windows.Media.Brush)System.Windows.Media.Brushes.Black;
-            ScanLabelOne.Content = (string)StringTable.mn(1410804525);
+            ScanLabelOne.Foreground = System.Windows.Media.Brushes.Black;
+            ScanLabelOne.Content = StringTable.mn(1410804525);
             StartSearch();
         }
     }
@@ -607,39 +607,39 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
     private void StartSearch()
     {
         NextButton.IsEnabled = false;
-        NextButton.Foreground = (System.Windows.Media.Brush)System.Windows.Media.Brushes.Gray;
-        AppSettings.dy(false);
-        AppSettings.ea(true);
+        NextButton.Foreground = System.Windows.Media.Brushes.Gray;
+        AppSettings.DropImport(false);
+        AppSettings.SearchImport(true);
 
         ScanProgressBar.Visibility = System.Windows.Visibility.Visible;
         ScanProgressBar.IsIndeterminate = true;
         ScanPauseButton.Visibility = System.Windows.Visibility.Visible;
 
         // Clean results
-        AppSettings.aee().Clear();
+        AppSettings.FoundPaths().Clear();
 
         // START - Check what to search and set additional conditions for search
-        MessageLog.gr(string.Empty);
-        MessageLog.gr(NameFilterBox.Text.Trim());
+        MessageLog.NamePart(string.Empty);
+        MessageLog.NamePart(NameFilterBox.Text.Trim());
 
-        MessageLog.gp(string.Empty);
-        MessageLog.gp(ErrorText.Text);
+        MessageLog.SearchFolder(string.Empty);
+        MessageLog.SearchFolder(ErrorText.Text);
 
-        MessageLog.gq(string.Empty);
+        MessageLog.ExtensionPatterns(string.Empty);
 
         // Set a file extension
         System.Windows.Controls.ComboBoxItem selectedItem = LocationCombo.SelectedItem as System.Windows.Controls.ComboBoxItem;
         System.Windows.Controls.StackPanel panel = selectedItem.Content as System.Windows.Controls.StackPanel;
-        System.Windows.Controls.TextBlock label = (object)panel.Children[1] as System.Windows.Controls.TextBlock;
-        MessageLog.gq(FileHelpers.GetCodeDescription(label.Text));
+        System.Windows.Controls.TextBlock label = panel.Children[1] as System.Windows.Controls.TextBlock;
+        MessageLog.ExtensionPatterns(FileHelpers.GetCodeDescription(label.Text));
 
         // STOP - Check what to search and set additional conditions for search
 
         // Cancel search if the selected directory doesn't exist
-        if (!System.IO.Directory.Exists(MessageLog.aex()))
+        if (!System.IO.Directory.Exists(MessageLog.SearchFolder()))
         {
             NextButton.IsEnabled = true;
-            NextButton.Foreground = (System.Windows.Media.Brush)System.Windows.Media.Brushes.Black;
+            NextButton.Foreground = System.Windows.Media.Brushes.Black;
             ScanProgressBar.IsIndeterminate = false;
             ScanProgressBar.Visibility = System.Windows.Visibility.Hidden;
             ScanPauseButton.Visibility = System.Windows.Visibility.Collapsed;
@@ -650,15 +650,15 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
         bool? includeSubfolders = IncludeSubfoldersCheck.IsChecked;
         if (includeSubfolders.GetValueOrDefault() == true && includeSubfolders.HasValue)
         {
-            MessageLog.gp(true);
+            MessageLog.IncludeSubfolders(true);
         }
         else
         {
-            MessageLog.gp(false);
+            MessageLog.IncludeSubfolders(false);
         }
-        if (label.Text == (string)StringTable.mn(1410804677))
+        if (label.Text == StringTable.mn(1410804677))
         {
-            MessageLog.gp(true);
+            MessageLog.IncludeSubfolders(true);
         }
 
         if (FileWorker.IsBusy != true)
@@ -673,16 +673,14 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
         string pattern = string.Empty;
         string name = string.Empty;
 
-        string extensions = MessageLog.gq();
-        if (MessageLog.aew() != string.Empty)
+        string extensions = MessageLog.ExtensionPatterns();
+        if (MessageLog.TypedExtension() != string.Empty)
         {
-            extensions = MessageLog.aew();
+            extensions = MessageLog.TypedExtension();
         }
 
-        string extensionList = extensions;
-
         // Split multiple extensions, e.g. *zip,*exe to *zip; *exe
-        string[] parts = extensionList.Split(new char[] { ',' });
+        string[] parts = extensions.Split(new char[] { ',' });
 
         // Collect patterns in collection
         System.Collections.Generic.List<string> patterns = new System.Collections.Generic.List<string>();
@@ -692,9 +690,9 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
             string trimmed = part.Trim();
             if (trimmed != string.Empty)
             {
-                if (MessageLog.aew() != string.Empty)
+                if (MessageLog.TypedExtension() != string.Empty)
                 {
-                    patterns.Add((string)StringTable.mn(1410804728) + trimmed);
+                    patterns.Add(StringTable.mn(1410804728) + trimmed);
                 }
                 else
                 {
@@ -703,20 +701,20 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
             }
         }
 
-        MessageLog.gq(string.Empty);
+        MessageLog.ExtensionPatterns(string.Empty);
 
         // Loop through collection
         for (int index = 0; index < patterns.Count; index++)
         {
             pattern = patterns[index].ToString();
 
-            if (!MessageLog.gp())
+            if (!MessageLog.IncludeSubfolders())
             {
                 // Search for files in the selected directory
                 try
                 {
 
-                    foreach (string file in System.IO.Directory.GetFiles(MessageLog.aex(), pattern, System.IO.SearchOption.TopDirectoryOnly))
+                    foreach (string file in System.IO.Directory.GetFiles(MessageLog.SearchFolder(), pattern, System.IO.SearchOption.TopDirectoryOnly))
                     {
                         System.Threading.Thread.Sleep(200);
 
@@ -726,19 +724,19 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
                             return;
                         }
 
-                        if (MessageLog.gr().Length > 0)
+                        if (MessageLog.NamePart().Length > 0)
                         {
                             name = System.IO.Path.GetFileNameWithoutExtension(file);
-                            if (name.ToUpper().Contains(MessageLog.gr().ToUpper()))
+                            if (name.ToUpper().Contains(MessageLog.NamePart().ToUpper()))
                             {
                                 // Add it to the results
-                                AppSettings.aee().Add(file);
+                                AppSettings.FoundPaths().Add(file);
                             }
                         }
                         else
                         {
                             // Add it to the results
-                            AppSettings.aee().Add(file);
+                            AppSettings.FoundPaths().Add(file);
                         }
                     }
 
@@ -748,15 +746,15 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
                 }
             }
 
-            if (MessageLog.gp() == true)
+            if (MessageLog.IncludeSubfolders() == true)
             {
-                if (MessageLog.go())
+                if (MessageLog.SearchDirectories())
                 {
-                    AppSettings.aee().Add(MessageLog.aex());
+                    AppSettings.FoundPaths().Add(MessageLog.SearchFolder());
 
                     try
                     {
-                        foreach (string directory in System.IO.Directory.GetDirectories(MessageLog.aex(), pattern, System.IO.SearchOption.AllDirectories))
+                        foreach (string directory in System.IO.Directory.GetDirectories(MessageLog.SearchFolder(), pattern, System.IO.SearchOption.AllDirectories))
                         {
                             System.Threading.Thread.Sleep(200);
 
@@ -766,7 +764,7 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
                                 return;
                             }
 
-                            if (MessageLog.gr().Length > 0)
+                            if (MessageLog.NamePart().Length > 0)
                             {
                                 name = System.IO.Path.GetFileNameWithoutExtension(directory);
 
@@ -776,10 +774,10 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
                                 // Only search for directories
                                 if ((attributes & System.IO.FileAttributes.Directory) == System.IO.FileAttributes.Directory)
                                 {
-                                    if (name.ToUpper().Contains(MessageLog.gr().ToUpper()))
+                                    if (name.ToUpper().Contains(MessageLog.NamePart().ToUpper()))
                                     {
                                         // Add it to the results
-                                        AppSettings.aee().Add(directory);
+                                        AppSettings.FoundPaths().Add(directory);
                                     }
                                 }
                             }
@@ -792,7 +790,7 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
                                 if ((directoryAttributes & System.IO.FileAttributes.Directory) == System.IO.FileAttributes.Directory)
                                 {
                                     // Add it to the results
-                                    AppSettings.aee().Add(directory);
+                                    AppSettings.FoundPaths().Add(directory);
                                 }
                             }
                         }
@@ -803,12 +801,12 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
                 }
 
 
-                if (!MessageLog.go())
+                if (!MessageLog.SearchDirectories())
                 {
                     // Search for any files
                     try
                     {
-                        foreach (string nestedFile in System.IO.Directory.GetFiles(MessageLog.aex(), pattern, System.IO.SearchOption.AllDirectories))
+                        foreach (string nestedFile in System.IO.Directory.GetFiles(MessageLog.SearchFolder(), pattern, System.IO.SearchOption.AllDirectories))
                         {
                             System.Threading.Thread.Sleep(200);
 
@@ -818,19 +816,19 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
                                 return;
                             }
 
-                            if (MessageLog.gr().Length > 0)
+                            if (MessageLog.NamePart().Length > 0)
                             {
                                 name = System.IO.Path.GetFileNameWithoutExtension(nestedFile);
-                                if (name.ToUpper().Contains(MessageLog.gr().ToUpper()))
+                                if (name.ToUpper().Contains(MessageLog.NamePart().ToUpper()))
                                 {
                                     // Add it to the results
-                                    AppSettings.aee().Add(nestedFile);
+                                    AppSettings.FoundPaths().Add(nestedFile);
                                 }
                             }
                             else
                             {
                                 // Add it to the results
-                                AppSettings.aee().Add(nestedFile);
+                                AppSettings.FoundPaths().Add(nestedFile);
                             }
                         }
 
@@ -842,8 +840,8 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
             }
         }
 
-        MessageLog.go(false);
-        MessageLog.gp(false);
+        MessageLog.SearchDirectories(false);
+        MessageLog.IncludeSubfolders(false);
 
         // STOP - Stop background search if the worker is asked to cancel
 
@@ -854,17 +852,17 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
         IncludeSubfoldersCheck.IsChecked = false;
         ScanProgressBar.IsIndeterminate = false;
         ScanProgressBar.Visibility = System.Windows.Visibility.Hidden;
-        MessageLog.go(string.Empty);
-        MessageLog.go(false);
+        MessageLog.TypedExtension(string.Empty);
+        MessageLog.SearchDirectories(false);
 
         ScanPauseButton.Visibility = System.Windows.Visibility.Collapsed;
         CancelButton.Visibility = System.Windows.Visibility.Visible;
         FileWorker.CancelAsync();
 
-        if (IsBusy)
+        if (SearchCancelled)
         {
             ScanProgressBar.Visibility = System.Windows.Visibility.Collapsed;
-            IsBusy = false;
+            SearchCancelled = false;
         }
         else
         {
@@ -897,77 +895,77 @@ public sealed partial class Window1 : System.Windows.Window, System.Windows.Mark
         ScanLabelOne.Content = string.Empty;
         DetailLabelOne.Content = string.Empty;
         DetailLabelTwo.Content = string.Empty;
-        ScanLabelOne.Foreground = (System.Windows.Media.Brush)System.Windows.Media.Brushes.Black;
-        DetailLabelOne.Foreground = (System.Windows.Media.Brush)System.Windows.Media.Brushes.Black;
-        DetailLabelTwo.Foreground = (System.Windows.Media.Brush)System.Windows.Media.Brushes.Black;
+        ScanLabelOne.Foreground = System.Windows.Media.Brushes.Black;
+        DetailLabelOne.Foreground = System.Windows.Media.Brushes.Black;
+        DetailLabelTwo.Foreground = System.Windows.Media.Brushes.Black;
         // STOP - Reset labels and buttons
 
         // No items found
         if (fileCount == 0 && directoryCount == 0)
         {
-            ScanLabelOne.Content = (string)StringTable.mn(1410804719);
+            ScanLabelOne.Content = StringTable.mn(1410804719);
             DetailLabelOne.Content = string.Empty;
-            DetailLabelTwo.Content = (string)StringTable.mn(1410804668);
+            DetailLabelTwo.Content = StringTable.mn(1410804668);
         }
 
         // Only one file found
         if (fileCount == 1 && directoryCount == 0)
         {
-            ScanLabelOne.Content = (string)StringTable.mn(1410806848);
-            DetailLabelOne.Content = (string)StringTable.mn(1410806892);
-            DetailLabelTwo.Content = (string)StringTable.mn(1410806788);
+            ScanLabelOne.Content = StringTable.mn(1410806848);
+            DetailLabelOne.Content = StringTable.mn(1410806892);
+            DetailLabelTwo.Content = StringTable.mn(1410806788);
         }
 
         // Only one file and directory found
         if (fileCount == 1 && directoryCount == 1)
         {
-            ScanLabelOne.Content = (string)StringTable.mn(1410806848);
-            DetailLabelOne.Content = (string)StringTable.mn(1410806988);
-            DetailLabelTwo.Content = (string)StringTable.mn(1410804668);
+            ScanLabelOne.Content = StringTable.mn(1410806848);
+            DetailLabelOne.Content = StringTable.mn(1410806988);
+            DetailLabelTwo.Content = StringTable.mn(1410804668);
         }
 
         // Multiple files, no directories found
         if (fileCount > 1 && directoryCount == 0)
         {
-            ScanLabelOne.Content = fileCount + (string)StringTable.mn(1410806940);
-            DetailLabelOne.Content = (string)StringTable.mn(1410806920);
-            DetailLabelTwo.Content = (string)StringTable.mn(1410807130);
+            ScanLabelOne.Content = fileCount + StringTable.mn(1410806940);
+            DetailLabelOne.Content = StringTable.mn(1410806920);
+            DetailLabelTwo.Content = StringTable.mn(1410807130);
         }
 
         // Multiple files and directories found
         if (fileCount > 1 && directoryCount > 0)
         {
-            ScanLabelOne.Content = fileCount + (string)StringTable.mn(1410806940);
+            ScanLabelOne.Content = fileCount + StringTable.mn(1410806940);
 
             // One more file than directory found
             if (fileCount - directoryCount == 1)
             {
-                DetailLabelOne.Content = (string)StringTable.mn(1410807137);
-                DetailLabelTwo.Content = (string)StringTable.mn(1410807103);
+                DetailLabelOne.Content = StringTable.mn(1410807137);
+                DetailLabelTwo.Content = StringTable.mn(1410807103);
             }
 
             if (fileCount - directoryCount > 1)
             {
                 if (directoryCount == 1)
                 {
-                    DetailLabelOne.Content = directoryCount + (string)StringTable.mn(1410807233);
+                    DetailLabelOne.Content = directoryCount + StringTable.mn(1410807233);
                 }
 
                 if (directoryCount > 1)
                 {
-                    DetailLabelOne.Content = directoryCount + (string)StringTable.mn(1410807264);
+                    DetailLabelOne.Content = directoryCount + StringTable.mn(1410807264);
                 }
 
-                DetailLabelTwo.Content = (string)StringTable.mn(1410807229);
+                DetailLabelTwo.Content = StringTable.mn(1410807229);
 
             }
         }
 
         if (fileCount > 0 && fileCount == directoryCount)
         {
-            ScanLabelOne.Content = fileCount + (string)StringTable.mn(1410806940);
-            DetailLabelOne.Content = (string)StringTable.mn(1410807422);
-            DetailLabelTwo.Content = (string)StringTable.mn(1410804668);
+            ScanLabelOne.Content = fileCount + StringTable.mn(1410806940);
+            DetailLabelOne.Content = StringTable.mn(1410807422);
+            DetailLabelTwo.Content = StringTable.mn(1410804668);
         }
 
 

@@ -43,40 +43,40 @@ namespace Concord
       DetailLabelOne.Visibility = Visibility.Collapsed;
       DetailLabelTwo.Visibility = Visibility.Collapsed;
       // Clearing ItemsSource drops the previous results before the list is shown again.
-      ScanResultsList.ItemsSource = (IEnumerable)null;
+      ScanResultsList.ItemsSource = null;
       BottomBorder.Visibility = Visibility.Visible;
       ScanResultsList.Visibility = Visibility.Visible;
-      OptionRadioOne.IsChecked = new bool?(false);
-      OptionRadioTwo.IsChecked = new bool?(false);
-      OptionRadioThree.IsChecked = new bool?(false);
-      OptionRadioSix.IsChecked = new bool?(false);
-      OptionRadioFour.IsChecked = new bool?(false);
-      OptionRadioFive.IsChecked = new bool?(false);
-      OptionRadioNine.IsChecked = new bool?(false);
-      OptionRadioSeven.IsChecked = new bool?(false);
-      OptionRadioEight.IsChecked = new bool?(false);
-      OptionRadioTwelve.IsChecked = new bool?(false);
-      OptionRadioTen.IsChecked = new bool?(false);
-      OptionRadioEleven.IsChecked = new bool?(false);
-      OptionRadioFifteen.IsChecked = new bool?(false);
-      OptionRadioThirteen.IsChecked = new bool?(false);
-      OptionRadioFourteen.IsChecked = new bool?(false);
-      OptionRadioSixteen.IsChecked = new bool?(false);
-      OptionRadioSeventeen.IsChecked = new bool?(false);
-      OptionRadioEighteen.IsChecked = new bool?(false);
+      OptionRadioOne.IsChecked = false;
+      OptionRadioTwo.IsChecked = false;
+      OptionRadioThree.IsChecked = false;
+      OptionRadioSix.IsChecked = false;
+      OptionRadioFour.IsChecked = false;
+      OptionRadioFive.IsChecked = false;
+      OptionRadioNine.IsChecked = false;
+      OptionRadioSeven.IsChecked = false;
+      OptionRadioEight.IsChecked = false;
+      OptionRadioTwelve.IsChecked = false;
+      OptionRadioTen.IsChecked = false;
+      OptionRadioEleven.IsChecked = false;
+      OptionRadioFifteen.IsChecked = false;
+      OptionRadioThirteen.IsChecked = false;
+      OptionRadioFourteen.IsChecked = false;
+      OptionRadioSixteen.IsChecked = false;
+      OptionRadioSeventeen.IsChecked = false;
+      OptionRadioEighteen.IsChecked = false;
       // Of the two expander radios, the first is the one left checked after a reset.
-      ExpanderRadioOne.IsChecked = new bool?(true);
-      ExpanderRadioTwo.IsChecked = new bool?(false);
+      ExpanderRadioOne.IsChecked = true;
+      ExpanderRadioTwo.IsChecked = false;
       ExpanderTextBoxOne.Text = string.Empty;
       ExpanderTextBoxTwo.Text = string.Empty;
       ExpanderTextBoxThree.Text = string.Empty;
       ExpanderButtonTwo.IsEnabled = false;
-      ExpanderButtonTwo.Foreground = (System.Windows.Media.Brush) Brushes.Gray;
+      ExpanderButtonTwo.Foreground = Brushes.Gray;
       // Both expander text boxes lose any invalid marking, since their text was just emptied.
-      this.MarkValid((Control) ExpanderTextBoxTwo);
-      this.MarkValid((Control) ExpanderTextBoxThree);
-      ExpanderLabelThree.Foreground = (System.Windows.Media.Brush) Brushes.Black;
-      ExpanderLabelThree.Content = (object) StringTable.Get(1410806075);
+      this.MarkValid(ExpanderTextBoxTwo);
+      this.MarkValid(ExpanderTextBoxThree);
+      ExpanderLabelThree.Foreground = Brushes.Black;
+      ExpanderLabelThree.Content = StringTable.Get(1410806075);
       ExpanderTextOne.FontWeight = FontWeights.Normal;
       ExpanderTextTwo.FontWeight = FontWeights.Normal;
       ExpanderTextOne.Text = StringTable.Get(1410806642);
@@ -94,38 +94,38 @@ namespace Concord
       MouseButtonEventArgs e)
     {
       System.Windows.Controls.ListBox listBox = (System.Windows.Controls.ListBox) sender;
-      object dataItem = HitTestListItem(listBox, e.GetPosition((IInputElement) listBox));
+      object dataItem = HitTestListItem(listBox, e.GetPosition(listBox));
       string searchedTerm = string.Empty;
-      int num;
+      int launchCount;
       if (dataItem != null)
       {
         searchedTerm = (dataItem as DataRowView).Row[StringTable.Get(1410803942)].ToString();
-        string str2 = (dataItem as DataRowView).Row[StringTable.Get(1410805203)].ToString();
+        string entryPath = (dataItem as DataRowView).Row[StringTable.Get(1410805203)].ToString();
         // The current counter is looked up by the unmodified name, before that name is rewritten
         // for the filter below.
-        num = DataTableHelpers.GetIdByName(str2, ImportTable);
+        launchCount = DataTableHelpers.GetLaunchCount(entryPath, CatalogueTable);
         // The name is rewritten with one table string before it goes into the Select filter, and
         // rewritten back before launch. The filter and the launched path each get their own form
         // of the name.
-        if (str2.Contains(StringTable.Get(1410805605)))
-          str2 = str2.Replace(StringTable.Get(1410805605), StringTable.Get(1410807553));
+        if (entryPath.Contains(StringTable.Get(1410805605)))
+          entryPath = entryPath.Replace(StringTable.Get(1410805605), StringTable.Get(1410807553));
         // Only the first matching row is updated. The rest of this code assumes one row per name.
-        DataRow[] dataRowArray = ImportTable.Select(StringTable.Get(1410807608) + str2 + StringTable.Get(1410805605));
+        DataRow[] dataRowArray = CatalogueTable.Select(StringTable.Get(1410807608) + entryPath + StringTable.Get(1410805605));
         // The stored value is the looked-up number plus one; for example, 3 becomes 4.
-        dataRowArray[0][StringTable.Get(1410805538)] = (object) (num + 1);
+        dataRowArray[0][StringTable.Get(1410805538)] = launchCount + 1;
         // AcceptChanges runs before WriteXml, so the file holds the current values with no pending
         // row states.
-        ImportTable.AcceptChanges();
-        ImportTable.WriteXml(StringTable.Get(1410805153));
+        CatalogueTable.AcceptChanges();
+        CatalogueTable.WriteXml(StringTable.Get(1410805153));
         // Directory and file name are taken from the rewritten form, so the directory needs its
         // own reverse rewrite below.
-        string FilePath = FileHelpers.GetDirectory(str2);
-        string FileName = FileHelpers.GetFileName(str2);
-        if (str2.Contains(StringTable.Get(1410807553)))
-          str2 = str2.Replace(StringTable.Get(1410807553), StringTable.Get(1410805605));
+        string FilePath = FileHelpers.GetDirectory(entryPath);
+        string FileName = FileHelpers.GetFileName(entryPath);
+        if (entryPath.Contains(StringTable.Get(1410807553)))
+          entryPath = entryPath.Replace(StringTable.Get(1410807553), StringTable.Get(1410805605));
         if (FilePath.Contains(StringTable.Get(1410807553)))
           FilePath = FilePath.Replace(StringTable.Get(1410807553), StringTable.Get(1410805605));
-        this.LaunchProcess(FilePath, str2, FileName);
+        this.LaunchProcess(FilePath, entryPath, FileName);
         // The search is rerun so the list shows the updated counter.
         this.RunSearch(searchedTerm);
       }
@@ -165,8 +165,8 @@ namespace Concord
       DetailsBodyText.Text = string.Empty;
       DetailsLabel.Visibility = Visibility.Collapsed;
       DetailsCloseButton.Visibility = Visibility.Collapsed;
-      DetailsTitleText.Inlines.Add((Inline) new Run(StringTable.Get(1410806577)));
-      DetailsTitleText.Inlines.Add((Inline) new Bold((Inline) new Run(FileName)));
+      DetailsTitleText.Inlines.Add(new Run(StringTable.Get(1410806577)));
+      DetailsTitleText.Inlines.Add(new Bold(new Run(FileName)));
       // When the folder is missing, the close label and button stay collapsed and no directory is
       // stored.
       if (!System.IO.Directory.Exists(FilePath))
@@ -199,10 +199,10 @@ namespace Concord
       if (result == System.Windows.Forms.DialogResult.OK)
       {
         // The error text line is reused to show the chosen path in black, and Next becomes usable.
-        ErrorText.Foreground = (System.Windows.Media.Brush) Brushes.Black;
+        ErrorText.Foreground = Brushes.Black;
         ErrorText.Text = folderDialog.SelectedPath;
         NextButton.IsEnabled = true;
-        NextButton.Foreground = (System.Windows.Media.Brush) Brushes.Black;
+        NextButton.Foreground = Brushes.Black;
         DimmerBorder.Opacity = 1.0;
       }
       if (result == System.Windows.Forms.DialogResult.Cancel)
@@ -231,26 +231,26 @@ namespace Concord
       SecondTabBorder.Visibility = Visibility.Hidden;
       ExpanderScrollViewer.ScrollToTop();
       ExpanderBorderOne.Visibility = Visibility.Visible;
-      ExpanderTextOne.Foreground = (System.Windows.Media.Brush) Brushes.Black;
+      ExpanderTextOne.Foreground = Brushes.Black;
       ExpanderTextOne.Text = StringTable.Get(1410806642);
     }
 
     /// <summary>
     /// Enables the three tabs matched by name and turns their text black. The counter follows the
-    /// foreach position so Items[num] is the same tab as tabItem. Both this and DisableTabs finish
+    /// foreach position so Items[tabIndex] is the same tab as tabItem. Both this and DisableTabs finish
     /// by selecting the tab at index 1.
     /// </summary>
     private void EnableTabs()
     {
-      int num = 0;
-      foreach (TabItem tabItem in (IEnumerable) MainTabControl.Items)
+      int tabIndex = 0;
+      foreach (TabItem tabItem in MainTabControl.Items)
       {
         if (tabItem.Name == StringTable.Get(1410806198) || tabItem.Name == StringTable.Get(1410808899) || tabItem.Name == StringTable.Get(1410808951))
         {
-          ((TabItem) MainTabControl.Items[num]).IsEnabled = true;
-          ((TabItem) MainTabControl.Items[num]).Foreground = (System.Windows.Media.Brush) Brushes.Black;
+          ((TabItem) MainTabControl.Items[tabIndex]).IsEnabled = true;
+          ((TabItem) MainTabControl.Items[tabIndex]).Foreground = Brushes.Black;
         }
-        ++num;
+        ++tabIndex;
       }
       MainTabControl.SelectedIndex = 1;
     }
@@ -260,15 +260,15 @@ namespace Concord
     /// </summary>
     private void DisableTabs()
     {
-      int num = 0;
-      foreach (TabItem tabItem in (IEnumerable) MainTabControl.Items)
+      int tabIndex = 0;
+      foreach (TabItem tabItem in MainTabControl.Items)
       {
         if (tabItem.Name == StringTable.Get(1410806198) || tabItem.Name == StringTable.Get(1410808899) || tabItem.Name == StringTable.Get(1410808951))
         {
-          ((TabItem) MainTabControl.Items[num]).IsEnabled = false;
-          ((TabItem) MainTabControl.Items[num]).Foreground = (System.Windows.Media.Brush) Brushes.Gray;
+          ((TabItem) MainTabControl.Items[tabIndex]).IsEnabled = false;
+          ((TabItem) MainTabControl.Items[tabIndex]).Foreground = Brushes.Gray;
         }
-        ++num;
+        ++tabIndex;
       }
       MainTabControl.SelectedIndex = 1;
     }
@@ -280,7 +280,7 @@ namespace Concord
     private void OnOptionSelected(object sender, RoutedEventArgs e)
     {
       string content = ((System.Windows.Controls.RadioButton) sender).Content.ToString();
-      ExpanderTextOne.Foreground = (System.Windows.Media.Brush) Brushes.Black;
+      ExpanderTextOne.Foreground = Brushes.Black;
       ExpanderTextOne.Text = content;
       ExpanderTextOne.FontWeight = FontWeights.Bold;
       ExpanderOne.IsExpanded = false;
@@ -315,13 +315,13 @@ namespace Concord
       {
         RenameOkButton.Visibility = Visibility.Collapsed;
         RenameLabel.Visibility = Visibility.Visible;
-        DataRow[] dataRowArray = ImportTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
+        DataRow[] dataRowArray = CatalogueTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
         // The new name and the old-name field are both written into the row before it is saved.
-        dataRowArray[0][StringTable.Get(1410803909)] = (object) newName;
-        dataRowArray[0][StringTable.Get(1410805184)] = (object) oldName;
-        ImportTable.AcceptChanges();
-        ImportTable.WriteXml(StringTable.Get(1410805153));
-        RenameOkButton.Foreground = (System.Windows.Media.Brush) Brushes.Gray;
+        dataRowArray[0][StringTable.Get(1410803909)] = newName;
+        dataRowArray[0][StringTable.Get(1410805184)] = oldName;
+        CatalogueTable.AcceptChanges();
+        CatalogueTable.WriteXml(StringTable.Get(1410805153));
+        RenameOkButton.Foreground = Brushes.Gray;
         // The search is rerun with the term stored in session, so the list shows the new name.
         RunSearch(searchTerm);
         return;
@@ -341,19 +341,19 @@ namespace Concord
       // Drop targets are hidden before the table is changed, so they are gone even if the update
       // below throws.
       HideDropTargets();
-      string SeletedSite = MainTabButtonOne.Content.ToString();
-      string binaryContent = ConfigHost.StringToBinary(SeletedSite);
-      DataRow[] dataRowArray = ImportTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
-      dataRowArray[0][StringTable.Get(1410803909)] = (object) selectedName;
-      dataRowArray[0][StringTable.Get(1410803958)] = (object) binaryContent;
-      dataRowArray[0][StringTable.Get(1410803942)] = (object) SeletedSite;
-      dataRowArray[0][StringTable.Get(1410803859)] = (object) 0;
-      ImportTable.AcceptChanges();
-      ImportTable.WriteXml(StringTable.Get(1410805153));
+      string targetCategory = MainTabButtonOne.Content.ToString();
+      string binaryContent = ConfigHost.StringToBinary(targetCategory);
+      DataRow[] dataRowArray = CatalogueTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
+      dataRowArray[0][StringTable.Get(1410803909)] = selectedName;
+      dataRowArray[0][StringTable.Get(1410803958)] = binaryContent;
+      dataRowArray[0][StringTable.Get(1410803942)] = targetCategory;
+      dataRowArray[0][StringTable.Get(1410803859)] = 0;
+      CatalogueTable.AcceptChanges();
+      CatalogueTable.WriteXml(StringTable.Get(1410805153));
       // Category colours are reset first, then the target group is coloured and searched.
       ResetCategoryColors();
-      SetGroupBackgrounds(SeletedSite);
-      RunSearch(SeletedSite);
+      SetGroupBackgrounds(targetCategory);
+      RunSearch(targetCategory);
     }
 
     private void AddSecondItemOnDrop(object sender, DragEventArgs e)
@@ -361,18 +361,18 @@ namespace Concord
       string selectedId = SessionState.GetSelectedId();
       string selectedName = SessionState.GetSelectedName();
       HideDropTargets();
-      string SeletedSite = MainTabButtonTwo.Content.ToString();
-      string binaryContent = ConfigHost.StringToBinary(SeletedSite);
-      DataRow[] dataRowArray = ImportTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
-      dataRowArray[0][StringTable.Get(1410803909)] = (object) selectedName;
-      dataRowArray[0][StringTable.Get(1410803958)] = (object) binaryContent;
-      dataRowArray[0][StringTable.Get(1410803942)] = (object) SeletedSite;
-      dataRowArray[0][StringTable.Get(1410803859)] = (object) 0;
-      ImportTable.AcceptChanges();
-      ImportTable.WriteXml(StringTable.Get(1410805153));
+      string targetCategory = MainTabButtonTwo.Content.ToString();
+      string binaryContent = ConfigHost.StringToBinary(targetCategory);
+      DataRow[] dataRowArray = CatalogueTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
+      dataRowArray[0][StringTable.Get(1410803909)] = selectedName;
+      dataRowArray[0][StringTable.Get(1410803958)] = binaryContent;
+      dataRowArray[0][StringTable.Get(1410803942)] = targetCategory;
+      dataRowArray[0][StringTable.Get(1410803859)] = 0;
+      CatalogueTable.AcceptChanges();
+      CatalogueTable.WriteXml(StringTable.Get(1410805153));
       ResetCategoryColors();
-      SetGroupBackgrounds(SeletedSite);
-      RunSearch(SeletedSite);
+      SetGroupBackgrounds(targetCategory);
+      RunSearch(targetCategory);
     }
 
     private void AddThirdItemOnDrop(object sender, DragEventArgs e)
@@ -380,18 +380,18 @@ namespace Concord
       string selectedId = SessionState.GetSelectedId();
       string selectedName = SessionState.GetSelectedName();
       HideDropTargets();
-      string SeletedSite = MainTabButtonThree.Content.ToString();
-      string binaryContent = ConfigHost.StringToBinary(SeletedSite);
-      DataRow[] dataRowArray = ImportTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
-      dataRowArray[0][StringTable.Get(1410803909)] = (object) selectedName;
-      dataRowArray[0][StringTable.Get(1410803958)] = (object) binaryContent;
-      dataRowArray[0][StringTable.Get(1410803942)] = (object) SeletedSite;
-      dataRowArray[0][StringTable.Get(1410803859)] = (object) 0;
-      ImportTable.AcceptChanges();
-      ImportTable.WriteXml(StringTable.Get(1410805153));
+      string targetCategory = MainTabButtonThree.Content.ToString();
+      string binaryContent = ConfigHost.StringToBinary(targetCategory);
+      DataRow[] dataRowArray = CatalogueTable.Select(StringTable.Get(1410807608) + selectedId + StringTable.Get(1410805605));
+      dataRowArray[0][StringTable.Get(1410803909)] = selectedName;
+      dataRowArray[0][StringTable.Get(1410803958)] = binaryContent;
+      dataRowArray[0][StringTable.Get(1410803942)] = targetCategory;
+      dataRowArray[0][StringTable.Get(1410803859)] = 0;
+      CatalogueTable.AcceptChanges();
+      CatalogueTable.WriteXml(StringTable.Get(1410805153));
       ResetCategoryColors();
-      SetGroupBackgrounds(SeletedSite);
-      RunSearch(SeletedSite);
+      SetGroupBackgrounds(targetCategory);
+      RunSearch(targetCategory);
     }
 
     private void HideDropTargets()
@@ -424,23 +424,23 @@ namespace Concord
 
     private void OnDeleteClicked(object sender, RoutedEventArgs e)
     {
-      DeleteSelectedRow2();
+      DeleteSelectedEntry();
     }
 
     /// <summary>
     /// Deletes the session's selected entry by matching its rewritten id against the name column.
     /// The first matching row is used; when none matches, no row is deleted.
     /// </summary>
-    private void DeleteSelectedRow2()
+    private void DeleteSelectedEntry()
     {
       string SearchID = SessionState.GetSelectedId();
       if (SearchID.Contains(StringTable.Get(1410807553)))
         SearchID = SearchID.Replace(StringTable.Get(1410807553), StringTable.Get(1410805605));
       string searchTerm = SessionState.GetSearchTerm();
       int index = -1;
-      for (int row = 0; row < ImportTable.Rows.Count; ++row)
+      for (int row = 0; row < CatalogueTable.Rows.Count; ++row)
       {
-        if (ImportTable.Rows[row][StringTable.Get(1410805203)].ToString() == SearchID)
+        if (CatalogueTable.Rows[row][StringTable.Get(1410805203)].ToString() == SearchID)
         {
           index = row;
           break;
@@ -449,9 +449,9 @@ namespace Concord
       // Delete followed by AcceptChanges removes the row outright before the table is written to
       // XML.
       if (index >= 0)
-        ImportTable.Rows[index].Delete();
-      ImportTable.AcceptChanges();
-      ImportTable.WriteXml(StringTable.Get(1410805153));
+        CatalogueTable.Rows[index].Delete();
+      CatalogueTable.AcceptChanges();
+      CatalogueTable.WriteXml(StringTable.Get(1410805153));
       RenameNewNameTextBox.Text = string.Empty;
       DeletePopup.IsOpen = false;
       IconImageOne.IsEnabled = true;
@@ -482,7 +482,7 @@ namespace Concord
       // Emptied before the bold name is appended, so names from earlier drops do not pile up.
       DeleteMessageText.Text = string.Empty;
       DeleteMessageText.TextWrapping = TextWrapping.NoWrap;
-      DeleteMessageText.Inlines.Add((Inline) new Bold((Inline) new Run(selectedName)));
+      DeleteMessageText.Inlines.Add(new Bold(new Run(selectedName)));
       bool? isChecked = FourthTabCheckBoxFour.IsChecked;
       if (isChecked.GetValueOrDefault() && isChecked.HasValue)
       {
@@ -499,7 +499,7 @@ namespace Concord
         DimmerBorder.Opacity = 0.5;
         return;
       }
-      DeleteSelectedRow2();
+      DeleteSelectedEntry();
     }
 
     private void FocusInput(object sender, MouseEventArgs e) => NameFilterBox.Focus();
@@ -530,10 +530,10 @@ namespace Concord
     {
       string theSearchString = string.Empty;
       System.Windows.Controls.ListBox listBox = (System.Windows.Controls.ListBox) sender;
-      HitTestListItemAlt(listBox, e.GetPosition((IInputElement) listBox));
+      SelectListItemAt(listBox, e.GetPosition(listBox));
       foreach (DataRowView selectedItem in ScanResultsList.SelectedItems)
       {
-        if (SessionState.DecideOnAdvMain() || SessionState.DecideOnAdvSub())
+        if (SessionState.ResultsFromDrop() || SessionState.ResultsFromSearch())
         {
           try
           {
@@ -571,110 +571,110 @@ namespace Concord
     {
       string rowId = string.Empty;
       string searchLocation = string.Empty;
-      int num1 = 0;
-      int num2 = 0;
-      int num3 = 0;
-      int num4 = 0;
-      int num5 = 0;
-      int num6 = 0;
-      int num7 = 0;
-      int num8 = 0;
-      int num9 = 0;
-      int num10 = 0;
-      int num11 = 0;
+      int checkBoxOneValue = 0;
+      int checkBoxTwoValue = 0;
+      int compactViewValue = 0;
+      int radioTwoValue = 0;
+      int radioThreeValue = 0;
+      int checkBoxThreeValue = 0;
+      int checkBoxFourValue = 0;
+      int recurseValue = 0;
+      int radioFourValue = 0;
+      int radioFiveValue = 0;
+      int radioSixValue = 0;
       rowId = StringTable.Get(1410805572);
       // Assumes the selected sort item holds a StackPanel whose second child is the TextBlock with
       // the location text.
       System.Windows.Controls.ComboBoxItem selectedItem = SortComboBox.SelectedItem as System.Windows.Controls.ComboBoxItem;
       StackPanel itemPanel = selectedItem.Content as StackPanel;
-      TextBlock itemText = (object) itemPanel.Children[1] as TextBlock;
+      TextBlock itemText = itemPanel.Children[1] as TextBlock;
       searchLocation = itemText.Text;
       string text = FilterComboBox.Text;
-      bool? isChecked1 = FourthTabCheckBoxOne.IsChecked;
-      if (!isChecked1.GetValueOrDefault() ? false : isChecked1.HasValue)
-        num1 = 0;
+      bool? checkBoxOneChecked = FourthTabCheckBoxOne.IsChecked;
+      if (!checkBoxOneChecked.GetValueOrDefault() ? false : checkBoxOneChecked.HasValue)
+        checkBoxOneValue = 0;
       else
-        num1 = 1;
-      bool? isChecked2 = FourthTabCheckBoxTwo.IsChecked;
-      if (!isChecked2.GetValueOrDefault() ? false : isChecked2.HasValue)
-        num2 = 0;
+        checkBoxOneValue = 1;
+      bool? checkBoxTwoChecked = FourthTabCheckBoxTwo.IsChecked;
+      if (!checkBoxTwoChecked.GetValueOrDefault() ? false : checkBoxTwoChecked.HasValue)
+        checkBoxTwoValue = 0;
       else
-        num2 = 1;
-      bool? isChecked3 = CompactViewRadio.IsChecked;
-      if (!isChecked3.GetValueOrDefault() ? false : isChecked3.HasValue)
-        num3 = 0;
+        checkBoxTwoValue = 1;
+      bool? compactViewChecked = CompactViewRadio.IsChecked;
+      if (!compactViewChecked.GetValueOrDefault() ? false : compactViewChecked.HasValue)
+        compactViewValue = 0;
       else
-        num3 = 1;
-      bool? isChecked4 = FourthTabRadioTwo.IsChecked;
-      if (!isChecked4.GetValueOrDefault() ? false : isChecked4.HasValue)
-        num4 = 0;
+        compactViewValue = 1;
+      bool? radioTwoChecked = FourthTabRadioTwo.IsChecked;
+      if (!radioTwoChecked.GetValueOrDefault() ? false : radioTwoChecked.HasValue)
+        radioTwoValue = 0;
       else
-        num4 = 1;
-      bool? isChecked5 = FourthTabRadioThree.IsChecked;
-      if (!isChecked5.GetValueOrDefault() ? false : isChecked5.HasValue)
-        num5 = 0;
+        radioTwoValue = 1;
+      bool? radioThreeChecked = FourthTabRadioThree.IsChecked;
+      if (!radioThreeChecked.GetValueOrDefault() ? false : radioThreeChecked.HasValue)
+        radioThreeValue = 0;
       else
-        num5 = 1;
-      bool? isChecked6 = FourthTabCheckBoxThree.IsChecked;
-      if (!isChecked6.GetValueOrDefault() ? false : isChecked6.HasValue)
-        num6 = 0;
+        radioThreeValue = 1;
+      bool? checkBoxThreeChecked = FourthTabCheckBoxThree.IsChecked;
+      if (!checkBoxThreeChecked.GetValueOrDefault() ? false : checkBoxThreeChecked.HasValue)
+        checkBoxThreeValue = 0;
       else
-        num6 = 1;
-      bool? isChecked7 = FourthTabCheckBoxFour.IsChecked;
-      if (!isChecked7.GetValueOrDefault() ? false : isChecked7.HasValue)
-        num7 = 0;
+        checkBoxThreeValue = 1;
+      bool? checkBoxFourChecked = FourthTabCheckBoxFour.IsChecked;
+      if (!checkBoxFourChecked.GetValueOrDefault() ? false : checkBoxFourChecked.HasValue)
+        checkBoxFourValue = 0;
       else
-        num7 = 1;
-      bool? isChecked8 = RecurseCheckBox.IsChecked;
-      if (!isChecked8.GetValueOrDefault() ? false : isChecked8.HasValue)
-        num8 = 0;
+        checkBoxFourValue = 1;
+      bool? recurseChecked = RecurseCheckBox.IsChecked;
+      if (!recurseChecked.GetValueOrDefault() ? false : recurseChecked.HasValue)
+        recurseValue = 0;
       else
-        num8 = 1;
+        recurseValue = 1;
       // Of the last three radios, the checked one sets its own value to 0 and the other two to 1.
       // For example, radio five gives 1, 0, 1. If none is checked, all three stay 0.
-      bool? isChecked9 = FourthTabRadioFour.IsChecked;
-      if (!isChecked9.GetValueOrDefault() ? false : isChecked9.HasValue)
+      bool? radioFourChecked = FourthTabRadioFour.IsChecked;
+      if (!radioFourChecked.GetValueOrDefault() ? false : radioFourChecked.HasValue)
       {
-        num9 = 0;
-        num10 = 1;
-        num11 = 1;
+        radioFourValue = 0;
+        radioFiveValue = 1;
+        radioSixValue = 1;
       }
-      bool? isChecked10 = FourthTabRadioFive.IsChecked;
-      if (!isChecked10.GetValueOrDefault() ? false : isChecked10.HasValue)
+      bool? radioFiveChecked = FourthTabRadioFive.IsChecked;
+      if (!radioFiveChecked.GetValueOrDefault() ? false : radioFiveChecked.HasValue)
       {
-        num9 = 1;
-        num10 = 0;
-        num11 = 1;
+        radioFourValue = 1;
+        radioFiveValue = 0;
+        radioSixValue = 1;
       }
-      bool? isChecked11 = FourthTabRadioSix.IsChecked;
-      if (!isChecked11.GetValueOrDefault() ? false : isChecked11.HasValue)
+      bool? radioSixChecked = FourthTabRadioSix.IsChecked;
+      if (!radioSixChecked.GetValueOrDefault() ? false : radioSixChecked.HasValue)
       {
-        num9 = 1;
-        num11 = 0;
-        num10 = 1;
+        radioFourValue = 1;
+        radioSixValue = 0;
+        radioFiveValue = 1;
       }
       // Only the first row matching the fixed row id is written.
-      DataRow[] dataRowArray = FileTable.Select(StringTable.Get(1410805622) + rowId + StringTable.Get(1410805605));
-      dataRowArray[0][StringTable.Get(1410805533)] = (object) rowId;
-      dataRowArray[0][StringTable.Get(1410805520)] = (object) searchLocation;
-      dataRowArray[0][StringTable.Get(1410805504)] = (object) text;
-      dataRowArray[0][StringTable.Get(1410805553)] = (object) num1;
-      dataRowArray[0][StringTable.Get(1410805538)] = (object) num2;
-      dataRowArray[0][StringTable.Get(1410805716)] = (object) num3;
-      dataRowArray[0][StringTable.Get(1410805700)] = (object) num4;
-      dataRowArray[0][StringTable.Get(1410805744)] = (object) num5;
-      dataRowArray[0][StringTable.Get(1410805662)] = (object) num8;
-      dataRowArray[0][StringTable.Get(1410803845)] = (object) num9;
-      dataRowArray[0][StringTable.Get(1410805695)] = (object) num10;
-      dataRowArray[0][StringTable.Get(1410803895)] = (object) num11;
-      dataRowArray[0][StringTable.Get(1410803807)] = (object) num6;
-      dataRowArray[0][StringTable.Get(1410803793)] = (object) num7;
-      FileTable.AcceptChanges();
-      FileTable.WriteXml(StringTable.Get(1410805464));
-      // The arguments are positional: num6 and num7 go to toFolder and checkExe, so changing their
-      // order changes which popup line shows which option.
-      this.ShowOptionsReport(searchLocation, FilterComboBox.Text, num1, num2, num3, num4, num5, num6, num7, num8, num9, num10, num11);
-      FadeStoryboard.Begin((FrameworkElement) this);
+      DataRow[] dataRowArray = OptionsTable.Select(StringTable.Get(1410805622) + rowId + StringTable.Get(1410805605));
+      dataRowArray[0][StringTable.Get(1410805533)] = rowId;
+      dataRowArray[0][StringTable.Get(1410805520)] = searchLocation;
+      dataRowArray[0][StringTable.Get(1410805504)] = text;
+      dataRowArray[0][StringTable.Get(1410805553)] = checkBoxOneValue;
+      dataRowArray[0][StringTable.Get(1410805538)] = checkBoxTwoValue;
+      dataRowArray[0][StringTable.Get(1410805716)] = compactViewValue;
+      dataRowArray[0][StringTable.Get(1410805700)] = radioTwoValue;
+      dataRowArray[0][StringTable.Get(1410805744)] = radioThreeValue;
+      dataRowArray[0][StringTable.Get(1410805662)] = recurseValue;
+      dataRowArray[0][StringTable.Get(1410803845)] = radioFourValue;
+      dataRowArray[0][StringTable.Get(1410805695)] = radioFiveValue;
+      dataRowArray[0][StringTable.Get(1410803895)] = radioSixValue;
+      dataRowArray[0][StringTable.Get(1410803807)] = checkBoxThreeValue;
+      dataRowArray[0][StringTable.Get(1410803793)] = checkBoxFourValue;
+      OptionsTable.AcceptChanges();
+      OptionsTable.WriteXml(StringTable.Get(1410805464));
+      // The arguments are positional: checkBoxThreeValue and checkBoxFourValue go to toFolder
+      // and checkExe, so changing their order changes which popup line shows which option.
+      this.ShowOptionsReport(searchLocation, FilterComboBox.Text, checkBoxOneValue, checkBoxTwoValue, compactViewValue, radioTwoValue, radioThreeValue, checkBoxThreeValue, checkBoxFourValue, recurseValue, radioFourValue, radioFiveValue, radioSixValue);
+      FadeStoryboard.Begin(this);
     }
 
     /// <summary>
@@ -697,17 +697,17 @@ namespace Concord
       int checkPDF,
       int toHTMPath)
     {
-      string currentOpt1 = this.GetStatusText(nameSubText);
-      string currentOpt2 = this.GetStatusText(rdBtn_searchDataFileSize);
-      string currentOpt3 = this.GetStatusText(checkFileCreationDate);
-      string currentOpt4 = this.GetStatusText(checkFileModifiedDate);
-      string currentOpt5 = this.GetStatusText(checkMultiple);
-      string currentOpt6 = this.GetStatusText(toFolder);
-      string currentOpt7 = this.GetStatusText(checkExe);
-      string currentOpt8 = this.GetStatusText(checkDoc);
-      string currentOpt9 = this.GetStatusText(checkPDFToDoc);
-      string currentOpt10 = this.GetStatusText(checkPDF);
-      string currentOpt11 = this.GetStatusText(toHTMPath);
+      string nameSubTextStatus = this.GetStatusText(nameSubText);
+      string searchDataFileSizeStatus = this.GetStatusText(rdBtn_searchDataFileSize);
+      string fileCreationDateStatus = this.GetStatusText(checkFileCreationDate);
+      string fileModifiedDateStatus = this.GetStatusText(checkFileModifiedDate);
+      string multipleStatus = this.GetStatusText(checkMultiple);
+      string toFolderStatus = this.GetStatusText(toFolder);
+      string exeStatus = this.GetStatusText(checkExe);
+      string docStatus = this.GetStatusText(checkDoc);
+      string pdfToDocStatus = this.GetStatusText(checkPDFToDoc);
+      string pdfStatus = this.GetStatusText(checkPDF);
+      string htmPathStatus = this.GetStatusText(toHTMPath);
       // All fourteen lines are emptied first because Inlines are appended, and reopening the popup
       // would otherwise repeat lines.
       FourthTabPopupTextOne.Text = string.Empty;
@@ -725,134 +725,134 @@ namespace Concord
       FourthTabPopupTextThirteen.Text = string.Empty;
       FourthTabPopupTextFourteen.Text = string.Empty;
       FourthTabPopupTextOne.TextWrapping = TextWrapping.NoWrap;
-      FourthTabPopupTextOne.Inlines.Add((Inline) new Bold((Inline) new Run(StringTable.Get(1410803879))));
-      FourthTabPopupTextTwo.Inlines.Add((Inline) new Run(StringTable.Get(1410807806)));
-      FourthTabPopupTextTwo.Inlines.Add((Inline) new Bold((Inline) new Run(DirPath)));
-      FourthTabPopupTextThree.Inlines.Add((Inline) new Run(StringTable.Get(1410807787)));
-      FourthTabPopupTextThree.Inlines.Add((Inline) new Bold((Inline) new Run(FileNameText)));
-      Run run1 = new Run(StringTable.Get(1410808866));
-      Run run2 = new Run(currentOpt1);
-      if (currentOpt1 == StringTable.Get(1410809027))
+      FourthTabPopupTextOne.Inlines.Add(new Bold(new Run(StringTable.Get(1410803879))));
+      FourthTabPopupTextTwo.Inlines.Add(new Run(StringTable.Get(1410807806)));
+      FourthTabPopupTextTwo.Inlines.Add(new Bold(new Run(DirPath)));
+      FourthTabPopupTextThree.Inlines.Add(new Run(StringTable.Get(1410807787)));
+      FourthTabPopupTextThree.Inlines.Add(new Bold(new Run(FileNameText)));
+      Run lineFourCaption = new Run(StringTable.Get(1410808866));
+      Run lineFourValue = new Run(nameSubTextStatus);
+      if (nameSubTextStatus == StringTable.Get(1410809027))
       {
-        run2.Foreground = (System.Windows.Media.Brush) Brushes.Green;
-        run2.FontWeight = FontWeights.Bold;
+        lineFourValue.Foreground = Brushes.Green;
+        lineFourValue.FontWeight = FontWeights.Bold;
       }
       else
-        run2.Foreground = (System.Windows.Media.Brush) Brushes.Red;
-      FourthTabPopupTextFour.Inlines.Add((Inline) run1);
-      FourthTabPopupTextFour.Inlines.Add((Inline) run2);
-      Run run3 = new Run(StringTable.Get(1410809082));
-      Run run4 = new Run(currentOpt2);
-      if (currentOpt2 == StringTable.Get(1410809027))
+        lineFourValue.Foreground = Brushes.Red;
+      FourthTabPopupTextFour.Inlines.Add(lineFourCaption);
+      FourthTabPopupTextFour.Inlines.Add(lineFourValue);
+      Run lineFiveCaption = new Run(StringTable.Get(1410809082));
+      Run lineFiveValue = new Run(searchDataFileSizeStatus);
+      if (searchDataFileSizeStatus == StringTable.Get(1410809027))
       {
-        run4.Foreground = (System.Windows.Media.Brush) Brushes.Green;
-        run4.FontWeight = FontWeights.Bold;
+        lineFiveValue.Foreground = Brushes.Green;
+        lineFiveValue.FontWeight = FontWeights.Bold;
       }
       else
-        run4.Foreground = (System.Windows.Media.Brush) Brushes.Red;
-      FourthTabPopupTextFive.Inlines.Add((Inline) run3);
-      FourthTabPopupTextFive.Inlines.Add((Inline) run4);
-      Run run5 = new Run(StringTable.Get(1410808983));
-      Run run6 = new Run(currentOpt3);
-      if (currentOpt3 == StringTable.Get(1410809027))
+        lineFiveValue.Foreground = Brushes.Red;
+      FourthTabPopupTextFive.Inlines.Add(lineFiveCaption);
+      FourthTabPopupTextFive.Inlines.Add(lineFiveValue);
+      Run lineSixCaption = new Run(StringTable.Get(1410808983));
+      Run lineSixValue = new Run(fileCreationDateStatus);
+      if (fileCreationDateStatus == StringTable.Get(1410809027))
       {
-        run6.Foreground = (System.Windows.Media.Brush) Brushes.Green;
-        run6.FontWeight = FontWeights.Bold;
+        lineSixValue.Foreground = Brushes.Green;
+        lineSixValue.FontWeight = FontWeights.Bold;
       }
       else
-        run6.Foreground = (System.Windows.Media.Brush) Brushes.Red;
-      FourthTabPopupTextSix.Inlines.Add((Inline) run5);
-      FourthTabPopupTextSix.Inlines.Add((Inline) run6);
-      Run run7 = new Run(StringTable.Get(1410809016));
-      Run run8 = new Run(currentOpt4);
-      if (currentOpt4 == StringTable.Get(1410809027))
+        lineSixValue.Foreground = Brushes.Red;
+      FourthTabPopupTextSix.Inlines.Add(lineSixCaption);
+      FourthTabPopupTextSix.Inlines.Add(lineSixValue);
+      Run lineSevenCaption = new Run(StringTable.Get(1410809016));
+      Run lineSevenValue = new Run(fileModifiedDateStatus);
+      if (fileModifiedDateStatus == StringTable.Get(1410809027))
       {
-        run8.Foreground = (System.Windows.Media.Brush) Brushes.Green;
-        run8.FontWeight = FontWeights.Bold;
+        lineSevenValue.Foreground = Brushes.Green;
+        lineSevenValue.FontWeight = FontWeights.Bold;
       }
       else
-        run8.Foreground = (System.Windows.Media.Brush) Brushes.Red;
-      FourthTabPopupTextSeven.Inlines.Add((Inline) run7);
-      FourthTabPopupTextSeven.Inlines.Add((Inline) run8);
-      Run run9 = new Run(StringTable.Get(1410809179));
-      Run run10 = new Run(currentOpt5);
-      if (currentOpt5 == StringTable.Get(1410809027))
+        lineSevenValue.Foreground = Brushes.Red;
+      FourthTabPopupTextSeven.Inlines.Add(lineSevenCaption);
+      FourthTabPopupTextSeven.Inlines.Add(lineSevenValue);
+      Run lineEightCaption = new Run(StringTable.Get(1410809179));
+      Run lineEightValue = new Run(multipleStatus);
+      if (multipleStatus == StringTable.Get(1410809027))
       {
-        run10.Foreground = (System.Windows.Media.Brush) Brushes.Green;
-        run10.FontWeight = FontWeights.Bold;
+        lineEightValue.Foreground = Brushes.Green;
+        lineEightValue.FontWeight = FontWeights.Bold;
       }
       else
-        run10.Foreground = (System.Windows.Media.Brush) Brushes.Red;
-      FourthTabPopupTextEight.Inlines.Add((Inline) run9);
-      FourthTabPopupTextEight.Inlines.Add((Inline) run10);
-      Run run11 = new Run(StringTable.Get(1410809213));
+        lineEightValue.Foreground = Brushes.Red;
+      FourthTabPopupTextEight.Inlines.Add(lineEightCaption);
+      FourthTabPopupTextEight.Inlines.Add(lineEightValue);
+      Run lineNineCaption = new Run(StringTable.Get(1410809213));
       // This line shows the eighth value, and lines ten and eleven show the sixth and seventh, so
       // the popup order differs from the parameter order.
-      Run run12 = new Run(currentOpt8);
-      if (currentOpt8 == StringTable.Get(1410809027))
+      Run lineNineValue = new Run(docStatus);
+      if (docStatus == StringTable.Get(1410809027))
       {
-        run12.Foreground = (System.Windows.Media.Brush) Brushes.Green;
-        run12.FontWeight = FontWeights.Bold;
+        lineNineValue.Foreground = Brushes.Green;
+        lineNineValue.FontWeight = FontWeights.Bold;
       }
       else
-        run12.Foreground = (System.Windows.Media.Brush) Brushes.Red;
-      FourthTabPopupTextNine.Inlines.Add((Inline) run11);
-      FourthTabPopupTextNine.Inlines.Add((Inline) run12);
-      Run run13 = new Run(StringTable.Get(1410809119));
-      Run run14 = new Run(currentOpt6);
-      if (currentOpt6 == StringTable.Get(1410809027))
+        lineNineValue.Foreground = Brushes.Red;
+      FourthTabPopupTextNine.Inlines.Add(lineNineCaption);
+      FourthTabPopupTextNine.Inlines.Add(lineNineValue);
+      Run lineTenCaption = new Run(StringTable.Get(1410809119));
+      Run lineTenValue = new Run(toFolderStatus);
+      if (toFolderStatus == StringTable.Get(1410809027))
       {
-        run14.Foreground = (System.Windows.Media.Brush) Brushes.Green;
-        run14.FontWeight = FontWeights.Bold;
+        lineTenValue.Foreground = Brushes.Green;
+        lineTenValue.FontWeight = FontWeights.Bold;
       }
       else
-        run14.Foreground = (System.Windows.Media.Brush) Brushes.Red;
-      FourthTabPopupTextTen.Inlines.Add((Inline) run13);
-      FourthTabPopupTextTen.Inlines.Add((Inline) run14);
-      Run run15 = new Run(StringTable.Get(1410809097));
-      Run run16 = new Run(currentOpt7);
-      if (currentOpt7 == StringTable.Get(1410809027))
+        lineTenValue.Foreground = Brushes.Red;
+      FourthTabPopupTextTen.Inlines.Add(lineTenCaption);
+      FourthTabPopupTextTen.Inlines.Add(lineTenValue);
+      Run lineElevenCaption = new Run(StringTable.Get(1410809097));
+      Run lineElevenValue = new Run(exeStatus);
+      if (exeStatus == StringTable.Get(1410809027))
       {
-        run16.Foreground = (System.Windows.Media.Brush) Brushes.Green;
-        run16.FontWeight = FontWeights.Bold;
+        lineElevenValue.Foreground = Brushes.Green;
+        lineElevenValue.FontWeight = FontWeights.Bold;
       }
       else
-        run16.Foreground = (System.Windows.Media.Brush) Brushes.Red;
-      FourthTabPopupTextEleven.Inlines.Add((Inline) run15);
-      FourthTabPopupTextEleven.Inlines.Add((Inline) run16);
-      Run run17 = new Run(StringTable.Get(1410809138));
-      Run run18 = new Run(currentOpt9);
-      if (currentOpt9 == StringTable.Get(1410809027))
+        lineElevenValue.Foreground = Brushes.Red;
+      FourthTabPopupTextEleven.Inlines.Add(lineElevenCaption);
+      FourthTabPopupTextEleven.Inlines.Add(lineElevenValue);
+      Run lineTwelveCaption = new Run(StringTable.Get(1410809138));
+      Run lineTwelveValue = new Run(pdfToDocStatus);
+      if (pdfToDocStatus == StringTable.Get(1410809027))
       {
-        run18.Foreground = (System.Windows.Media.Brush) Brushes.Green;
-        run18.FontWeight = FontWeights.Bold;
+        lineTwelveValue.Foreground = Brushes.Green;
+        lineTwelveValue.FontWeight = FontWeights.Bold;
       }
       else
-        run18.Foreground = (System.Windows.Media.Brush) Brushes.Red;
-      FourthTabPopupTextTwelve.Inlines.Add((Inline) run17);
-      FourthTabPopupTextTwelve.Inlines.Add((Inline) run18);
-      Run run19 = new Run(StringTable.Get(1410809311));
-      Run run20 = new Run(currentOpt10);
-      if (currentOpt10 == StringTable.Get(1410809027))
+        lineTwelveValue.Foreground = Brushes.Red;
+      FourthTabPopupTextTwelve.Inlines.Add(lineTwelveCaption);
+      FourthTabPopupTextTwelve.Inlines.Add(lineTwelveValue);
+      Run lineThirteenCaption = new Run(StringTable.Get(1410809311));
+      Run lineThirteenValue = new Run(pdfStatus);
+      if (pdfStatus == StringTable.Get(1410809027))
       {
-        run20.Foreground = (System.Windows.Media.Brush) Brushes.Green;
-        run20.FontWeight = FontWeights.Bold;
+        lineThirteenValue.Foreground = Brushes.Green;
+        lineThirteenValue.FontWeight = FontWeights.Bold;
       }
       else
-        run20.Foreground = (System.Windows.Media.Brush) Brushes.Red;
-      FourthTabPopupTextThirteen.Inlines.Add((Inline) run19);
-      FourthTabPopupTextThirteen.Inlines.Add((Inline) run20);
-      Run run21 = new Run(StringTable.Get(1410809290));
-      Run run22 = new Run(currentOpt11);
-      if (currentOpt11 == StringTable.Get(1410809027))
+        lineThirteenValue.Foreground = Brushes.Red;
+      FourthTabPopupTextThirteen.Inlines.Add(lineThirteenCaption);
+      FourthTabPopupTextThirteen.Inlines.Add(lineThirteenValue);
+      Run lineFourteenCaption = new Run(StringTable.Get(1410809290));
+      Run lineFourteenValue = new Run(htmPathStatus);
+      if (htmPathStatus == StringTable.Get(1410809027))
       {
-        run22.Foreground = (System.Windows.Media.Brush) Brushes.Green;
-        run22.FontWeight = FontWeights.Bold;
+        lineFourteenValue.Foreground = Brushes.Green;
+        lineFourteenValue.FontWeight = FontWeights.Bold;
       }
       else
-        run22.Foreground = (System.Windows.Media.Brush) Brushes.Red;
-      FourthTabPopupTextFourteen.Inlines.Add((Inline) run21);
-      FourthTabPopupTextFourteen.Inlines.Add((Inline) run22);
+        lineFourteenValue.Foreground = Brushes.Red;
+      FourthTabPopupTextFourteen.Inlines.Add(lineFourteenCaption);
+      FourthTabPopupTextFourteen.Inlines.Add(lineFourteenValue);
       // The popup opens with the window faded and the two bottom buttons hidden.
       FourthTabPopup.IsOpen = true;
       this.FadeOut();
