@@ -158,7 +158,7 @@ Partial Public NotInheritable Class CredentialStore
   ''' <summary>
   ''' Path of the credential key below HKEY_CURRENT_USER.
   ''' </summary>
-  Friend Shared Function kp() As String
+  Friend Shared Function GetCredentialKeyPath() As String
     Return My.Resources.SoftwareFolder & "\" & My.Resources.MsgTitlInfo
   End Function
 End Class

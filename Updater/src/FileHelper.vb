@@ -8,7 +8,7 @@ Friend NotInheritable Class FileHelper
   ''' <summary>
   ''' Per-user support folder: the application data folder named after the product.
   ''' </summary>
-  Friend Shared Function jr() As String
+  Friend Shared Function GetSupportDirectory() As String
     Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), My.Resources.MsgTitlInfo)
   End Function
 

@@ -363,7 +363,7 @@ Partial Friend NotInheritable Class RegistryChecker
 
         If SupportDirectory Is Nothing Then
             ' Computed once and cached for all later templates.
-            SupportDirectory = FileHelper.jr()
+            SupportDirectory = FileHelper.GetSupportDirectory()
         End If
 
         If Not Directory.Exists(InstallDirectory) Then
@@ -403,9 +403,9 @@ Partial Friend NotInheritable Class RegistryChecker
         result = result.Replace(StringTable.ds(-823443504), Path.Combine(InstallDirectory, tmpFolder))
         result = result.Replace(StringTable.ds(-823443527), Path.Combine(InstallDirectory, varFolder))
         result = result.Replace(StringTable.ds(-823443577), adminNote)
-        ' CredentialStore.kp() is called for every template, including templates without this
+        ' CredentialStore.GetCredentialKeyPath() is called for every template, including templates without this
         ' token.
-        result = result.Replace(StringTable.ds(-823453141), CredentialStore.kp())
+        result = result.Replace(StringTable.ds(-823453141), CredentialStore.GetCredentialKeyPath())
         result = result.Replace(StringTable.ds(-823459216), edition)
 
         Return result
