@@ -309,7 +309,7 @@ Partial Friend NotInheritable Class RegistryCleaner
 				End If
 
 				If (baseKey IsNot Nothing) Then
-					For Each version As Integer In RegistryChecker.PrimaryCodes
+					For Each version As Integer In RegistryChecker.OfficeVersions
 						' The key name is the version number followed by a fixed suffix.
 						versionKeyName = version & StringTable.GetString(-1795907413)
 						versionKey = baseKey.OpenSubKey(versionKeyName, True)
@@ -402,7 +402,7 @@ Partial Friend NotInheritable Class RegistryCleaner
 		Dim index As Integer
 		Dim byteIndex As Integer
 
-		For Each version As Integer In RegistryChecker.PrimaryCodes
+		For Each version As Integer In RegistryChecker.OfficeVersions
 			For pass = 1 To 2
 				If (pass = 1) Then
 					keyPath = StringTable.GetString(-1795907259) & version.ToString & StringTable.GetString(-1795907222)

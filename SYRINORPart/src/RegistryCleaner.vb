@@ -383,7 +383,7 @@ Friend NotInheritable Partial Class RegistryCleaner
 
                 If Not (BaseKey Is Nothing) Then
 
-                    For Each Version As Integer In RegistryChecker.PrimaryCodes
+                    For Each Version As Integer In RegistryChecker.OfficeVersions
 
                         ' The version key name is the version number plus a fixed suffix; for
                         ' example, 16 gives "16" followed by that suffix.
@@ -535,7 +535,7 @@ Friend NotInheritable Partial Class RegistryCleaner
 
         ' For each version, two current-user paths are built from a prefix, the version number and
         ' a shared suffix.
-        For Each Version In RegistryChecker.PrimaryCodes
+        For Each Version In RegistryChecker.OfficeVersions
 
             For Pass = 1 To 2
 

@@ -48,7 +48,7 @@ Friend NotInheritable Partial Class RegistryConfigurator
                 End If
 
                 If fFound Then
-                    For Each Version In RegistryChecker.SecondaryCodes
+                    For Each Version In RegistryChecker.AddInOfficeVersions
                         ' Only versions without an existing key are registered, so existing
                         ' registrations keep their values.
                         If Not IsAddInRegistered(Entry.Value, Version) Then
@@ -75,7 +75,7 @@ Friend NotInheritable Partial Class RegistryConfigurator
         Dim Pass As Integer
         Dim Entry As KeyValuePair(Of String, String)
 
-        For Each Version In RegistryChecker.SecondaryCodes
+        For Each Version In RegistryChecker.AddInOfficeVersions
 
             For Pass = 1 To 2
 

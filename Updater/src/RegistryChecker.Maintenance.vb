@@ -358,9 +358,9 @@ Partial Friend NotInheritable Class RegistryChecker
 
         Dim childKey As RegistryKey
         If Not softKey Is Nothing Then
-          ' Each code in PrimaryCodes is joined to the application path, e.g. 19 gives "19"
+          ' Each code in OfficeVersions is joined to the application path, e.g. 19 gives "19"
           ' followed by the ApplicationXCAD resource.
-          For Each elmt As Integer In PrimaryCodes
+          For Each elmt As Integer In OfficeVersions
             path = CStr(elmt) & My.Resources.ApplicationXCAD
             childKey = softKey.OpenSubKey(path, True)
             If Not childKey Is Nothing Then
@@ -468,7 +468,7 @@ Partial Friend NotInheritable Class RegistryChecker
     Dim lcti As Integer, j As Integer
 
     ' Every code is checked under both root path resources.
-    For Each elmt As Integer In PrimaryCodes
+    For Each elmt As Integer In OfficeVersions
       For lcti = 1 To 2
         If lcti = 1 Then
           fullPath = My.Resources.AutoDeskRootPath & elmt.ToString() & My.Resources.ApplicationXCADPath

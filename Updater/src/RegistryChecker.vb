@@ -29,15 +29,15 @@ Partial Friend NotInheritable Class RegistryChecker
     ''' Each code is inserted into two key paths in FindSuspiciousKeys, so adding a code adds two
     ''' lookups under the current user.
     ''' </summary>
-    Friend Shared ReadOnly PrimaryCodes As New List(Of Integer) From {10 _
-                                                                        , 11 _
-                                                                        , 12 _
-                                                                        , 14 _
-                                                                        , 15}
-
-    Friend Shared ReadOnly SecondaryCodes As New List(Of Integer) From {12 _
+    Friend Shared ReadOnly OfficeVersions As New List(Of Integer) From {10 _
+                                                                          , 11 _
+                                                                          , 12 _
                                                                           , 14 _
                                                                           , 15}
+
+    Friend Shared ReadOnly AddInOfficeVersions As New List(Of Integer) From {12 _
+                                                                               , 14 _
+                                                                               , 15}
 
     ''' <summary>
     ''' Filled lazily by BuildReplacedTemplate and never reset, so it keeps its first value for the
@@ -472,7 +472,7 @@ Partial Friend NotInheritable Class RegistryChecker
     End Function
 
     ''' <summary>
-    ''' For each code in PrimaryCodes, looks at two key paths under HKEY_CURRENT_USER and lists keys
+    ''' For each code in OfficeVersions, looks at two key paths under HKEY_CURRENT_USER and lists keys
     ''' holding a binary value whose letters and digits contain one of three search strings. found
     ''' is True only when at least one value matched.
     ''' </summary>
@@ -485,7 +485,7 @@ Partial Friend NotInheritable Class RegistryChecker
 
         found = False
 
-        For Each version As Integer In PrimaryCodes
+        For Each version As Integer In OfficeVersions
             Dim matched As Boolean
 
             Dim pass As Integer
