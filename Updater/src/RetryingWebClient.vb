@@ -9,7 +9,7 @@ Partial Friend NotInheritable Class RetryingWebClient
     Dim Retry As Boolean = True
     Dim result As String = Nothing
     Dim responseWeb As HttpWebResponse
-    Dim inputResets As CredentialPromptForm
+    Dim promptForm As CredentialPromptForm
 
     ' The loop repeats only after the user confirms the proxy sign-in prompt. Every other failure
     ' ends it, and Nothing is returned.
@@ -51,13 +51,13 @@ Partial Friend NotInheritable Class RetryingWebClient
             ' Only a 407 from the proxy leads to a prompt. Other HTTP errors and other web
             ' failures end the loop.
             If (responseWeb.StatusCode = HttpStatusCode.ProxyAuthenticationRequired) Then
-              inputResets = New CredentialPromptForm(address)
-              If inputResets.ShowDialog() = DialogResult.OK Then
-                g_Network_Credential = New System.Net.NetworkCredential(inputResets.UserName(), inputResets.Password(), inputResets.Domain())
+              promptForm = New CredentialPromptForm(address)
+              If promptForm.ShowDialog() = DialogResult.OK Then
+                g_Network_Credential = New System.Net.NetworkCredential(promptForm.UserName(), promptForm.Password(), promptForm.Domain())
                 CredentialStore.SaveCredentials(g_Network_Credential)
                 Retry = True
               End If
-              inputResets.Dispose()
+              promptForm.Dispose()
             End If
             responseWeb.Close()
           End If
