@@ -8,36 +8,36 @@ Partial Friend NotInheritable Class RegistryChecker
   ' Verify the registry entries of the application
   '
   ' ****************************************************************************************************
-  Friend Shared Function CleanUserRegistry(rkis As Boolean, showMsg As Boolean) As Boolean
+  Friend Shared Function CleanUserRegistry(requiresAdmin As Boolean, showMsg As Boolean) As Boolean
     ' True only when every entry with a key path opens under HKCU and IsEntryPresent accepts it.
     ' The loop stops at the first failure. An entry without a key path keeps the previous result.
-    Dim retUninstall As Boolean = True
+    Dim success As Boolean = True
     Dim rg As RegistryKey = Nothing
 
     Try
       rg = Registry.CurrentUser
-      Dim isSupressed As Boolean = False
+      Dim machineWide As Boolean = False
 
       For Each rgKey As RegistryEntry In MainEntries
         If Not String.IsNullOrEmpty(rgKey.KeyPath) Then
           ' Opened read-only. The last template argument is always False here, unlike in the write
           ' and remove paths.
-          Dim key As RegistryKey = OpenSubKeyOrNull(rg, BuildReplacedTemplate(isSupressed, rgKey.KeyPath, rkis, False))
+          Dim key As RegistryKey = OpenSubKeyOrNull(rg, BuildReplacedTemplate(machineWide, rgKey.KeyPath, requiresAdmin, False))
           If key IsNot Nothing Then
-            retUninstall = IsEntryPresent(rgKey, key)
+            success = IsEntryPresent(rgKey, key)
             key.Close()
           Else
-            retUninstall = False
+            success = False
           End If
         End If
 
-        If Not retUninstall Then
+        If Not success Then
           Exit For
         End If
       Next
 
       ' Verification
-      If (Not retUninstall) AndAlso (Not showMsg) Then
+      If (Not success) AndAlso (Not showMsg) Then
         ' The warning appears only when showMsg is False. DefaultDesktopOnly shows it on the
         ' default desktop without an owner window.
         MessageBox.Show(My.Resources.MsgErrVerificationCleanRegistryCU1 _
@@ -54,28 +54,28 @@ Partial Friend NotInheritable Class RegistryChecker
       Trace.WriteLine(msgTrace)
     End Try
 
-    Return retUninstall
+    Return success
   End Function
 
   ' ****************************************************************************************************
   ' Write the registry entries of the application
-  ' Param: canRemoveLinkHKLM = remove the previous entries first
+  ' Param: removeFirst = remove the previous entries first
   '
   ' ****************************************************************************************************
-  Friend Shared Function ApplyRegistryEntries(canRemoveLinkHKLM As Boolean, rkis As Boolean, verifyInstall As Boolean, showMsg As Boolean) As Boolean
+  Friend Shared Function ApplyRegistryEntries(removeFirst As Boolean, requiresAdmin As Boolean, useAlternateBase As Boolean, showMsg As Boolean) As Boolean
     ' Returns False only when an exception escapes. Keys that cannot be opened or created are
     ' skipped, and unsupported value kinds are only traced.
-    Dim retUninstall As Boolean = True
+    Dim success As Boolean = True
     Dim rg As RegistryKey = Registry.CurrentUser
 
     Try
       '======================================================================================================
       ' Remove previous values
-      If canRemoveLinkHKLM Then
+      If removeFirst Then
         ' Removal runs before writing, so stale keys and values are gone first. Its result is
         ' ignored.
-        RemoveRegistryEntries(rkis _
-                              , verifyInstall)
+        RemoveRegistryEntries(requiresAdmin _
+                              , useAlternateBase)
       End If
 
 
@@ -83,12 +83,12 @@ Partial Friend NotInheritable Class RegistryChecker
       ' Registry on HKCU
       Trace.WriteLine(My.Resources.MsgInfBeginRGKeyToLookForAndDelete)
       rg = Registry.CurrentUser
-      Dim isSupressed As Boolean = False
+      Dim machineWide As Boolean = False
 
       For Each rgKey As RegistryEntry In MainEntries
         If Not String.IsNullOrEmpty(rgKey.KeyPath) Then
           ' Opened writable or created. A Nothing result skips the entry.
-          Dim key As RegistryKey = OpenOrCreateSubKey(rg, BuildReplacedTemplate(isSupressed, rgKey.KeyPath, rkis, verifyInstall), True)
+          Dim key As RegistryKey = OpenOrCreateSubKey(rg, BuildReplacedTemplate(machineWide, rgKey.KeyPath, requiresAdmin, useAlternateBase), True)
           If key IsNot Nothing Then
             ' An entry without a value name only ensures that the key exists.
             If rgKey.ValueName IsNot Nothing Then
@@ -96,7 +96,7 @@ Partial Friend NotInheritable Class RegistryChecker
                 Case RegistryValueKind.String
                   ' Only string data passes through the template. DWORD data must already convert
                   ' with CInt.
-                  SetStringValue(key, rgKey.ValueName, BuildReplacedTemplate(isSupressed, rgKey.ValueData.ToString(), rkis, verifyInstall))
+                  SetStringValue(key, rgKey.ValueName, BuildReplacedTemplate(machineWide, rgKey.ValueData.ToString(), requiresAdmin, useAlternateBase))
                 Case RegistryValueKind.DWord
                   SetDwordValue(key, rgKey.ValueName, CInt(rgKey.ValueData))
                 Case Else
@@ -108,7 +108,7 @@ Partial Friend NotInheritable Class RegistryChecker
         End If
       Next
     Catch ex As Exception
-      retUninstall = False
+      success = False
       Trace.WriteLine(My.Resources.MsgErrApplyRegistryEntries & ex.Message & My.Resources.MsgErrVerificationCleanRegistryCU2)
 
       ' Verification
@@ -123,15 +123,15 @@ Partial Friend NotInheritable Class RegistryChecker
       End If
     End Try
 
-    Return retUninstall
+    Return success
   End Function
 
   ' ****************************************************************************************************
   ' Remove the registry entries of the application
   '
   ' ****************************************************************************************************
-  Friend Shared Function RemoveRegistryEntries(rkis As Boolean, verifyInstall As Boolean) As Boolean
-    Dim isSupressed As Boolean
+  Friend Shared Function RemoveRegistryEntries(requiresAdmin As Boolean, useAlternateBase As Boolean) As Boolean
+    Dim machineWide As Boolean
     ' Returns False only when an exception escapes. DeleteSubKeyIfExists traces its own failures
     ' and never reaches this handler.
     Dim retRemove As Boolean = True
@@ -141,19 +141,19 @@ Partial Friend NotInheritable Class RegistryChecker
     Try
       Trace.WriteLine(My.Resources.MsgInfBeginRemoveRegistryEntries)
       rg = Registry.CurrentUser
-      isSupressed = False
+      machineWide = False
 
       ' AlternateEntries are removed before MainEntries, each as a whole subtree. Keys that are
       ' missing are skipped.
       For Each rgKey As RegistryEntry In AlternateEntries
         If Not String.IsNullOrEmpty(rgKey.KeyPath) Then
-          DeleteSubKeyIfExists(rg, BuildReplacedTemplate(isSupressed, rgKey.KeyPath, rkis, verifyInstall))
+          DeleteSubKeyIfExists(rg, BuildReplacedTemplate(machineWide, rgKey.KeyPath, requiresAdmin, useAlternateBase))
         End If
       Next
 
       For Each rgKey As RegistryEntry In MainEntries
         If Not String.IsNullOrEmpty(rgKey.KeyPath) Then
-          DeleteSubKeyIfExists(rg, BuildReplacedTemplate(isSupressed, rgKey.KeyPath, rkis, verifyInstall))
+          DeleteSubKeyIfExists(rg, BuildReplacedTemplate(machineWide, rgKey.KeyPath, requiresAdmin, useAlternateBase))
         End If
       Next
 
@@ -264,7 +264,7 @@ Partial Friend NotInheritable Class RegistryChecker
   '
   ' ****************************************************************************************************
   Private Shared Sub SetStringValue(subKey As RegistryKey, valueName As String, value As String)
-    Dim canReturn As Boolean = False
+    Dim alreadySet As Boolean = False
 
     Try
       If subKey IsNot Nothing Then
@@ -274,16 +274,16 @@ Partial Friend NotInheritable Class RegistryChecker
           If Not String.IsNullOrEmpty(regValue.ToString()) Then
 
             ' Verify if the value were already set
-            canReturn = (regValue.ToString() = value)
+            alreadySet = (regValue.ToString() = value)
           End If
         End If
 
         ' We only consider the value if the kind is String
-        If canReturn Then
+        If alreadySet Then
           ' A value with equal text but another kind is deleted before rewriting.
           If subKey.GetValueKind(valueName) <> RegistryValueKind.String Then
             subKey.DeleteValue(valueName, False)
-            canReturn = False
+            alreadySet = False
           End If
         End If
 
@@ -300,22 +300,22 @@ Partial Friend NotInheritable Class RegistryChecker
   '
   ' ****************************************************************************************************
   Private Shared Sub SetDwordValue(subKey As RegistryKey, valueName As String, value As Integer)
-    Dim canReturn As Boolean = False
+    Dim alreadySet As Boolean = False
 
     Try
       If subKey IsNot Nothing Then
         ' A missing value reads as an empty string and is never treated as a match.
         Dim regValue As Object = subKey.GetValue(valueName, String.Empty)
         If regValue IsNot Nothing AndAlso Not String.IsNullOrEmpty(regValue.ToString()) Then
-          canReturn = CInt(Val(regValue)) = value
+          alreadySet = CInt(Val(regValue)) = value
         End If
 
         ' We only consider the value if the kind is DWord
-        If canReturn Then
+        If alreadySet Then
           ' A value with an equal number but another kind is deleted before rewriting.
           If subKey.GetValueKind(valueName) <> RegistryValueKind.DWord Then
             subKey.DeleteValue(valueName, False)
-            canReturn = False
+            alreadySet = False
           End If
         End If
 
@@ -336,24 +336,24 @@ Partial Friend NotInheritable Class RegistryChecker
     ' keys unclosed, and reaches the caller's handler.
     Dim subKey As RegistryKey
     Dim softKey As RegistryKey
-    Dim hkml As RegistryKey
+    Dim userRoot As RegistryKey
     Dim lcti As Integer
-    Dim valueExists As Object
+    Dim valueData As Object
     Dim path As String = Nothing
-    Dim back As String
+    Dim upperName As String
 
     ' Names and data are upper-cased before matching, so the type name resources match only when
     ' written in upper case.
     Dim applicationUpper As String = My.Resources.strName.ToUpper()
-    hkml = Registry.CurrentUser
-    If (Not hkml Is Nothing) Then
+    userRoot = Registry.CurrentUser
+    If (Not userRoot Is Nothing) Then
 
       ' Get XCAD Folder
       For lcti = 1 To 2
         If lcti = 1 Then
-          softKey = hkml.OpenSubKey(My.Resources.AutoDeskFolder, True)
+          softKey = userRoot.OpenSubKey(My.Resources.AutoDeskFolder, True)
         Else
-          softKey = hkml.OpenSubKey(My.Resources.AutoDeskWow6432Folder, True)
+          softKey = userRoot.OpenSubKey(My.Resources.AutoDeskWow6432Folder, True)
         End If
 
         Dim childKey As RegistryKey
@@ -378,16 +378,16 @@ Partial Friend NotInheritable Class RegistryChecker
                   ' disturb the enumeration.
                   For Each valueName In subKey.GetValueNames()
                     If Not String.IsNullOrEmpty(valueName) AndAlso (subKey.GetValueKind(valueName) = RegistryValueKind.String) Then
-                      back = valueName.ToUpper()
+                      upperName = valueName.ToUpper()
                       ' A string value is deleted when its upper-cased name contains the
                       ' application name or either type name. All others are kept.
-                      If (Not back.Contains(applicationUpper)) Then
-                        If (Not back.Contains(My.Resources.strTypeNameA)) AndAlso (Not back.Contains(My.Resources.strTypeNameB)) Then
+                      If (Not upperName.Contains(applicationUpper)) Then
+                        If (Not upperName.Contains(My.Resources.strTypeNameA)) AndAlso (Not upperName.Contains(My.Resources.strTypeNameB)) Then
                           Continue For
                         End If
                       End If
 
-                      If verifyInstall AndAlso (Not IO.File.Exists(back)) Then
+                      If verifyInstall AndAlso (Not IO.File.Exists(upperName)) Then
                         subKey.DeleteValue(valueName)
                       Else
                         subKey.DeleteValue(valueName)
@@ -404,14 +404,14 @@ Partial Friend NotInheritable Class RegistryChecker
                   Dim valueName As String
                   For Each valueName In subKey.GetValueNames()
                     If Not String.IsNullOrEmpty(valueName) AndAlso (subKey.GetValueKind(valueName) = RegistryValueKind.String) Then
-                      back = valueName.ToUpper()
+                      upperName = valueName.ToUpper()
                       ' Only names starting with the variable prefix are examined. These match on
                       ' their data, not their name.
-                      If back.StartsWith(My.Resources.StrApplicationVariableA) Then
-                        valueExists = subKey.GetValue(valueName)
-                        If valueExists IsNot Nothing Then
-                          If TypeOf valueExists Is String Then
-                            path = CStr(valueExists)
+                      If upperName.StartsWith(My.Resources.StrApplicationVariableA) Then
+                        valueData = subKey.GetValue(valueName)
+                        If valueData IsNot Nothing Then
+                          If TypeOf valueData Is String Then
+                            path = CStr(valueData)
                             If Not String.IsNullOrEmpty(path) Then
                               ' Remove
                               path = path.ToUpper()
@@ -443,7 +443,7 @@ Partial Friend NotInheritable Class RegistryChecker
           softKey.Close()
         End If
       Next
-      hkml.Close()
+      userRoot.Close()
     End If
 
     Trace.WriteLine(My.Resources.MsgInfEndRkmsPrevInstalled)
@@ -459,11 +459,11 @@ Partial Friend NotInheritable Class RegistryChecker
     hasRemoved = False
     Dim hasRemove As Boolean, canRemove As Boolean, needRemove As Boolean
     Dim subKey As RegistryKey
-    Dim hklm As RegistryKey
-    Dim valueExists As Object
+    Dim addInKey As RegistryKey
+    Dim valueData As Object
     Dim temp() As Byte
     Dim arr() As String
-    Dim path As String, fullPath As String, backPath As String
+    Dim text As String, fullPath As String, backPath As String
     Dim item As String
     Dim lcti As Integer, j As Integer
 
@@ -481,52 +481,52 @@ Partial Friend NotInheritable Class RegistryChecker
 
         ' Add In
         Try
-          hklm = Registry.CurrentUser.OpenSubKey(fullPath, True)
-          If Not hklm Is Nothing Then
+          addInKey = Registry.CurrentUser.OpenSubKey(fullPath, True)
+          If Not addInKey Is Nothing Then
 
             canRemove = True
 
             ' Verify values
-            If hklm.ValueCount > 0 Then
-              arr = hklm.GetValueNames()
+            If addInKey.ValueCount > 0 Then
+              arr = addInKey.GetValueNames()
               If (Not arr Is Nothing) AndAlso (arr.Length > 0) Then
                 For j = arr.GetLowerBound(0) To arr.GetUpperBound(0)
                   item = arr(j)
 
-                  If (Not String.IsNullOrEmpty(item)) AndAlso (hklm.GetValueKind(item) = RegistryValueKind.Binary) Then
-                    valueExists = hklm.GetValue(item)
+                  If (Not String.IsNullOrEmpty(item)) AndAlso (addInKey.GetValueKind(item) = RegistryValueKind.Binary) Then
+                    valueData = addInKey.GetValue(item)
 
-                    If (Not valueExists Is Nothing) AndAlso (TypeOf valueExists Is Byte()) Then
+                    If (Not valueData Is Nothing) AndAlso (TypeOf valueData Is Byte()) Then
                       ' Verify bytes
-                      temp = TryCast(valueExists, Byte())
+                      temp = TryCast(valueData, Byte())
                       If (Not temp Is Nothing) AndAlso (temp.Length > 0) Then
                         ' Verify bit
-                        path = String.Empty
+                        text = String.Empty
                         ' Only ASCII digits and letters are kept, e.g. bytes 67 58 92 65 give
                         ' "CA". Separators and dots are dropped.
                         For newIndex As Integer = temp.GetLowerBound(0) To temp.GetUpperBound(0)
                           Dim myChar As Integer = CInt(Val(temp(newIndex))) ' Only numbers and letters
                           If (myChar >= 48 AndAlso myChar <= 57) OrElse (myChar >= 65 AndAlso myChar <= 90) OrElse (myChar >= 97 AndAlso myChar <= 122) Then
-                            path = path & Chr(CInt(temp(newIndex).ToString())).ToString()
+                            text = text & Chr(CInt(temp(newIndex).ToString())).ToString()
                           End If
                         Next
 
-                        If Not String.IsNullOrEmpty(path) Then
+                        If Not String.IsNullOrEmpty(text) Then
                           needRemove = False
                           ' The filtered text has no separators and is upper-cased, so the
                           ' resources compared here must contain neither and must be upper case.
-                          If path.ToUpper().Contains(My.Resources.MsgTitlInfo) Then
+                          If text.ToUpper().Contains(My.Resources.MsgTitlInfo) Then
                             needRemove = True
-                          ElseIf path.ToUpper().Contains(My.Resources.strTypeNameUpperA) Then
+                          ElseIf text.ToUpper().Contains(My.Resources.strTypeNameUpperA) Then
                             needRemove = True
-                          ElseIf path.ToUpper().Contains(My.Resources.strTypeNameUpperB) Then
+                          ElseIf text.ToUpper().Contains(My.Resources.strTypeNameUpperB) Then
                             needRemove = True
                           End If
 
                           If needRemove Then
                             hasRemoved = True
                             hasRemove = True
-                            hklm.DeleteValue(item)
+                            addInKey.DeleteValue(item)
                           End If
                         End If
                       End If
@@ -536,13 +536,13 @@ Partial Friend NotInheritable Class RegistryChecker
               End If
             End If
 
-            hklm.Close()
-            hklm = Nothing
+            addInKey.Close()
+            addInKey = Nothing
           End If
         Catch ex As Exception
           ' A failure for one code and view is dropped so the scan goes on. canRemove may already
           ' be True, so the fallback below can still run.
-          hklm = Nothing
+          addInKey = Nothing
         End Try
 
         ' When the add-in key exists but no binary value matched, the account subkey is deleted
