@@ -50,9 +50,9 @@ Friend NotInheritable Class LicenceApiClient
         Dim response As XmlDocument
         Dim responseText As String = Nothing
         parameters.Add(StringTable.nw(-1795894190), request.ToXml())
-        _logger.__n9140f6e78adb5c2b7d84ab39(StringTable.nw(-1795894171), url)
+        _logger.Info(StringTable.nw(-1795894171), url)
         responseText = Encoding.UTF8.GetString(transport.__n561998f9fd719c3962f2346e(url, StringTable.nw(-1795894147), parameters, _credentials))
-        _logger.__n9140f6e78adb5c2b7d84ab39(StringTable.nw(-1795894136), responseText)
+        _logger.Info(StringTable.nw(-1795894136), responseText)
         response = New XmlDocument()
         response.LoadXml(responseText)
         Return CType([Enum].Parse(GetType(UnregisterStatus), response.SelectSingleNode(StringTable.nw(-1795894088)).InnerText), UnregisterStatus)
@@ -75,10 +75,10 @@ Friend NotInheritable Class LicenceApiClient
         parameters.Add(StringTable.nw(-1795894432), isUpgrade.ToString())
         parameters.Add(StringTable.nw(-1795894406), customerName)
         parameters.Add(StringTable.nw(-1795894374), StringTable.nw(-1795894353))
-        _logger.__n9140f6e78adb5c2b7d84ab39(StringTable.nw(-1795894340), url.Length, url)
+        _logger.Info(StringTable.nw(-1795894340), url.Length, url)
         Dim responseText As String
         responseText = Encoding.UTF8.GetString(transport.__n561998f9fd719c3962f2346e(url, StringTable.nw(-1795894147), parameters, _credentials))
-        _logger.__n9140f6e78adb5c2b7d84ab39(StringTable.nw(-1795894136), responseText)
+        _logger.Info(StringTable.nw(-1795894136), responseText)
         Return CType(SerializableRecord.FromXml(responseText, _logger, GetType(LicenceRequest)), LicenceRequest)
     End Function
 End Class

@@ -4,8 +4,8 @@
 ''' </summary>
 Friend Interface Logger
 
-	Sub __n9140f6e78adb5c2b7d84ab39(ByVal format As String, ByVal ParamArray args As Object())
+	Sub Info(ByVal format As String, ByVal ParamArray args As Object())
 
-	Sub __nb682f539089dda66cf081034(ByVal format As String, ByVal ParamArray args As Object())
+	Sub Warning(ByVal format As String, ByVal ParamArray args As Object())
 
 End Interface

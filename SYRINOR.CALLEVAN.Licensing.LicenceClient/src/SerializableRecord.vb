@@ -181,8 +181,8 @@ Friend MustInherit Class SerializableRecord
             result = hashText = decryptedText
 
         Catch ex As Exception
-            _logger.__nb682f539089dda66cf081034(StringTable.nw(-1795893629), ex.Message)
-            _logger.__n9140f6e78adb5c2b7d84ab39(ex.StackTrace)
+            _logger.Warning(StringTable.nw(-1795893629), ex.Message)
+            _logger.Info(ex.StackTrace)
             result = False
         End Try
         Return result

@@ -9,11 +9,11 @@ Friend NotInheritable Class TraceLogger
 	''' The message is formatted with args first, then wrapped in a fixed template. A placeholder
 	''' with no matching arg throws FormatException out of the logger.
 	''' </summary>
-	Public Sub LogInformation(ByVal format As String, ByVal ParamArray args As Object()) Implements Logger.__n9140f6e78adb5c2b7d84ab39
+	Public Sub LogInformation(ByVal format As String, ByVal ParamArray args As Object()) Implements Logger.Info
 		Trace.WriteLine(String.Format(StringTable.GetString(-1795892519), String.Format(format, args)))
 	End Sub
 
-	Public Sub LogWarning(ByVal format As String, ByVal ParamArray args As Object()) Implements Logger.__nb682f539089dda66cf081034
+	Public Sub LogWarning(ByVal format As String, ByVal ParamArray args As Object()) Implements Logger.Warning
 		Trace.WriteLine(String.Format(StringTable.GetString(-1795892504), String.Format(format, args)))
 	End Sub
 

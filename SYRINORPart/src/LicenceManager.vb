@@ -198,7 +198,7 @@ Friend NotInheritable Class LicenceManager
             StringTable.nq(1478119861))
 
         ' The logged text includes the full escaped licence data.
-        mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478120710), requestText.Length, requestText)
+        mobjLogger.Info(StringTable.nq(1478120710), requestText.Length, requestText)
         BuildRequest = requestText
 
     End Function
@@ -256,12 +256,12 @@ Friend NotInheritable Class LicenceManager
                     Call MyClass.PerformLocalLicenceRegistration(mobjRegistrationPersistence.LicenceData, mLPM_TMVERSION)
                 End If
             Catch ex As WebException
-                mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478120765), ex.Message, ex.InnerException)
+                mobjLogger.Info(StringTable.nq(1478120765), ex.Message, ex.InnerException)
                 If ex.Status = WebExceptionStatus.ProtocolError Then
                     response = TryCast(ex.Response, HttpWebResponse)
                     If response IsNot Nothing Then
                         Using mobjWebResponseStreamReader As New StreamReader(response.GetResponseStream())
-                            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478120807), mobjWebResponseStreamReader.ReadToEnd())
+                            mobjLogger.Info(StringTable.nq(1478120807), mobjWebResponseStreamReader.ReadToEnd())
                         End Using
                     End If
 
@@ -277,7 +277,7 @@ Friend NotInheritable Class LicenceManager
                     validateStatus = ActivationResult.ErrorCouldNotConnect
                 End If
             Catch ex As SocketException
-                mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478120819), ex.Message)
+                mobjLogger.Info(StringTable.nq(1478120819), ex.Message)
                 validateStatus = ActivationResult.ErrorCouldNotConnect
             End Try
 
@@ -351,20 +351,20 @@ Friend NotInheritable Class LicenceManager
             End If
 
         Catch ex As XmlException
-            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478121147), ex.Message)
+            mobjLogger.Info(StringTable.nq(1478121147), ex.Message)
             validateStatus = ActivationResult.ErrorTampered
         Catch ex As ProxyAuthException
-            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478121185), ex.Message)
+            mobjLogger.Info(StringTable.nq(1478121185), ex.Message)
             validateStatus = ActivationResult.ErrorNoWmi
         Catch ex As Exception
-            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478120981), ex.Message)
-            mobjLogger.__n9140f6e78adb5c2b7d84ab39(ex.StackTrace)
+            mobjLogger.Info(StringTable.nq(1478120981), ex.Message)
+            mobjLogger.Info(ex.StackTrace)
             validateStatus = ActivationResult.ErrorUnspecified
         End Try
 
 ' Every path, including the early jumps, logs and returns the status exactly once.
 FinishedValidate:
-        mobjLogger.__nb682f539089dda66cf081034(StringTable.nq(1478121031), validateStatus)
+        mobjLogger.Warning(StringTable.nq(1478121031), validateStatus)
         Validate = validateStatus
 
     End Function
@@ -448,25 +448,25 @@ FinishedValidate:
                     loadStatus = LicenceStatus.ErrorNotVirtualLicence
                     GoTo FinishedRegister
                 Else
-                    mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478121085), CType(mobjRegistrationPersistence.LicenceResponse.GetDaysRemaining(), LicenceServiceStatus))
+                    mobjLogger.Info(StringTable.nq(1478121085), CType(mobjRegistrationPersistence.LicenceResponse.GetDaysRemaining(), LicenceServiceStatus))
                     loadStatus = LicenceStatus.ErrorUnspecified
                     GoTo FinishedRegister
                 End If
             End If
             loadStatus = LicenceStatus.ErrorTampered
         Catch ex As IOException
-            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478121405), ex.Message)
+            mobjLogger.Info(StringTable.nq(1478121405), ex.Message)
             loadStatus = LicenceStatus.ErrorCouldNotReadLicence
         Catch ex As SocketException
-            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478121440), ex.Message)
+            mobjLogger.Info(StringTable.nq(1478121440), ex.Message)
             loadStatus = LicenceStatus.ErrorCouldNotConnect
         Catch ex As WebException
-            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478121253), ex.Message, ex.InnerException)
+            mobjLogger.Info(StringTable.nq(1478121253), ex.Message, ex.InnerException)
             If ex.Status = WebExceptionStatus.ProtocolError Then ' if we get a 400 Bad Request error it often means we are trying to register a licence against the wrong server
                 response = TryCast(ex.Response, HttpWebResponse)
                 If response IsNot Nothing Then
                     Using mobjWebResponseStreamReader As New StreamReader(response.GetResponseStream())
-                        mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478120807), mobjWebResponseStreamReader.ReadToEnd())
+                        mobjLogger.Info(StringTable.nq(1478120807), mobjWebResponseStreamReader.ReadToEnd())
                     End Using
                 End If
 
@@ -481,19 +481,19 @@ FinishedValidate:
                 loadStatus = LicenceStatus.ErrorCouldNotConnect
             End If
         Catch ex As XmlException
-            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478121327), ex.Message)
+            mobjLogger.Info(StringTable.nq(1478121327), ex.Message)
             loadStatus = LicenceStatus.ErrorTampered
         Catch ex As ProxyAuthException
-            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478121185), ex.Message)
+            mobjLogger.Info(StringTable.nq(1478121185), ex.Message)
             loadStatus = LicenceStatus.ErrorNoWmi
         Catch ex As Exception
-            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478117526), ex.Message)
-            mobjLogger.__n9140f6e78adb5c2b7d84ab39(ex.StackTrace)
+            mobjLogger.Info(StringTable.nq(1478117526), ex.Message)
+            mobjLogger.Info(ex.StackTrace)
             loadStatus = LicenceStatus.ErrorUnspecified
         End Try
 
 FinishedRegister:
-        mobjLogger.__nb682f539089dda66cf081034(StringTable.nq(1478117597), loadStatus)
+        mobjLogger.Warning(StringTable.nq(1478117597), loadStatus)
         RegisterWithKey = loadStatus
 
     End Function
@@ -532,7 +532,7 @@ FinishedRegister:
                 probeStatus = RegistrationStatus.ErrorNotYetRegistered
             End If
         Catch ex As SocketException
-            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478117620), ex.Message)
+            mobjLogger.Info(StringTable.nq(1478117620), ex.Message)
             probeStatus = RegistrationStatus.ErrorCouldNotConnect
         Catch ex As WebException
             ' Unlike Validate and RegisterWithKey, any web error other than proxy authentication
@@ -543,21 +543,21 @@ FinishedRegister:
             Else
                 probeStatus = RegistrationStatus.ErrorCouldNotConnect
             End If
-            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478117620), ex.Message)
+            mobjLogger.Info(StringTable.nq(1478117620), ex.Message)
         Catch ex As Exception
-            mobjLogger.__n9140f6e78adb5c2b7d84ab39(StringTable.nq(1478117620), ex.Message)
-            mobjLogger.__n9140f6e78adb5c2b7d84ab39(ex.StackTrace)
+            mobjLogger.Info(StringTable.nq(1478117620), ex.Message)
+            mobjLogger.Info(ex.StackTrace)
             probeStatus = RegistrationStatus.ErrorUnspecified
         Finally
         End Try
 
-        mobjLogger.__nb682f539089dda66cf081034(StringTable.nq(1478117437), probeStatus)
+        mobjLogger.Warning(StringTable.nq(1478117437), probeStatus)
         Unregister = probeStatus
 
     End Function
 
     Private Sub LogClientVersion(ByVal version As System.Version)
-        mobjLogger.__nb682f539089dda66cf081034(StringTable.nq(1478117462), version)
+        mobjLogger.Warning(StringTable.nq(1478117462), version)
     End Sub
 
     Private Sub PerformLocalLicenceRegistration(ByVal rawLicence As String, ByVal LPM_TMVERSION As System.Version)

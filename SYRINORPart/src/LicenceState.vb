@@ -70,7 +70,7 @@ Friend NotInheritable Class LicenceState
                     Return DirectCast(SerializableRecord.FromXml(File.ReadAllText(_responseFile), _logger, GetType(LicenceRequest)), LicenceRequest)
                 End If
             Catch ex As Exception
-                _logger.__nb682f539089dda66cf081034("{0}", ex.Message)
+                _logger.Warning("{0}", ex.Message)
             End Try
             Return Nothing
         End Get
@@ -171,7 +171,7 @@ Friend NotInheritable Class LicenceState
         Catch ex As COMException
             Throw New ProxyAuthException(ex)
         Catch ex As Exception
-            _logger.__nb682f539089dda66cf081034("{0}.{1}: {2}", className, propertyName, ex.Message)
+            _logger.Warning("{0}.{1}: {2}", className, propertyName, ex.Message)
             Return Nothing
         End Try
     End Function

@@ -10,10 +10,10 @@ Public Class LicenceClientTests
 	Private Class RecordingLogger
 		Implements Logger
 		Public ReadOnly Lines As New List(Of Object())
-		Public Sub Info(ByVal format As String, ByVal ParamArray args As Object()) Implements Logger.__n9140f6e78adb5c2b7d84ab39
+		Public Sub Info(ByVal format As String, ByVal ParamArray args As Object()) Implements Logger.Info
 			Lines.Add(New Object() {"info", format, args})
 		End Sub
-		Public Sub Warning(ByVal format As String, ByVal ParamArray args As Object()) Implements Logger.__nb682f539089dda66cf081034
+		Public Sub Warning(ByVal format As String, ByVal ParamArray args As Object()) Implements Logger.Warning
 			Lines.Add(New Object() {"warning", format, args})
 		End Sub
 	End Class
