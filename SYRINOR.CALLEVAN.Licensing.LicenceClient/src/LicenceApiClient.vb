@@ -51,7 +51,7 @@ Friend NotInheritable Class LicenceApiClient
         Dim responseText As String = Nothing
         parameters.Add(StringTable.nw(-1795894190), request.ToXml())
         _logger.Info(StringTable.nw(-1795894171), url)
-        responseText = Encoding.UTF8.GetString(transport.__n561998f9fd719c3962f2346e(url, StringTable.nw(-1795894147), parameters, _credentials))
+        responseText = Encoding.UTF8.GetString(transport.PostRequest(url, StringTable.nw(-1795894147), parameters, _credentials))
         _logger.Info(StringTable.nw(-1795894136), responseText)
         response = New XmlDocument()
         response.LoadXml(responseText)
@@ -77,7 +77,7 @@ Friend NotInheritable Class LicenceApiClient
         parameters.Add(StringTable.nw(-1795894374), StringTable.nw(-1795894353))
         _logger.Info(StringTable.nw(-1795894340), url.Length, url)
         Dim responseText As String
-        responseText = Encoding.UTF8.GetString(transport.__n561998f9fd719c3962f2346e(url, StringTable.nw(-1795894147), parameters, _credentials))
+        responseText = Encoding.UTF8.GetString(transport.PostRequest(url, StringTable.nw(-1795894147), parameters, _credentials))
         _logger.Info(StringTable.nw(-1795894136), responseText)
         Return CType(SerializableRecord.FromXml(responseText, _logger, GetType(LicenceRequest)), LicenceRequest)
     End Function

@@ -6,7 +6,7 @@ Imports System.Net
 ''' </summary>
 Friend Interface IWebTransport
 
-	Function __n561998f9fd719c3962f2346e(ByVal url As String, ByVal method As String, ByVal form As NameValueCollection, ByVal credentials As NetworkCredential) As Byte()
+	Function PostRequest(ByVal url As String, ByVal method As String, ByVal form As NameValueCollection, ByVal credentials As NetworkCredential) As Byte()
 
 End Interface
 
@@ -18,7 +18,7 @@ End Interface
 Friend NotInheritable Class WebTransport
 	Implements IWebTransport
 
-	Public Function __n561998f9fd719c3962f2346e(ByVal url As String, ByVal method As String, ByVal form As NameValueCollection, ByVal credentials As NetworkCredential) As Byte() Implements IWebTransport.__n561998f9fd719c3962f2346e
+	Public Function PostRequest(ByVal url As String, ByVal method As String, ByVal form As NameValueCollection, ByVal credentials As NetworkCredential) As Byte() Implements IWebTransport.PostRequest
 		Dim proxy As IWebProxy = WebRequest.DefaultWebProxy
 
 		If (proxy IsNot Nothing) Then

@@ -47,7 +47,7 @@ Public Class LicenceClientTests
 		Dim server As Task(Of String) = Serve(200, url)
 		Dim form As New NameValueCollection From {{"S-1795894038", "machine 1"}, {"S-1795894445", "True"}}
 
-		Dim reply As Byte() = New WebTransport().__n561998f9fd719c3962f2346e(url, "S-1795894147", form, New NetworkCredential("user", "secret"))
+		Dim reply As Byte() = New WebTransport().PostRequest(url, "S-1795894147", form, New NetworkCredential("user", "secret"))
 
 		Assert.Equal("S-1795894147 S-1795894038=machine+1&S-1795894445=True", server.Result)
 		Assert.Equal("<r>S-1795894147 S-1795894038=machine+1&S-1795894445=True</r>", Text.Encoding.UTF8.GetString(reply))
@@ -58,7 +58,7 @@ Public Class LicenceClientTests
 		Dim url As String = Nothing
 		Dim server As Task(Of String) = Serve(407, url)
 
-		Dim ex As WebException = Assert.Throws(Of WebException)(Function() New WebTransport().__n561998f9fd719c3962f2346e(url, "POST", New NameValueCollection(), Nothing))
+		Dim ex As WebException = Assert.Throws(Of WebException)(Function() New WebTransport().PostRequest(url, "POST", New NameValueCollection(), Nothing))
 
 		Assert.Equal(WebExceptionStatus.ProtocolError, ex.Status)
 		Assert.Equal(HttpStatusCode.ProxyAuthenticationRequired, CType(ex.Response, HttpWebResponse).StatusCode)
