@@ -18,8 +18,8 @@ Friend NotInheritable Class PropertyMapping
 	''' The mapping of the element name in the type, or Nothing when the type has no getter and
 	''' setter for it.
 	''' </summary>
-	Friend Shared Function iu(ByVal elementName As String, ByVal recordType As Type) As PropertyMapping
-		For Each mapping As PropertyMapping In qp(recordType)
+	Friend Shared Function FindMapping(ByVal elementName As String, ByVal recordType As Type) As PropertyMapping
+		For Each mapping As PropertyMapping In GetMappings(recordType)
 			If (mapping._elementName = elementName AndAlso mapping._getter IsNot Nothing AndAlso mapping._setter IsNot Nothing) Then
 				Return mapping
 			End If
@@ -30,7 +30,7 @@ Friend NotInheritable Class PropertyMapping
 	''' <summary>
 	''' All mappings of the type.
 	''' </summary>
-	Friend Shared Function qp(ByVal recordType As Type) As List(Of PropertyMapping)
+	Friend Shared Function GetMappings(ByVal recordType As Type) As List(Of PropertyMapping)
 		Dim mappings As New Dictionary(Of String, PropertyMapping)
 
 		For Each method As MethodInfo In recordType.GetMethods(BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.FlattenHierarchy)
@@ -62,32 +62,32 @@ Friend NotInheritable Class PropertyMapping
 	End Function
 
 	''' <summary>The element name.</summary>
-	Friend Function iu() As String
+	Friend Function GetElementName() As String
 		Return _elementName
 	End Function
 
 	''' <summary>The value of the record.</summary>
-	Friend Function iu(ByVal record As Object) As Object
+	Friend Function GetValue(ByVal record As Object) As Object
 		Return _getter.Invoke(record, Nothing)
 	End Function
 
 	''' <summary>Sets the value of the record.</summary>
-	Friend Sub iu(ByVal record As Object, ByVal value As Object)
+	Friend Sub SetValue(ByVal record As Object, ByVal value As Object)
 		_setter.Invoke(record, New Object() {value})
 	End Sub
 
 	''' <summary>The value's type.</summary>
-	Friend Function qn() As Type
+	Friend Function GetValueType() As Type
 		Return _valueType
 	End Function
 
 	''' <summary>The order of the value in the record.</summary>
-	Friend Function qm() As Integer
+	Friend Function GetOrder() As Integer
 		Return _order
 	End Function
 
 	''' <summary>The name of the first method found for the value.</summary>
-	Friend Function iv() As String
+	Friend Function GetMethodName() As String
 		Return _methodName
 	End Function
 

@@ -50,37 +50,37 @@ Friend MustInherit Class SerializableRecord
         orders = GetPropertyOrders(Me)
         For index As Integer = 1 To orders.Keys.Count
             Dim name = orders(index)
-            Dim mapping = PropertyMapping.iu(name, Me.GetType())
+            Dim mapping = PropertyMapping.FindMapping(name, Me.GetType())
             If mapping Is Nothing Then
                 Throw New InvalidOperationException(StringTable.nw(-1795893028) & name & StringTable.nw(-1795892994) & Me.GetType().Name)
             End If
-            Dim value As Object = mapping.iu(Me)
+            Dim value As Object = mapping.GetValue(Me)
             If name = StringTable.nw(-1795893489) Then
                 If excludeSignature Then
                     value = Nothing
                 End If
             End If
             If value IsNot Nothing Then
-                If mapping.qn().BaseType Is GetType(Array) Then
-                    xml &= Me.SerializeArray(CType(value, Object()), mapping.iu())
+                If mapping.GetValueType().BaseType Is GetType(Array) Then
+                    xml &= Me.SerializeArray(CType(value, Object()), mapping.GetElementName())
                 Else
                     Dim valueType As String, text As String
-                    Dim elementName = mapping.iu()
+                    Dim elementName = mapping.GetElementName()
                     valueType = Nothing
                     text = Nothing
-                    If mapping.qn() Is GetType(Date) Then
+                    If mapping.GetValueType() Is GetType(Date) Then
                         valueType = StringTable.nw(-1795893476)
                         text = CDate(value).ToString(StringTable.nw(-1795893460), CultureInfo.InvariantCulture)
-                    ElseIf mapping.qn() Is GetType(Integer) Then
+                    ElseIf mapping.GetValueType() Is GetType(Integer) Then
                         valueType = StringTable.nw(-1795893428)
                         text = CInt(value).ToString()
-                    ElseIf mapping.qn() Is GetType(String) Then
+                    ElseIf mapping.GetValueType() Is GetType(String) Then
                         valueType = StringTable.nw(-1795893409)
                         text = DirectCast(value, String).ToString()
-                    ElseIf mapping.qn() Is GetType(Version) Then
+                    ElseIf mapping.GetValueType() Is GetType(Version) Then
                         valueType = StringTable.nw(-1795893409)
                         text = CType(value, Version).ToString()
-                    ElseIf mapping.qn() Is GetType(Boolean) Then
+                    ElseIf mapping.GetValueType() Is GetType(Boolean) Then
                         If CBool(value) Then
                             valueType = StringTable.nw(-1795893399)
                             text = StringTable.nw(-1795893378)
@@ -89,7 +89,7 @@ Friend MustInherit Class SerializableRecord
                             text = StringTable.nw(-1795893349)
                         End If
                     Else
-                        Throw New InvalidOperationException(StringTable.nw(-1795893337) & mapping.qn().Name & StringTable.nw(-1795893306))
+                        Throw New InvalidOperationException(StringTable.nw(-1795893337) & mapping.GetValueType().Name & StringTable.nw(-1795893306))
                     End If
                     xml &= String.Format(StringTable.nw(-1795893298), elementName, StringTable.nw(-1795893271), valueType, text, elementName)
                 End If
@@ -132,8 +132,8 @@ Friend MustInherit Class SerializableRecord
         Dim orders = New List(Of Integer)()
         For Each item As Object In items
             Dim itemOrder As Integer
-            Dim mapping = PropertyMapping.iu(StringTable.nw(-1795893653), item.GetType())
-            itemOrder = CInt(mapping.iu(item))
+            Dim mapping = PropertyMapping.FindMapping(StringTable.nw(-1795893653), item.GetType())
+            itemOrder = CInt(mapping.GetValue(item))
             orders.Add(itemOrder)
             itemsByOrder.Add(itemOrder, item)
         Next
@@ -190,16 +190,16 @@ Friend MustInherit Class SerializableRecord
 
     Private Shared Function GetPropertyOrders(record As Object) As Dictionary(Of Integer, String)
         Dim orders = New Dictionary(Of Integer, String)()
-        For Each mapping As PropertyMapping In PropertyMapping.qp(record.GetType())
-            orders.Add(mapping.qm(), mapping.iu())
+        For Each mapping As PropertyMapping In PropertyMapping.GetMappings(record.GetType())
+            orders.Add(mapping.GetOrder(), mapping.GetElementName())
         Next
         Return orders
     End Function
 
     Private Shared Function FindIdentifier(recordType As Type, order As Integer) As String
-        For Each mapping As PropertyMapping In PropertyMapping.qp(recordType)
-            If mapping.qm() = order Then
-                Return mapping.iv()
+        For Each mapping As PropertyMapping In PropertyMapping.GetMappings(recordType)
+            If mapping.GetOrder() = order Then
+                Return mapping.GetMethodName()
             End If
         Next
         Return Nothing
@@ -218,33 +218,33 @@ Friend MustInherit Class SerializableRecord
             node = document.SelectSingleNode(path & orders(order))
             If node IsNot Nothing Then
                 valueType = node.Attributes(StringTable.nw(-1795893271)).Value
-                mapping = PropertyMapping.iu(orders(order), recordType)
+                mapping = PropertyMapping.FindMapping(orders(order), recordType)
                 If mapping Is Nothing Then
                     Throw New InvalidOperationException(StringTable.nw(-1795893560) & FindIdentifier(recordType, order) & StringTable.nw(-1795892994) & recordType.Name)
                 End If
                 Select Case valueType
                     Case StringTable.nw(-1795893409)
-                        If mapping.qn() Is GetType(Version) Then
-                            mapping.iu(record, New Version(node.InnerText))
+                        If mapping.GetValueType() Is GetType(Version) Then
+                            mapping.SetValue(record, New Version(node.InnerText))
                         Else
-                            mapping.iu(record, node.InnerText)
+                            mapping.SetValue(record, node.InnerText)
                         End If
                     Case StringTable.nw(-1795893428)
-                        mapping.iu(record, Integer.Parse(node.InnerText))
+                        mapping.SetValue(record, Integer.Parse(node.InnerText))
                     Case StringTable.nw(-1795893476)
                         Dim dateText = node.InnerText.Replace(StringTable.nw(-1795893523), StringTable.nw(-1795893506))
-                        mapping.iu(record, Date.Parse(dateText, CultureInfo.InvariantCulture).ToUniversalTime())
+                        mapping.SetValue(record, Date.Parse(dateText, CultureInfo.InvariantCulture).ToUniversalTime())
                     Case StringTable.nw(-1795893666)
-                        Dim items = DeserializeArray(node.OuterXml, mapping.qn().GetElementType(), logger)
-                        Dim values = Array.CreateInstance(mapping.qn().GetElementType(), items.Length)
+                        Dim items = DeserializeArray(node.OuterXml, mapping.GetValueType().GetElementType(), logger)
+                        Dim values = Array.CreateInstance(mapping.GetValueType().GetElementType(), items.Length)
                         For index = 0 To items.Length - 1
                             values.SetValue(items(index), index)
                         Next
-                        mapping.iu(record, values)
+                        mapping.SetValue(record, values)
                     Case StringTable.nw(-1795893399)
-                        mapping.iu(record, True)
+                        mapping.SetValue(record, True)
                     Case StringTable.nw(-1795893371)
-                        mapping.iu(record, False)
+                        mapping.SetValue(record, False)
                     Case Else
                         Throw New InvalidOperationException(StringTable.nw(-1795894002) & valueType & StringTable.nw(-1795893306))
                 End Select
