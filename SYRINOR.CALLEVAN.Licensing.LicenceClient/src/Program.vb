@@ -11,7 +11,7 @@ Partial Friend Module Program
 		Trace.WriteLine(System.Reflection.Assembly.GetExecutingAssembly.FullName)
 
 		' The registration is read once, before the dialog. CreateDiagnosticsReport later passes
-		' it to CheckEntries.
+		' it to CollectMissingEntries.
 		CurrentRegistration = Registration.GetCurrent()
 
 		form.ShowDialog()

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' How the add-in is registered on this machine, for a 64-bit or a 32-bit Windows. Read once at
-''' start into Program.CurrentRegistration; RegistryCleaner.CheckEntries passes its flag on to the
-''' registry templates.
+''' start into Program.CurrentRegistration; CreateDiagnosticsReport passes its flag on to
+''' RegistryChecker.CollectMissingEntries.
 ''' </summary>
 Friend NotInheritable Class Registration
 
