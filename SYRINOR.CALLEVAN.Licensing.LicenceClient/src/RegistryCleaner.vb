@@ -5,12 +5,12 @@ Partial Friend NotInheritable Class RegistryCleaner
 
 	''' <summary>
 	''' Checks each current entry under HKCU and stops at the first key that is missing or fails
-	''' VerifyEntry. Entries with an empty KeyPath are skipped and do not affect the result.
+	''' IsEntryPresent. Entries with an empty KeyPath are skipped and do not affect the result.
 	''' Exceptions are only traced: no message box is shown, and the success value reached so far is
 	''' returned.
 	''' </summary>
-	Friend Shared Function VerifyEntries(ByVal option1 As Boolean, ByVal quiet As Boolean) As Boolean
-		Dim useAlternate As Boolean
+	Friend Shared Function VerifyEntries(ByVal requiresAdmin As Boolean, ByVal quiet As Boolean) As Boolean
+		Dim machineWide As Boolean
 		Dim success As Boolean = True
 		Dim root As RegistryKey = Nothing
 		Dim key As RegistryKey
@@ -18,13 +18,13 @@ Partial Friend NotInheritable Class RegistryCleaner
 		Try
 			root = Registry.CurrentUser
 
-			useAlternate = False
+			machineWide = False
 
 			For Each entry As RegistryEntry In RegistryChecker.MainEntries
 				If (Not String.IsNullOrEmpty(entry.KeyPath)) Then
-					' option2 is passed as False, so this checks the path a write with option2
-					' False would use.
-					key = OpenExistingSubKey(root, RegistryChecker.BuildReplacedTemplate(useAlternate, entry.KeyPath, option1, False))
+					' useAlternateBase is passed as False, so this checks the path a write
+					' with useAlternateBase False would use.
+					key = OpenExistingSubKey(root, RegistryChecker.BuildReplacedTemplate(machineWide, entry.KeyPath, requiresAdmin, False))
 					If (key IsNot Nothing) Then
 						success = RegistryChecker.IsEntryPresent(entry, key)
 
@@ -54,34 +54,34 @@ Partial Friend NotInheritable Class RegistryCleaner
 	''' traced and skipped. A key that cannot be opened or created is skipped silently. Only an
 	''' exception escaping the loop returns False.
 	''' </summary>
-	Friend Shared Function WriteEntries(ByVal removeFirst As Boolean, ByVal option1 As Boolean, ByVal option2 As Boolean, ByVal quiet As Boolean) As Boolean
-		Dim useAlternate As Boolean
+	Friend Shared Function WriteEntries(ByVal removeFirst As Boolean, ByVal requiresAdmin As Boolean, ByVal useAlternateBase As Boolean, ByVal quiet As Boolean) As Boolean
+		Dim machineWide As Boolean
 		Dim success As Boolean = True
 		Dim root As RegistryKey = Registry.CurrentUser
 		Dim key As RegistryKey
 
 		Try
 			If (removeFirst) Then
-				RemoveEntries(option1, option2)
+				RemoveEntries(requiresAdmin, useAlternateBase)
 			End If
 
 			Trace.WriteLine(StringTable.GetString(-1795906511))
 			root = Registry.CurrentUser
 
-			useAlternate = False
+			machineWide = False
 
 			For Each entry As RegistryEntry In RegistryChecker.MainEntries
 				If (Not String.IsNullOrEmpty(entry.KeyPath)) Then
-					key = OpenOrCreateSubKey(root, RegistryChecker.BuildReplacedTemplate(useAlternate, entry.KeyPath, option1, option2), True)
+					key = OpenOrCreateSubKey(root, RegistryChecker.BuildReplacedTemplate(machineWide, entry.KeyPath, requiresAdmin, useAlternateBase), True)
 					If (key IsNot Nothing) Then
 						If (entry.ValueName IsNot Nothing) Then
 							Select Case (entry.ValueKind)
 								Case RegistryValueKind.String
-									' String data goes through ExpandPath too, so paths inside
+									' String data goes through the template too, so paths inside
 									' values follow the same option flags as key paths.
-									SetStringValue(key, entry.ValueName, RegistryChecker.BuildReplacedTemplate(useAlternate, entry.ValueData.ToString(), option1, option2))
+									SetStringValue(key, entry.ValueName, RegistryChecker.BuildReplacedTemplate(machineWide, entry.ValueData.ToString(), requiresAdmin, useAlternateBase))
 								Case RegistryValueKind.DWord
-									' If Value cannot convert, CInt throws and ends the loop.
+									' If ValueData cannot convert, CInt throws and ends the loop.
 									' Later entries stay unwritten and False is returned.
 									SetDWordValue(key, entry.ValueName, CInt(entry.ValueData))
 								Case Else
@@ -109,8 +109,8 @@ Partial Friend NotInheritable Class RegistryCleaner
 	''' checks off. DeleteKeyTree swallows its own errors, so False comes only from failures outside
 	''' it.
 	''' </summary>
-	Friend Shared Function RemoveEntries(ByVal option1 As Boolean, ByVal option2 As Boolean) As Boolean
-		Dim useAlternate As Boolean
+	Friend Shared Function RemoveEntries(ByVal requiresAdmin As Boolean, ByVal useAlternateBase As Boolean) As Boolean
+		Dim machineWide As Boolean
 		Dim success As Boolean = True
 		Dim root As RegistryKey
 		Dim message As String
@@ -119,16 +119,16 @@ Partial Friend NotInheritable Class RegistryCleaner
 		Try
 			Trace.WriteLine(StringTable.GetString(-1795906784))
 			root = Registry.CurrentUser
-			useAlternate = False
+			machineWide = False
 
 			For Each legacyEntry In RegistryChecker.AlternateEntries
 				If (Not String.IsNullOrEmpty(legacyEntry.KeyPath)) Then
-					DeleteKeyTree(root, RegistryChecker.BuildReplacedTemplate(useAlternate, legacyEntry.KeyPath, option1, option2))
+					DeleteKeyTree(root, RegistryChecker.BuildReplacedTemplate(machineWide, legacyEntry.KeyPath, requiresAdmin, useAlternateBase))
 				End If
 			Next
 			For Each currentEntry In RegistryChecker.MainEntries
 				If (Not String.IsNullOrEmpty(currentEntry.KeyPath)) Then
-					DeleteKeyTree(root, RegistryChecker.BuildReplacedTemplate(useAlternate, currentEntry.KeyPath, option1, option2))
+					DeleteKeyTree(root, RegistryChecker.BuildReplacedTemplate(machineWide, currentEntry.KeyPath, requiresAdmin, useAlternateBase))
 				End If
 			Next
 
