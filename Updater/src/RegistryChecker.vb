@@ -29,15 +29,15 @@ Partial Friend NotInheritable Class RegistryChecker
     ''' Each code is inserted into two key paths in FindSuspiciousKeys, so adding a code adds two
     ''' lookups under the current user.
     ''' </summary>
-    Friend Shared ReadOnly PrimaryCodes As New List(Of Integer) From {10 _
-                                                                        , 11 _
-                                                                        , 12 _
-                                                                        , 14 _
-                                                                        , 15}
-
-    Friend Shared ReadOnly SecondaryCodes As New List(Of Integer) From {12 _
+    Friend Shared ReadOnly OfficeVersions As New List(Of Integer) From {10 _
+                                                                          , 11 _
+                                                                          , 12 _
                                                                           , 14 _
                                                                           , 15}
+
+    Friend Shared ReadOnly AddInOfficeVersions As New List(Of Integer) From {12 _
+                                                                               , 14 _
+                                                                               , 15}
 
     ''' <summary>
     ''' Filled lazily by BuildReplacedTemplate and never reset, so it keeps its first value for the
@@ -363,7 +363,7 @@ Partial Friend NotInheritable Class RegistryChecker
 
         If SupportDirectory Is Nothing Then
             ' Computed once and cached for all later templates.
-            SupportDirectory = FileHelper.jr()
+            SupportDirectory = FileHelper.GetSupportDirectory()
         End If
 
         If Not Directory.Exists(InstallDirectory) Then
@@ -403,9 +403,9 @@ Partial Friend NotInheritable Class RegistryChecker
         result = result.Replace(StringTable.ds(-823443504), Path.Combine(InstallDirectory, tmpFolder))
         result = result.Replace(StringTable.ds(-823443527), Path.Combine(InstallDirectory, varFolder))
         result = result.Replace(StringTable.ds(-823443577), adminNote)
-        ' CredentialStore.kp() is called for every template, including templates without this
+        ' CredentialStore.GetCredentialKeyPath() is called for every template, including templates without this
         ' token.
-        result = result.Replace(StringTable.ds(-823453141), CredentialStore.kp())
+        result = result.Replace(StringTable.ds(-823453141), CredentialStore.GetCredentialKeyPath())
         result = result.Replace(StringTable.ds(-823459216), edition)
 
         Return result
@@ -472,7 +472,7 @@ Partial Friend NotInheritable Class RegistryChecker
     End Function
 
     ''' <summary>
-    ''' For each code in PrimaryCodes, looks at two key paths under HKEY_CURRENT_USER and lists keys
+    ''' For each code in OfficeVersions, looks at two key paths under HKEY_CURRENT_USER and lists keys
     ''' holding a binary value whose letters and digits contain one of three search strings. found
     ''' is True only when at least one value matched.
     ''' </summary>
@@ -485,7 +485,7 @@ Partial Friend NotInheritable Class RegistryChecker
 
         found = False
 
-        For Each version As Integer In PrimaryCodes
+        For Each version As Integer In OfficeVersions
             Dim matched As Boolean
 
             Dim pass As Integer
