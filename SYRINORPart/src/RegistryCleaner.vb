@@ -13,7 +13,7 @@ Friend NotInheritable Partial Class RegistryCleaner
     ''' </summary>
     Friend Shared Function RemoveListedKeys(ByVal iUse64Bit As Boolean, ByVal iSilent As Boolean) As Boolean
 
-        ' The result is True only when every item with a sub path opens and passes CheckRegItem.
+        ' The result is True only when every item with a sub path opens and passes IsEntryPresent.
         ' Items with an empty sub path are skipped and leave the result unchanged.
         Dim fMachine As Boolean
         Dim fResult As Boolean = True
@@ -29,7 +29,7 @@ Friend NotInheritable Partial Class RegistryCleaner
                 Dim ItemKey As RegistryKey
 
                 If Not String.IsNullOrEmpty(Item.KeyPath) Then
-                    ' The key is opened read-only, and the fourth ExpandPath argument is False
+                    ' The key is opened read-only, and the fourth BuildReplacedTemplate argument is False
                     ' here, where RestoreListedValues passes iAllUsers.
                     ItemKey = OpenSubKey(RootKey, RegistryChecker.BuildReplacedTemplate(fMachine, Item.KeyPath, iUse64Bit, False))
 
@@ -72,7 +72,7 @@ Friend NotInheritable Partial Class RegistryCleaner
 
         Try
             ' Listed keys are deleted first, so each one is recreated below holding only the
-            ' values in RegItems. The Boolean result is ignored, so a failed cleanup does not stop
+            ' values in MainEntries. The Boolean result is ignored, so a failed cleanup does not stop
             ' the restore.
             If iApplySettings Then
                 ApplyRegistrySettings(iUse64Bit, iAllUsers)
@@ -97,11 +97,11 @@ Friend NotInheritable Partial Class RegistryCleaner
                         If Not (Item.ValueName Is Nothing) Then
                             Select Case Item.ValueKind
                                 Case RegistryValueKind.String
-                                    ' String data passes through ExpandPath with the same flags as
+                                    ' String data passes through BuildReplacedTemplate with the same flags as
                                     ' the key path.
                                     SetStringValue(ItemKey, Item.ValueName, RegistryChecker.BuildReplacedTemplate(fMachine, Item.ValueData.ToString, iUse64Bit, iAllUsers))
                                 Case RegistryValueKind.DWord
-                                    ' DirectCast needs vData to be a boxed Integer. Any other type
+                                    ' DirectCast needs ValueData to be a boxed Integer. Any other type
                                     ' throws and ends the whole loop through the Catch, leaving
                                     ' the remaining items unwritten.
                                     SetDwordValue(ItemKey, Item.ValueName, DirectCast(Item.ValueData, Integer))
@@ -372,7 +372,7 @@ Friend NotInheritable Partial Class RegistryCleaner
         If Not (RootKey Is Nothing) Then
 
             ' Two base keys under the current user hive, each walked for every entry in
-            ' OfficeVersions.
+            ' PrimaryCodes.
             For Pass = 1 To 2
 
                 If Pass = 1 Then
