@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Partial Friend Class MainForm
 
     ''' <summary>
-    ''' Not read anywhere in the code shown here.
+    ''' Never read.
     ''' </summary>
     Private _isInitialized As Boolean = False
 
