@@ -11,7 +11,7 @@ Friend NotInheritable Partial Class RegistryCleaner
     ''' <summary>
     ''' Checks that every listed registry item is present under the local machine hive.
     ''' </summary>
-    Friend Shared Function RemoveListedKeys(ByVal iUse64Bit As Boolean, ByVal iSilent As Boolean) As Boolean
+    Friend Shared Function VerifyListedKeys(ByVal iUse64Bit As Boolean, ByVal iSilent As Boolean) As Boolean
 
         ' The result is True only when every item with a sub path opens and passes IsEntryPresent.
         ' Items with an empty sub path are skipped and leave the result unchanged.
@@ -62,7 +62,7 @@ Friend NotInheritable Partial Class RegistryCleaner
     ''' <summary>
     ''' Writes the listed registry values under the local machine hive.
     ''' </summary>
-    Friend Shared Function RestoreListedValues(ByVal iApplySettings As Boolean, ByVal iUse64Bit As Boolean, ByVal iAllUsers As Boolean, ByVal iSilent As Boolean) As Boolean
+    Friend Shared Function RestoreListedValues(ByVal iDeleteFirst As Boolean, ByVal iUse64Bit As Boolean, ByVal iAllUsers As Boolean, ByVal iSilent As Boolean) As Boolean
 
         Dim fMachine As Boolean
         Dim fResult As Boolean = True
@@ -74,8 +74,8 @@ Friend NotInheritable Partial Class RegistryCleaner
             ' Listed keys are deleted first, so each one is recreated below holding only the
             ' values in MainEntries. The Boolean result is ignored, so a failed cleanup does not stop
             ' the restore.
-            If iApplySettings Then
-                ApplyRegistrySettings(iUse64Bit, iAllUsers)
+            If iDeleteFirst Then
+                DeleteListedKeys(iUse64Bit, iAllUsers)
             End If
 
             Trace.WriteLine(StringTable.cTxt(1478107635))
@@ -135,7 +135,7 @@ Friend NotInheritable Partial Class RegistryCleaner
     ''' <summary>
     ''' Removes the obsolete and the listed keys from the local machine hive.
     ''' </summary>
-    Friend Shared Function ApplyRegistrySettings(ByVal iUse64Bit As Boolean, ByVal iAllUsers As Boolean) As Boolean
+    Friend Shared Function DeleteListedKeys(ByVal iUse64Bit As Boolean, ByVal iAllUsers As Boolean) As Boolean
 
         Dim fMachine As Boolean
         Dim fResult As Boolean = True

@@ -86,9 +86,9 @@ Module Program
 
         ' The machine-wide registry items.
         Console.WriteLine("HKLM write:          " & RegistryCleaner.RestoreListedValues(True, False, False, True))
-        Console.WriteLine("HKLM check:          " & RegistryCleaner.RemoveListedKeys(False, True))
-        Console.WriteLine("HKLM remove:         " & RegistryCleaner.ApplyRegistrySettings(False, False))
-        Console.WriteLine("HKLM check after:    " & RegistryCleaner.RemoveListedKeys(False, True))
+        Console.WriteLine("HKLM check:          " & RegistryCleaner.VerifyListedKeys(False, True))
+        Console.WriteLine("HKLM remove:         " & RegistryCleaner.DeleteListedKeys(False, False))
+        Console.WriteLine("HKLM check after:    " & RegistryCleaner.VerifyListedKeys(False, True))
         Dim removed As Boolean
         RegistryCleaner.RemoveMatchingValues(removed)
         Console.WriteLine("binary values gone:  " & removed)

@@ -68,9 +68,9 @@ Public Class WebClientAndRegistryTests
     <Fact>
     Public Sub MachineWideItems_WrittenCheckedAndRemoved()
         Assert.True(RegistryCleaner.RestoreListedValues(True, False, False, True))
-        Assert.True(RegistryCleaner.RemoveListedKeys(False, True))
-        Assert.True(RegistryCleaner.ApplyRegistrySettings(False, False))
-        Assert.False(RegistryCleaner.RemoveListedKeys(False, True))
+        Assert.True(RegistryCleaner.VerifyListedKeys(False, True))
+        Assert.True(RegistryCleaner.DeleteListedKeys(False, False))
+        Assert.False(RegistryCleaner.VerifyListedKeys(False, True))
     End Sub
 
     <Fact>
