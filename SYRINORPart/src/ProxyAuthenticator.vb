@@ -12,7 +12,7 @@ Friend NotInheritable Class ProxyAuthenticator
     Private ReadOnly _clock As IClock
     Private ReadOnly _proxyService As IProxyService
     Private ReadOnly _dialogs As DialogBase
-    Private _passwordSource As PasswordProvider
+    Private _licenceFileSource As LicenceFileProvider
     Private _credentialSource As CredentialProvider
     Private _resultSink As ResultHandler
 
@@ -76,12 +76,12 @@ Friend NotInheritable Class ProxyAuthenticator
         End Set
     End Property
 
-    Friend Property PasswordSource() As PasswordProvider
+    Friend Property LicenceFileSource() As LicenceFileProvider
         Get
-            Return _passwordSource
+            Return _licenceFileSource
         End Get
-        Set(ByVal value As PasswordProvider)
-            _passwordSource = value
+        Set(ByVal value As LicenceFileProvider)
+            _licenceFileSource = value
         End Set
     End Property
 
@@ -113,18 +113,18 @@ Friend NotInheritable Class ProxyAuthenticator
             _proxyService.UseCredential(passedProxyCredential)
         End If
 
-        Dim password As String
+        Dim licenceFile As String
         ' If the licence is already loaded, loading is skipped and loadStatus stays Nothing in any
         ' report.
         If Not _proxyService.IsLicenceLoaded() Then
-            password = RequestPassword()
-            ' The same password is reused for the retry, so it is requested only once.
-            loadStatus = _proxyService.LoadLicence(password)
+            licenceFile = RequestLicenceFile()
+            ' The same licence file is reused for the retry, so it is requested only once.
+            loadStatus = _proxyService.LoadLicence(licenceFile)
             If loadStatus.Value = LicenceStatus.ErrorProxyAuthenticationRequired Then
                 passedProxyCredential = RequestCredential()
                 _credentialStore.SaveCredential(passedProxyCredential)
                 _proxyService.UseCredential(passedProxyCredential)
-                loadStatus = _proxyService.LoadLicence(password)
+                loadStatus = _proxyService.LoadLicence(licenceFile)
             End If
             If loadStatus.Value <> LicenceStatus.Okay Then
                 ReportResult(_proxyService.IsLicensed(), _proxyService.GetProductName(), loadStatus, Nothing, _clock.GetCurrentTime())
@@ -178,17 +178,17 @@ Friend NotInheritable Class ProxyAuthenticator
     End Sub
 
     ''' <summary>
-    ''' Without a PasswordSource, the value returned by the licence-file dialog is what LoadLicence
-    ''' receives as the password.
+    ''' Without a LicenceFileSource, the file picked in the licence-file dialog is what LoadLicence
+    ''' receives.
     ''' </summary>
-    Private Function RequestPassword() As String
-        Dim password As String = Nothing
-        If PasswordSource Is Nothing Then
-            password = _dialogs.PickLicenceFile()
+    Private Function RequestLicenceFile() As String
+        Dim licenceFile As String = Nothing
+        If LicenceFileSource Is Nothing Then
+            licenceFile = _dialogs.PickLicenceFile()
         Else
-            password = PasswordSource.Invoke()
+            licenceFile = LicenceFileSource.Invoke()
         End If
-        Return password
+        Return licenceFile
     End Function
 
     Private Function RequestCredential() As NetworkCredential
@@ -205,7 +205,7 @@ Friend NotInheritable Class ProxyAuthenticator
     ''' These delegates let callers supply values and receive results without any dialog being
     ''' shown.
     ''' </summary>
-    Friend Delegate Function PasswordProvider() As String
+    Friend Delegate Function LicenceFileProvider() As String
     Friend Delegate Function CredentialProvider() As NetworkCredential
     Friend Delegate Sub ResultHandler(ByVal isLicensed As Boolean, ByVal productName As String, ByVal loadStatus As Nullable(Of LicenceStatus), ByVal activation As Nullable(Of ActivationResult), ByVal timestamp As DateTime)
 

@@ -25,7 +25,7 @@ Module Program
         Console.WriteLine("reference count:     " & If(manager.ReferenceCount?.ToString(), "(none stored)"))
         manager.Credentials = New NetworkCredential(args(2), args(3))
         Dim authenticator As New ProxyAuthenticator(manager)
-        authenticator.PasswordSource = Function() licenceFile
+        authenticator.LicenceFileSource = Function() licenceFile
         authenticator.CredentialSource = Function() New NetworkCredential(args(2), args(3))
         authenticator.ResultSink = Sub(isLicensed, productName, loadStatus, activation, timestamp) _
             Console.WriteLine("  reported:          licensed={0} product={1} load={2} activation={3}", isLicensed, productName, loadStatus, activation)

@@ -25,7 +25,7 @@ Public Class LicenceManagerTests
     Public Sub TryLoadAndActivate_MissingLicenceFile_ReportsItsErrorAndSkipsActivation()
         Dim reported As New List(Of Object)
         Dim authenticator As New ProxyAuthenticator(NewManager())
-        authenticator.PasswordSource = Function() Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
+        authenticator.LicenceFileSource = Function() Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
         authenticator.ResultSink = Sub(isLicensed, productName, loadStatus, activation, timestamp) reported.AddRange({isLicensed, loadStatus, activation.HasValue})
         Assert.False(authenticator.TryLoadAndActivate())
         Assert.Equal(New Object() {False, LicenceStatus.ErrorCouldNotReadLicence, False}, reported.ToArray())
@@ -73,14 +73,14 @@ Public Class LicenceManagerTests
     End Sub
 
     <Fact>
-    Public Sub TryLoadAndActivate_ProxyDemandOnLoad_RetriesWithSamePasswordThenForcesActivation()
+    Public Sub TryLoadAndActivate_ProxyDemandOnLoad_RetriesWithSameLicenceFileThenForcesActivation()
         Dim service As New ScriptedService()
         service.Loads.Enqueue(LicenceStatus.ErrorProxyAuthenticationRequired)
         service.Loads.Enqueue(LicenceStatus.Okay)
         service.Activations.Enqueue(ActivationResult.ErrorMachineChanged)
         service.Activations.Enqueue(ActivationResult.Okay)
         Dim authenticator As New ProxyAuthenticator(service)
-        authenticator.PasswordSource = Function() "lic.xml"
+        authenticator.LicenceFileSource = Function() "lic.xml"
         authenticator.CredentialSource = Function() New NetworkCredential("load-user", "p")
         Assert.True(authenticator.TryLoadAndActivate())
         Assert.Equal({"Load lic.xml", "Load lic.xml", "Activate False", "Activate True"}, service.Calls.ToArray())
