@@ -11,9 +11,9 @@ Friend NotInheritable Partial Class RegistryCleaner
     ''' <summary>
     ''' Checks that every listed registry item is present under the local machine hive.
     ''' </summary>
-    Friend Shared Function RemoveListedKeys(ByVal iUse64Bit As Boolean, ByVal iSilent As Boolean) As Boolean
+    Friend Shared Function VerifyListedKeys(ByVal iUse64Bit As Boolean, ByVal iSilent As Boolean) As Boolean
 
-        ' The result is True only when every item with a sub path opens and passes CheckRegItem.
+        ' The result is True only when every item with a sub path opens and passes IsEntryPresent.
         ' Items with an empty sub path are skipped and leave the result unchanged.
         Dim fMachine As Boolean
         Dim fResult As Boolean = True
@@ -29,7 +29,7 @@ Friend NotInheritable Partial Class RegistryCleaner
                 Dim ItemKey As RegistryKey
 
                 If Not String.IsNullOrEmpty(Item.KeyPath) Then
-                    ' The key is opened read-only, and the fourth ExpandPath argument is False
+                    ' The key is opened read-only, and the fourth BuildReplacedTemplate argument is False
                     ' here, where RestoreListedValues passes iAllUsers.
                     ItemKey = OpenSubKey(RootKey, RegistryChecker.BuildReplacedTemplate(fMachine, Item.KeyPath, iUse64Bit, False))
 
@@ -62,7 +62,7 @@ Friend NotInheritable Partial Class RegistryCleaner
     ''' <summary>
     ''' Writes the listed registry values under the local machine hive.
     ''' </summary>
-    Friend Shared Function RestoreListedValues(ByVal iApplySettings As Boolean, ByVal iUse64Bit As Boolean, ByVal iAllUsers As Boolean, ByVal iSilent As Boolean) As Boolean
+    Friend Shared Function RestoreListedValues(ByVal iDeleteFirst As Boolean, ByVal iUse64Bit As Boolean, ByVal iAllUsers As Boolean, ByVal iSilent As Boolean) As Boolean
 
         Dim fMachine As Boolean
         Dim fResult As Boolean = True
@@ -72,10 +72,10 @@ Friend NotInheritable Partial Class RegistryCleaner
 
         Try
             ' Listed keys are deleted first, so each one is recreated below holding only the
-            ' values in RegItems. The Boolean result is ignored, so a failed cleanup does not stop
+            ' values in MainEntries. The Boolean result is ignored, so a failed cleanup does not stop
             ' the restore.
-            If iApplySettings Then
-                ApplyRegistrySettings(iUse64Bit, iAllUsers)
+            If iDeleteFirst Then
+                DeleteListedKeys(iUse64Bit, iAllUsers)
             End If
 
             Trace.WriteLine(StringTable.cTxt(1478107635))
@@ -97,11 +97,11 @@ Friend NotInheritable Partial Class RegistryCleaner
                         If Not (Item.ValueName Is Nothing) Then
                             Select Case Item.ValueKind
                                 Case RegistryValueKind.String
-                                    ' String data passes through ExpandPath with the same flags as
+                                    ' String data passes through BuildReplacedTemplate with the same flags as
                                     ' the key path.
                                     SetStringValue(ItemKey, Item.ValueName, RegistryChecker.BuildReplacedTemplate(fMachine, Item.ValueData.ToString, iUse64Bit, iAllUsers))
                                 Case RegistryValueKind.DWord
-                                    ' DirectCast needs vData to be a boxed Integer. Any other type
+                                    ' DirectCast needs ValueData to be a boxed Integer. Any other type
                                     ' throws and ends the whole loop through the Catch, leaving
                                     ' the remaining items unwritten.
                                     SetDwordValue(ItemKey, Item.ValueName, DirectCast(Item.ValueData, Integer))
@@ -135,7 +135,7 @@ Friend NotInheritable Partial Class RegistryCleaner
     ''' <summary>
     ''' Removes the obsolete and the listed keys from the local machine hive.
     ''' </summary>
-    Friend Shared Function ApplyRegistrySettings(ByVal iUse64Bit As Boolean, ByVal iAllUsers As Boolean) As Boolean
+    Friend Shared Function DeleteListedKeys(ByVal iUse64Bit As Boolean, ByVal iAllUsers As Boolean) As Boolean
 
         Dim fMachine As Boolean
         Dim fResult As Boolean = True
@@ -372,7 +372,7 @@ Friend NotInheritable Partial Class RegistryCleaner
         If Not (RootKey Is Nothing) Then
 
             ' Two base keys under the current user hive, each walked for every entry in
-            ' OfficeVersions.
+            ' PrimaryCodes.
             For Pass = 1 To 2
 
                 If Pass = 1 Then
