@@ -372,7 +372,7 @@ Friend NotInheritable Partial Class RegistryCleaner
         If Not (RootKey Is Nothing) Then
 
             ' Two base keys under the current user hive, each walked for every entry in
-            ' PrimaryCodes.
+            ' OfficeVersions.
             For Pass = 1 To 2
 
                 If Pass = 1 Then
