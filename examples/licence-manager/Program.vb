@@ -1,4 +1,4 @@
-' Example: drives the 001 licence manager library the way the product does and prints each result.
+' Example: drives the SYRINORPart licence manager library the way the product does and prints each result.
 '   mono LicenceManagerExample.exe <licence file> <add-in folder> <proxy user> <proxy password>
 ' With http_proxy pointing at stubs/proxy/proxy.py (started with the same user and password), the
 ' post goes through the proxy: its 407 opens the proxy sign-in form, which this program fills in

@@ -1,4 +1,4 @@
-' Example: calls the jobs of the 008 toolkit library on the input it is given and prints the results.
+' Example: calls the jobs of the SYRINOR toolkit library on the input it is given and prints the results.
 '   mono SyrinorToolkitExample.exe <version a.b.c.d> <month> <year> <file> [text to protect]
 Imports SYRINOR
 

@@ -1,5 +1,5 @@
 // Stand-in for the Windows Script Host COM interop (IWshRuntimeLibrary), which can't be had here:
-// only the members that 006's window calls. CreateShortcut reads an existing shortcut (.lnk) file
+// only the members that Concord's window calls. CreateShortcut reads an existing shortcut (.lnk) file
 // itself, in the Shell Link binary format, instead of asking the Windows shell.
 using System;
 using System.IO;

@@ -1,5 +1,5 @@
 #!/usr/bin/env python3
-"""Stand-in for the HTTP proxy that demands a sign-in (the corporate proxy of 001 and 005).
+"""Stand-in for the HTTP proxy that demands a sign-in (the corporate proxy of SYRINORPart and the Updater).
 
 Usage: python3 stubs/proxy/proxy.py PORT USER PASSWORD
 
